@@ -1,0 +1,9 @@
+namespace ValbeTra.Models.v1._Template
+{
+    /// <summary>
+    /// Empty base used as a pattern for new entities.
+    /// </summary>
+    public class _TemplateBase
+    {
+    }
+}

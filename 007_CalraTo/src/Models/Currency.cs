@@ -1,0 +1,13 @@
+using System;
+
+namespace CalraTo.Models
+{
+    /// <summary>
+    /// Price for one currency.
+    /// </summary>
+    public class Currency
+    {
+        public string currency { get; set; }
+        public Int32 price { get; set; }
+    }
+}

@@ -1,0 +1,11 @@
+namespace NorbeMex.Enums
+{
+    public enum LaborCategory
+    {
+        /// <summary>
+        /// Employee is zero and is the default for an unset category.
+        /// </summary>
+        Employee,
+        Contractor
+    }
+}

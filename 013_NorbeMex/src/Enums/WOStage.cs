@@ -1,0 +1,11 @@
+namespace NorbeMex.Enums
+{
+    public enum WOStage
+    {
+        /// <summary>
+        /// PROPOSED is zero and is the default stage.
+        /// </summary>
+        PROPOSED,
+        ACTUAL
+    }
+}

@@ -1,0 +1,11 @@
+namespace NorbeMex.Enums
+{
+    public enum WidgetContainerType
+    {
+        /// <summary>
+        /// Domain is zero and is the default container type.
+        /// </summary>
+        Domain,
+        User
+    }
+}

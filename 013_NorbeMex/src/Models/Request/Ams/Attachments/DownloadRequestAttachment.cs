@@ -1,0 +1,10 @@
+namespace NorbeMex.Models.Request.Ams.Attachments
+{
+    public class DownloadRequestAttachment
+    {
+        /// <summary>
+        /// Value type, so a missing id serializes as zero.
+        /// </summary>
+        public int AttachmentId { get; set; }
+    }
+}

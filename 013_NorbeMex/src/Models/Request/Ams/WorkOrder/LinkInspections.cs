@@ -1,0 +1,13 @@
+using System.Collections.Generic;
+
+namespace NorbeMex.Models.Request.Ams.WorkOrder
+{
+    /// <summary>
+    /// Pairs one work order with the inspection ids to link to it.
+    /// </summary>
+    public class LinkInspections
+    {
+        public List<int> InspectionIds { get; set; }
+        public string WorkOrderId { get; set; }
+    }
+}

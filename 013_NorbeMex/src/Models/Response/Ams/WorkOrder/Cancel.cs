@@ -1,0 +1,14 @@
+using NorbeMex.Enums;
+using System.Collections.Generic;
+namespace NorbeMex.Models.Response.Ams.WorkOrder
+{
+    /// <summary>
+    /// Response listing the work orders affected by a cancel call.
+    /// </summary>
+    public class Cancel : IResponse<List<WorkOrderBase>>
+    {
+        public List<WorkOrderBase> Value { get; set; }
+        public StatusCode Status { get; set; }
+        public string Message { get; set; }
+    }
+}

@@ -1,0 +1,15 @@
+using NorbeMex.Enums;
+using System.Collections.Generic;
+
+namespace NorbeMex.Models.Response.Ams.WorkOrder
+{
+    /// <summary>
+    /// Response giving the work order stages as key and text pairs.
+    /// </summary>
+    public class Stages : IResponse<Dictionary<string, string>>
+    {
+        public Dictionary<string, string> Value { get; set; }
+        public StatusCode Status { get; set; }
+        public string Message { get; set; }
+    }
+}

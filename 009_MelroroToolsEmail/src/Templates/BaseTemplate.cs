@@ -15,10 +15,10 @@ namespace Melroro.Tools.Email.Templates
     /// T is used both as the template key name and as the type whose full name locates the embedded
     /// .cshtml resource.
     /// </summary>
-    public abstract class BaseTemplate<T> : ITemplate
+    public abstract class BaseTemplate<T> : Interfaces.ITemplate
     {
         private readonly  object _model;
-        private readonly ITemplateKey _templateKey;
+        private readonly string _templateKey;
         protected readonly List<Models.Attachment> _attachments;
 
         public abstract string GetCleanText();
@@ -33,7 +33,7 @@ namespace Melroro.Tools.Email.Templates
             _attachments.AddRange(attachments);
 
             _model = model;
-            _templateKey = new NameOnlyTemplateKey(typeof (T).FullName, ResolveType.Global, null);
+            _templateKey = typeof (T).FullName;
         }
 
         public Models.Attachment[] GetAttachments()
@@ -48,15 +48,9 @@ namespace Melroro.Tools.Email.Templates
         public virtual string GetHtml()
         {
             var resolver = new EmbeddedTemplateResolver(typeof (T));
-            using (var service = RazorEngineService.Create(new TemplateServiceConfiguration()))
+            using (var service = new TemplateService(new TemplateServiceConfiguration()))
             {
-                service.AddTemplate(_templateKey, resolver.Resolve(_templateKey));
-                service.Compile(_templateKey, null);
-
-                var result = new StringWriter();
-                service.Run(_templateKey, result, null, _model, null);
-
-                return result.ToString();
+                return service.Parse(resolver.Resolve(_templateKey), _model, null, _templateKey);
             }
         }
 

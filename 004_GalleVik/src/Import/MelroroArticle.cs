@@ -27,7 +27,7 @@ namespace GalleVik.Import
                     var metaSetting = db.meta_setting.ToList();
                     var defaultArticleCategory = MetaSetting.GetSetting(metaSetting,"default_article_category", 0);
                     var defaultArticleType = MetaSetting.GetSetting(metaSetting, "default_article_type", 0);
-                    var articleList = IntegrationHelper.Instance(syncConfig).GetViewDataAsXML(syncConfig.str_parameter5).Root.Elements("AgressoQE").ToList().Deserialize<Article>();
+                    var articleList = IntegrationHelper.Instance(syncConfig).GetViewDataAsXML(syncConfig.str_parameter5).Root.Elements("AgressoQE").ToList().Deserialize<Models.Article>();
 
                     var dbArticleList = db.article.ToList();
                     var extDbArticleList = dbArticleList.ConvertAll<ExtendedArticle>((x) => new ExtendedArticle(x));

@@ -28,7 +28,7 @@ namespace GalleVik.Import
                     var metaSetting = db.meta_setting.ToList();
                     var dbProjectList = db.project.ToList();
                     var metaSettings = db.meta_setting.ToList();
-                    var projectList = IntegrationHelper.Instance(syncConfig).GetViewDataAsXML(syncConfig.str_parameter5).Root.Elements("AgressoQE").ToList().Deserialize<Project>();
+                    var projectList = IntegrationHelper.Instance(syncConfig).GetViewDataAsXML(syncConfig.str_parameter5).Root.Elements("AgressoQE").ToList().Deserialize<Models.Project>();
                     var changeResult = Comparer.CompareList(dbProjectList, projectList, new List<PropertyMap>() {
                         new PropertyMap(){
                             DbObjectProperty="str_project",

@@ -62,7 +62,7 @@ namespace GalleVik.Import
                             importedPrice.int_company = syncConfig.int_company;
                             // Every new price gets the company default pricelist, or an empty
                             // string when that setting is absent.
-                            importedPrice.str_pricelist = Common.MetaSetting.GetSetting(settings, "customer_default_pricelist", String.Empty);
+                            importedPrice.str_pricelist = JalraTor.EntityFramework.Common.MetaSetting.GetSetting(settings, "customer_default_pricelist", String.Empty);
 
                             db.imported_price.Add(importedPrice);
                         }

@@ -19,7 +19,11 @@ Module MelroroBriljantASP
         DfTableFog = 1
     End Enum
 
-    Function GetBriljantSoapClient(ByVal endpoint As String, ByVal username As String, ByVal password As String) As BriljantASP.BriljantASPSoapClient
+    ' Set while MelroroBriljant runs these imports for an on-premises Briljant: the endpoint is then its OleDb connection string.
+    Friend briljantOnPremises As Boolean = False
+
+    Function GetBriljantSoapClient(ByVal endpoint As String, ByVal username As String, ByVal password As String) As BriljantASP.BriljantASPSoap
+        If briljantOnPremises Then Return New MelroroBriljant.BriljantOleDbData(endpoint)
         Dim cl As BriljantASP.BriljantASPSoapClient
         Dim binding As System.ServiceModel.BasicHttpBinding = New System.ServiceModel.BasicHttpBinding(System.ServiceModel.BasicHttpSecurityMode.TransportCredentialOnly)
         binding.Security.Transport.ClientCredentialType = System.ServiceModel.HttpClientCredentialType.Basic
@@ -35,9 +39,9 @@ Module MelroroBriljantASP
         Throw New Exception("ERROR - Briljant: " & errorMessage)
     End Sub
 
-    Sub syncHandlerBriljantASP()
+    Sub syncHandlerBriljantASP(Optional resourceType As Integer = 0)
 
-        Select Case rs1("int_resourcetype")
+        Select Case If(resourceType <> 0, resourceType, rs1("int_resourcetype"))
 
             Case 239 'externalSyncImportBriljantReadbackId
 

@@ -81,8 +81,8 @@ Partial Module MelroroFortnox
         'Build url
         Dim theQue As String = rs1.Item("str_parameter1") & method & ".php?db=" & database & "&token=" & password
         Dim sString As String = ""
-        For Each val In args
-            sString &= "&" & val.Key & "=" & val.Value
+        For Each arg In args
+            sString &= "&" & arg.Key & "=" & arg.Value
         Next
         theQue += sString
         Dim retStr As String = ""

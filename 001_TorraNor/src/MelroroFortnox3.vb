@@ -1,3 +1,5 @@
+Imports JalraTor
+
 Partial Module MelroroFortnox3
 
     Private Function initSync(resync As Boolean, table As String) As Date

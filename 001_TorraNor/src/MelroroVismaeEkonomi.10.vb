@@ -126,7 +126,7 @@ Partial Module MelroroVismaeEkonomi
                         {"int_row", multioutvoucherrowline.ToString}
                     }
 
-                    dbstrings.Add(Me.UpdateString("imported_voucher", dvoucherrowvalues, checkvalues))
+                    dbstrings.Add(MyBase.ImportUpdateString("imported_voucher", dvoucherrowvalues, checkvalues))
 
                     multioutvoucherrowline += 1
                 Next
@@ -171,7 +171,7 @@ Partial Module MelroroVismaeEkonomi
         {"int_verification", ""}
         }
 
-                    dbstrings.Add(Me.ImportInsertString("imported_voucher", dvoucherrowvalues))
+                    dbstrings.Add(MyBase.ImportInsertString("imported_voucher", dvoucherrowvalues))
 
                     multioutvoucherrowline += 1
                 Next

@@ -9,7 +9,7 @@ Partial Module MelroroVismaeEkonomi
                 For Each item In asdfs.Fetch(Of Article)(dateForValue)
                     Dim updateString = item.ImportUpdateString
                     Dim insertString = item.ImportInsertString
-                    asdfs.UpdateDb(updateString, insertString)
+                    asdfs.UpdateDb(updateString, insertString, rs1("int_status"))
                     ' time_sync is stamped after every stored item, not once per run. An
                     ' interrupted run therefore still records when the last item was written.
                     query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " + toSQLint(rs1("id")), conn2)
@@ -22,7 +22,7 @@ Partial Module MelroroVismaeEkonomi
                     Dim customer = asdfs.GetCustomerDetils(item.Id)
                     Dim updateString = customer.ImportUpdateString
                     Dim insertString = customer.ImportInsertString
-                    asdfs.UpdateDb(updateString, insertString)
+                    asdfs.UpdateDb(updateString, insertString, rs1("int_status"))
                     query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " + toSQLint(rs1("id")), conn2)
                     query.ExecuteNonQuery()
                 Next
@@ -33,7 +33,7 @@ Partial Module MelroroVismaeEkonomi
                     Dim customer = asdfs.GetInvoiceDetails(item.Id)
                     Dim updateString As String = customer.ImportUpdateString
                     Dim insertString As String = customer.ImportInsertString
-                    asdfs.UpdateDb(updateString, insertString)
+                    asdfs.UpdateDb(updateString, insertString, rs1("int_status"))
                     query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " + toSQLint(rs1("id")), conn2)
                     query.ExecuteNonQuery()
                 Next
@@ -42,14 +42,14 @@ Partial Module MelroroVismaeEkonomi
                 For Each item In asdfs.GetPrice()
                     Dim updateString = ""
                     Dim insertString = ""
-                    asdfs.UpdateDb(updateString, insertString)
+                    asdfs.UpdateDb(updateString, insertString, rs1("int_status"))
                 Next
             Case 125
                 Dim asdfs = New VismaeEconomyAdapter(dsn, rs1)
                 For Each item In asdfs.GetPricelist()
                     Dim updateString = ""
                     Dim insertString = ""
-                    asdfs.UpdateDb(updateString, insertString)
+                    asdfs.UpdateDb(updateString, insertString, rs1("int_status"))
                 Next
             Case 126
                 Dim asdfs = New VismaeEconomyAdapter(dsn, rs1)
@@ -57,7 +57,7 @@ Partial Module MelroroVismaeEkonomi
                 For Each item In asdfs.GetSupplierinvoice(dateForValue)
                     Dim updateString = item.ImportUpdateString
                     Dim insertString = item.ImportInsertString
-                    asdfs.UpdateDb(updateString, insertString)
+                    asdfs.UpdateDb(updateString, insertString, rs1("int_status"))
                     query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " + toSQLint(rs1("id")), conn2)
                     query.ExecuteNonQuery()
                 Next
@@ -78,7 +78,7 @@ Partial Module MelroroVismaeEkonomi
                         ' Zip pairs update and insert statements by position. If one list is
                         ' longer, its extra statements are dropped. ToList forces the lazy Zip to
                         ' run, so UpdateDb is actually called.
-                        Dim intResult = updateStrings.Zip(insertStrings, Function(updateString, insertString) asdfs.UpdateDb(updateString, insertString)).ToList
+                        Dim intResult = updateStrings.Zip(insertStrings, Function(updateString, insertString) asdfs.UpdateDb(updateString, insertString, rs1("int_status"))).ToList
                     Next
                     query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " + toSQLint(rs1("id")), conn2)
                     query.ExecuteNonQuery()
@@ -146,7 +146,7 @@ Partial Module MelroroVismaeEkonomi
                 For Each item In asdfs.GetMelroroArticle(dateForValue)
                     Dim updateString = item.ImportUpdateString
                     Dim insertString = item.ImportInsertString
-                    asdfs.UpdateDb(updateString, insertString, , AddressOf item.CreateLink)
+                    asdfs.UpdateDb(updateString, insertString, rs1("int_status"), AddressOf item.CreateLink)
                     query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " + toSQLint(rs1("id")), conn2)
                     query.ExecuteNonQuery()
                 Next
@@ -156,7 +156,7 @@ Partial Module MelroroVismaeEkonomi
                 For Each item In asdfs.GetContacts()
                     Dim updateString = ""
                     Dim insertString = ""
-                    asdfs.UpdateDb(updateString, insertString)
+                    asdfs.UpdateDb(updateString, insertString, rs1("int_status"))
                 Next
 
             Case 131
@@ -166,9 +166,9 @@ Partial Module MelroroVismaeEkonomi
                 Dim termsOfPayment = asdfs.GetTermsOfPayment("")
                 For Each item In suppliers
                     Dim supplier = asdfs.GetSupplierDetails(item.Id)
-                    Dim updateString = supplier(termsOfPayment)
+                    Dim updateString = supplier.ImportUpdateString(termsOfPayment)
                     Dim insertString = supplier.ImportInsertString(termsOfPayment)
-                    asdfs.UpdateDb(updateString, insertString)
+                    asdfs.UpdateDb(updateString, insertString, rs1("int_status"))
                     query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " + toSQLint(rs1("id")), conn2)
                     query.ExecuteNonQuery()
                 Next
@@ -177,10 +177,10 @@ Partial Module MelroroVismaeEkonomi
                 Dim dateForValue = initSync(rs1("int_status") = 2, "imported_supplier")
                 ' Profit centres are flattened into their items, and each item is imported as its
                 ' own row.
-                For Each item In asdfs.GetProfitCentres.SelectMany(Function(item) item.Items, Function(item, cc) cc).ToList
+                For Each item In asdfs.GetProfitCentres.SelectMany(Function(centre) centre.Items, Function(centre, cc) cc).ToList
                     Dim updateString = item.ImportUpdateString
                     Dim insertString = item.ImportInsertString
-                    asdfs.UpdateDb(updateString, insertString)
+                    asdfs.UpdateDb(updateString, insertString, rs1("int_status"))
                     query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " + toSQLint(rs1("id")), conn2)
                     query.ExecuteNonQuery()
                 Next
@@ -189,15 +189,15 @@ Partial Module MelroroVismaeEkonomi
                 Dim dateForValue = initSync(rs1("int_status") = 2, "imported_account")
                 Dim fiscalYearList = asdfs.GetFiscalYear()
                 Dim latestFiscalYear As New FiscalYear
-                For Each year In fiscalYearList
-                    If IsNothing(latestFiscalYear) Xor year.StartDate > latestFiscalYear.StartDate Then
-                        latestFiscalYear = year
+                For Each fiscalYearItem In fiscalYearList
+                    If IsNothing(latestFiscalYear) Xor fiscalYearItem.StartDate > latestFiscalYear.StartDate Then
+                        latestFiscalYear = fiscalYearItem
                     End If
                 Next
                 For Each item In asdfs.GetAccounts(latestFiscalYear.Id)
                     Dim updateString = item.ImportUpdateString
                     Dim insertString = item.ImportInsertString
-                    asdfs.UpdateDb(updateString, insertString)
+                    asdfs.UpdateDb(updateString, insertString, rs1("int_status"))
                     query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " + toSQLint(rs1("id")), conn2)
                     query.ExecuteNonQuery()
                 Next

@@ -21,7 +21,7 @@ Partial Module MelroroVismaeEkonomi
                     {"str_no", Left(MelroroCommon.toSQLstr(Number), 16)}
                 }
 
-                Return Me.UpdateString("article", setFieldsAndValues, selectFieldsAndValues)
+                Return MyBase.ImportUpdateString("article", setFieldsAndValues, selectFieldsAndValues)
             End Get
         End Property
 
@@ -52,7 +52,7 @@ Partial Module MelroroVismaeEkonomi
                     {"int_flags", 0}
                 }
 
-                Return ImportInsertString("article", setFieldsAndValuesForInsert)
+                Return MyBase.ImportInsertString("article", setFieldsAndValuesForInsert)
             End Get
         End Property
 
@@ -93,7 +93,7 @@ Partial Module MelroroVismaeEkonomi
                     {"str_number", Left(MelroroCommon.toSQLstr(Me.Number), 6)}
                 }
 
-                Return Me.UpdateString("imported_account", setFieldsAndValues, selectFieldsAndValues)
+                Return MyBase.ImportUpdateString("imported_account", setFieldsAndValues, selectFieldsAndValues)
 
             End Get
         End Property
@@ -106,7 +106,7 @@ Partial Module MelroroVismaeEkonomi
                     {"int_company", MelroroCommon.rs1("int_company")}
                 }
 
-                Return ImportInsertString("imported_account", setFieldsAndValues)
+                Return MyBase.ImportInsertString("imported_account", setFieldsAndValues)
 
             End Get
         End Property
@@ -187,7 +187,7 @@ Partial Module MelroroVismaeEkonomi
                     {"guid_id", Me.Id.ToString}
                 }
 
-                Return UpdateString("imported_profitcentre", setFieldsAndValues, selectFieldsAndValues)
+                Return MyBase.ImportUpdateString("imported_profitcentre", setFieldsAndValues, selectFieldsAndValues)
 
             End Get
         End Property
@@ -202,7 +202,7 @@ Partial Module MelroroVismaeEkonomi
                     {"guid_id", Id.ToString}
                 }
 
-                Return ImportInsertString("imported_profitcentre", setFieldsAndValues)
+                Return MyBase.ImportInsertString("imported_profitcentre", setFieldsAndValues)
             End Get
         End Property
 

@@ -86,12 +86,12 @@ Partial Module MelroroVismaeEkonomi
         Public Property OurReference As String
 
         ''' <summary>
-        ''' Returns a string with a valid sql statement to insert or update the object into table "imported_ïnvoice"
+        ''' Returns a string with a valid sql statement to insert or update the object into table "imported_invoice"
         ''' </summary>
         ''' <returns>string</returns>
         Public ReadOnly Property ImportUpdateString As String
             Get
-                Return Me.Update("imported_ïnvoice",
+                Return MyBase.ImportUpdateString("imported_invoice",
                     New Dictionary(Of String, String) From {
                         {"time_invoicedate", Me.InvoiceDate},
                         {"str_customername", Me.CustomerName},
@@ -108,12 +108,12 @@ Partial Module MelroroVismaeEkonomi
         End Property
 
         ''' <summary>
-        ''' Returns a string with a valid sql statement to insert the object into table "imported_ïnvoice"
+        ''' Returns a string with a valid sql statement to insert the object into table "imported_invoice"
         ''' </summary>
         ''' <returns>string</returns>
         Public ReadOnly Property ImportInsertString As String
             Get
-                Return Me.Insert("imported_ïnvoice",
+                Return MyBase.ImportInsertString("imported_invoice",
                     New Dictionary(Of String, String) From {
                         {"time_invoicedate", Me.InvoiceDate},
                         {"str_customername", Me.CustomerName},

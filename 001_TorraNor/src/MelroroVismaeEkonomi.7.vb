@@ -395,7 +395,7 @@ Partial Module MelroroVismaeEkonomi
                     {"int_company", toSQLint(rs1("int_company"))},
                     {"str_no", CustomerNumber}
                 }
-                Return Me.ImportUpdateString("imported_customer", updateData, whereData)
+                Return MyBase.ImportUpdateString("imported_customer", updateData, whereData)
             End Get
         End Property
 
@@ -416,7 +416,7 @@ Partial Module MelroroVismaeEkonomi
                      {"str_invoice_mobile", MobilePhone},
                      {"str_invoice_email", EmailAddress}
                  }
-                Return Me.ImportInsertString("imported_customer", insertData)
+                Return MyBase.ImportInsertString("imported_customer", insertData)
             End Get
         End Property
 

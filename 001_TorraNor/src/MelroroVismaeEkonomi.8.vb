@@ -59,7 +59,7 @@ Partial Module MelroroVismaeEkonomi
                     {"int_company", MelroroCommon.toSQLint(MelroroCommon.rs1("int_company"))}
                 }
 
-                Return Me("imported_customer", sValuePairs, wValuePairs)
+                Return MyBase.ImportUpdateString("imported_customer", sValuePairs, wValuePairs)
             End Get
         End Property
 

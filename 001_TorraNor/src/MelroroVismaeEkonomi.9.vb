@@ -129,7 +129,7 @@ Partial Module MelroroVismaeEkonomi
 
                 ' The table name must match the one used in ImportInsertString, or updates will
                 ' not reach the inserted rows.
-                Return ImportUpdateString("imported_supplier", partial_update_part, where_part)
+                Return MyBase.ImportUpdateString("imported_supplier", partial_update_part, where_part)
             End Get
         End Property
 
@@ -160,7 +160,7 @@ Partial Module MelroroVismaeEkonomi
                 {"str_preacct", ""}
             }
 
-                Return ImportInsertString("imported_supplier", insert_part)
+                Return MyBase.ImportInsertString("imported_supplier", insert_part)
             End Get
         End Property
 

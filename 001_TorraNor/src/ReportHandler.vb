@@ -109,7 +109,7 @@ Public Class ReportHandler
                 End If
 
             Catch ex As Exception
-                Log.Error(ex, "reportWorker error processing id " & local_id & ": " + ex.ToString())
+                Serilog.Log.Error(ex, "reportWorker error processing id " & local_id & ": " + ex.ToString())
                 ' Close the reader before running the status update below. SqlClient will not run
                 ' another command on a connection that still has an open reader unless MARS is
                 ' enabled.
@@ -130,7 +130,7 @@ Public Class ReportHandler
             End Try
             If conn.State = ConnectionState.Open Then conn.Close()
         Catch ex As Exception
-            Log.Error(ex, "reportWorker error outside: " & ex.ToString())
+            Serilog.Log.Error(ex, "reportWorker error outside: " & ex.ToString())
         End Try
         ' Both Try blocks swallow exceptions, so the callback runs once after every call, whether
         ' it succeeded or failed.
@@ -146,7 +146,7 @@ Public Class ReportHandler
         Dim attempt As Integer = 1
         Dim ex As Exception = Nothing
         While attempt <= maxAttempts
-            Log.Information(String.Format("Dispatching int_schedule_history {0}", workerReportScheduleHistoryId))
+            Serilog.Log.Information(String.Format("Dispatching int_schedule_history {0}", workerReportScheduleHistoryId))
 
             Try
                 Dim reply As String = ""
@@ -161,7 +161,7 @@ Public Class ReportHandler
                 reply = partdata.ReadToEnd()
                 partdata.Close()
                 hwrsp.Close()
-                Log.Information(String.Format("Reply: {0}", reply))
+                Serilog.Log.Information(String.Format("Reply: {0}", reply))
                 ' Any response that reads through counts as dispatched. The reply text is only
                 ' logged.
                 Return
@@ -175,7 +175,7 @@ Public Class ReportHandler
             ' 125 and 216 seconds, so five failures add up to 440 seconds of sleep. The wait also
             ' comes after the last failed attempt.
             Dim delay = TimeSpan.FromSeconds(Math.Pow(attempt + 1, 3))
-            Log.Information(String.Format("Failed to dispatching int_schedule_history {0}. Attempt {1}. Retry in {2} seconds. Error Message {3}", workerReportScheduleHistoryId, attempt, delay.TotalSeconds, ex.Message))
+            Serilog.Log.Information(String.Format("Failed to dispatching int_schedule_history {0}. Attempt {1}. Retry in {2} seconds. Error Message {3}", workerReportScheduleHistoryId, attempt, delay.TotalSeconds, ex.Message))
             attempt += 1
             Thread.Sleep(delay)
         End While
@@ -183,7 +183,7 @@ Public Class ReportHandler
         ' ex holds the last failure. It stays Nothing only if maxAttempts is zero or less and no
         ' attempt was made.
         If ex IsNot Nothing Then
-            Log.Error(ex, ex.Message)
+            Serilog.Log.Error(ex, ex.Message)
         End If
     End Sub
 

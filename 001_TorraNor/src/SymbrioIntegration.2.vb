@@ -20,7 +20,7 @@ Partial Public Module SymbrioIntegration
     ''' exports workorders. 164 does nothing.
     ''' </summary>
     Public Sub SyncHandlerSymbrio(Optional debugg As Boolean = False)
-        Dim _config As external_sync_config = Nothing
+        Dim _config As JalraTor.external_sync_config = Nothing
         Using ctx As New MelroroContext(dsn)
             Dim configId As Integer = rs1("id")
             ' SingleOrDefault gives Nothing when no config row has this id and throws on
@@ -209,7 +209,7 @@ Partial Public Module SymbrioIntegration
                                 ' New articles get product type 2 and the configured default type
                                 ' and category.
                                 If existingArticle Is Nothing Then
-                                    Dim newArticle As New article With {
+                                    Dim newArticle As New JalraTor.Models.article With {
                                         .str_no = toSQLstr(article.Field("ArticleNo")),
                                         .str_name = toSQLstr(article.Field("ArticleName")),
                                         .str_description = toSQLstr(StripTags(article.Field("TechnicalDescription"))),
@@ -708,7 +708,7 @@ Partial Public Module SymbrioIntegration
                 Using ctx As New MelroroContext(dsn)
                     Dim companyId As Integer = toSQLint(rs1("int_company"))
                     ' limit the number of projects in each round
-                    Dim projectList As List(Of project) = (From p In ctx.project
+                    Dim projectList As List(Of JalraTor.Models.project) = (From p In ctx.project
                         Where p.int_company = companyId
                         Where p.int_status <> 5
                         Where p.time_modified <> Nothing
@@ -720,7 +720,7 @@ Partial Public Module SymbrioIntegration
                     Dim nextProjectExportBoundary As Date? = lastProjectExportTime
 
                     ' loop through the projects and create the export files
-                    For Each project As project In projectList
+                    For Each project As JalraTor.Models.project In projectList
                         log("Process project id = " & project.id)
                         ' create the main export
                         'Export file name HuvudProjekt_<id>-<Guid>.xml
@@ -804,7 +804,7 @@ Partial Public Module SymbrioIntegration
                             Dim wos = (From w In ctx.workorder
                                 Where w.int_company = companyId
                                 Where w.int_project0 = project.int_project0 And w.int_project1 = project.int_project1 And w.int_project2 = project.int_project2).ToList
-                            For Each w As workorder In wos
+                            For Each w As JalraTor.Models.workorder In wos
                                 Dim SymbrioWorkorderOut = New SymbrioProjectIn
                                 Dim POrouting2 As New SymbrioRouting
                                 Dim POproject2 As New SymbrioProject()
@@ -926,7 +926,7 @@ Partial Public Module SymbrioIntegration
                     Dim companyId As Integer = toSQLint(rs1("int_company"))
                     ' Workorders are taken oldest-modified first, 30 per run. The boundary comes
                     ' from the last one in the batch, so the ordering must stay.
-                    Dim rows As IQueryable(Of workorder) = (From w In ctx.workorder
+                    Dim rows As IQueryable(Of JalraTor.Models.workorder) = (From w In ctx.workorder
                         Where w.int_company = companyId
                         Where w.time_modified <> Nothing
                         Where w.time_modified > lastWorkorderExportTime
@@ -934,7 +934,7 @@ Partial Public Module SymbrioIntegration
 
                     ' limit the number of projects in each round
                     Dim nextWOExportBoundary As Date? = lastWorkorderExportTime
-                    Dim WOlist As New List(Of workorder)
+                    Dim WOlist As New List(Of JalraTor.Models.workorder)
                     ' If fetching fails the list stays empty, and the boundary is rewritten
                     ' unchanged below.
                     Try
@@ -944,7 +944,7 @@ Partial Public Module SymbrioIntegration
                     End Try
 
                     ' loop through the workorders and create the export files
-                    For Each wo As workorder In WOlist
+                    For Each wo As JalraTor.Models.workorder In WOlist
                         log("Process workorder id = " & wo.id)
 
                         ' The boundary advances before the project check, so workorders without a
@@ -955,7 +955,7 @@ Partial Public Module SymbrioIntegration
                         'Export file name Projekt_<int_project0>-<Guid>.xml
                         'Export file name Projekt_<int_parent>-<int id>-<Guid>.xml
 
-                        Dim mainProjectEntity As List(Of project)
+                        Dim mainProjectEntity As List(Of JalraTor.Models.project)
                         Try
                             ' let's check if wo points to a main project in project table
                             Dim mainProjectQuery = From p In ctx.project
@@ -980,7 +980,7 @@ Partial Public Module SymbrioIntegration
                         Dim AOmainProjectString As String = getProjectString(wo.int_project0, wo.int_project1, wo.int_project2)
                         ' When several projects share the triple, the first one returned supplies
                         ' the main project data.
-                        Dim m As project = mainProjectEntity.First
+                        Dim m As JalraTor.Models.project = mainProjectEntity.First
 
                         Dim SymbrioMainProjectOut = New SymbrioMainProjectIn
 

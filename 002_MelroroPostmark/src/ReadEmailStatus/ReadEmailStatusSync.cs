@@ -44,7 +44,7 @@ namespace Melroro.Postmark.ReadEmailStatus
 
                     if (!emails.Any()) return;
 
-                    var client = new PostmarkClientExtended(apiKey);
+                    var client = new PostmarkClientExtended(apiKey, BaseUrl.Value);
 
                     foreach (var email in emails)
                     {

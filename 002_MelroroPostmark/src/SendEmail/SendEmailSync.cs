@@ -74,7 +74,7 @@ namespace Melroro.Postmark.SendEmail
                         }
 
                         // Send to postmark
-                        var client = new PostmarkClient(apiKey);
+                        var client = new PostmarkClient(apiKey, BaseUrl.Value);
                         var response = client.SendMessage(message);
 
                         switch (response.Status)

@@ -47,7 +47,7 @@ namespace Melroro.EmailSender.SyncProviders
             {
                 try
                 {
-                    var builder = new EmailBuilder(Layouts.MailSample);
+                    var builder = new EmailBuilder(Layouts.DefaultLayout);
                     foreach(var paragraph in BodyParagraphs)
                     {
                         builder.AddParagraph(paragraph);

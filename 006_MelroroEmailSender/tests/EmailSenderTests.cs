@@ -1,0 +1,76 @@
+using System.Collections.Generic;
+using System.Linq;
+using System.Net;
+using System.Net.Sockets;
+using System.Reflection;
+using System.Text;
+using System.Threading.Tasks;
+using JalraTor.EntityFramework;
+using Melroro.Tools.Email.Models;
+using Xunit;
+
+namespace Melroro.EmailSender.Tests
+{
+    public class EmailSenderTests
+    {
+        private static object Call(SyncProviders.EmailSender sender, string member, params object[] args)
+        {
+            var type = typeof(SyncProviders.EmailSender);
+            var property = type.GetProperty(member, BindingFlags.NonPublic | BindingFlags.Instance);
+            if (property != null) return property.GetValue(sender);
+            return type.GetMethod(member, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(sender, args);
+        }
+
+        [Fact]
+        public void ConfigRow_SplitsParagraphsAndUrlsOnLineEndsAndReceiversOnSemicolons()
+        {
+            var sender = new SyncProviders.EmailSender("", new external_sync_config
+            {
+                str_parameter3 = "a@x.se; ;b@x.se;",
+                str_parameter7 = "Hej!\r\n\r\nRapporten bifogas.\r\n",
+                str_parameter8 = "http://127.0.0.1/a.pdf\r\nhttp://127.0.0.1/b.pdf"
+            });
+
+            Assert.Equal(new[] { "Hej!", "Rapporten bifogas." }, ((IEnumerable<string>)Call(sender, "BodyParagraphs")).ToArray());
+            Assert.Equal(new[] { "http://127.0.0.1/a.pdf", "http://127.0.0.1/b.pdf" }, ((IEnumerable<string>)Call(sender, "AttachmentUrls")).ToArray());
+            Assert.Equal(new[] { "a@x.se", "b@x.se" }, ((IEnumerable<string>)Call(sender, "To")).ToArray());
+            Assert.Empty((IEnumerable<string>)Call(sender, "Cc"));
+        }
+
+        [Fact]
+        public void DownloadAttachment_NamesTheFileFromContentDispositionElseFromTheUrl()
+        {
+            var listener = new TcpListener(IPAddress.Loopback, 0);
+            listener.Start();
+            var prefix = $"http://127.0.0.1:{((IPEndPoint)listener.LocalEndpoint).Port}/";
+            listener.Stop();
+            using (var http = new HttpListener())
+            {
+                http.Prefixes.Add(prefix);
+                http.Start();
+                var served = Task.Run(() =>
+                {
+                    for (var i = 0; i < 2; i++)
+                    {
+                        var context = http.GetContext();
+                        if (context.Request.Url.AbsolutePath == "/report")
+                            context.Response.AddHeader("Content-Disposition", "attachment; filename=\"rapport.pdf\"");
+                        context.Response.ContentType = "application/pdf";
+                        var body = Encoding.UTF8.GetBytes("%PDF" + context.Request.Url.AbsolutePath);
+                        context.Response.OutputStream.Write(body, 0, body.Length);
+                        context.Response.Close();
+                    }
+                });
+                var sender = new SyncProviders.EmailSender("", new external_sync_config());
+
+                var named = (Attachment)Call(sender, "DownloadAttachment", prefix + "report");
+                var fromUrl = (Attachment)Call(sender, "DownloadAttachment", prefix + "files/lista.pdf");
+
+                Assert.Equal("rapport.pdf", named.FileName);
+                Assert.Equal("application/pdf", named.ContentType);
+                Assert.Equal("%PDF/report", Encoding.UTF8.GetString(named.Data));
+                Assert.Equal("lista.pdf", fromUrl.FileName);
+            }
+        }
+    }
+}

@@ -40,6 +40,9 @@ namespace IxneTor.Vallera {
         Registered = 5,
         
         [System.Runtime.Serialization.EnumMemberAttribute()]
+        Planned = 6,
+        
+        [System.Runtime.Serialization.EnumMemberAttribute()]
         Performed = 15,
         
         [System.Runtime.Serialization.EnumMemberAttribute()]

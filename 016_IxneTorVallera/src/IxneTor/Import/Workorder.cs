@@ -136,9 +136,10 @@ namespace IxneTor.Import
             finally
             {
                 // Both close calls run even after a failure. If the exception came from
-                // InitAPIInstance, ValleraAPI may not have been assigned yet.
+                // InitAPIInstance, ValleraAPI may not have been assigned yet, and there is no
+                // client to close.
                 this.CloseConnection();
-                this.ValleraAPI.Client.Close();
+                this.ValleraAPI?.Client.Close();
             }
         }
 
@@ -186,21 +187,21 @@ namespace IxneTor.Import
             Log.Write($"GetAssignmentList from {dtmFetchFrom.RemoveTimestamp().ToString()}", "rekylservice");
             string sout;
             bool bout;
-            List<AssignmentListAssignment07491> allAssignmentIds_v07491 = this.ValleraAPI.Client.GetAssignmentList07491(resourceCode: null,
-                assignmentCode: null,
-                webDateFrom: (DateTime?) dtmFetchFrom.RemoveTimestamp(),
-                webDateTo: null,
-                companyCode: this.Config.COMPANY_CODE == "" ? null : this.Config.COMPANY_CODE,
-                resourceGroupCode: null,
-                administratorCode: null,
-                administrationDateFrom: null,
-                administrationDateTo: null,
-                lang: this.Config.MESSAGE_CULTURE,
-                rmObjectType: null,
-                AssignmentAtResourceStatus: null,
-                AssignmentGroupStatus: null,
-                AssignmentFilterStatus: AssignmentFilterStatus.Planned,
-                username: null,
+            List<AssignmentListAssignment07491> allAssignmentIds_v07491 = this.ValleraAPI.Client.GetAssignmentList07491(AccessObjectCaption: null,
+                AssignmentCompanyCode: null,
+                ChangedFrom: (DateTime?) dtmFetchFrom.RemoveTimestamp(),
+                ChangedTo: null,
+                CompanyCode: this.Config.COMPANY_CODE == "" ? null : this.Config.COMPANY_CODE,
+                ContactCodeNotifier: null,
+                ContactCodePayer: null,
+                CreatedFrom: null,
+                CreatedTo: null,
+                MessageCulture: this.Config.MESSAGE_CULTURE,
+                RealEstateObjectTypes: null,
+                RealEstateObjectTypesFilters: null,
+                RentalObjectId: null,
+                Status: AssignmentFilterStatus.Planned,
+                StatusFilters: null,
                 out sout,
                 out bout).ToList();
 
@@ -267,11 +268,11 @@ namespace IxneTor.Import
                 string assignmentFilletInformation = String.Empty;
                 // Details are optional. When the call reports failure, the notifier reference
                 // stays empty and the import goes on using only list data.
-                Assignment valleraWorkorderDetails = this.ValleraAPI.Client.GetAssignment(assignmentCode: valleraWorkorder.Code,
-                    accountcompanyCode: Config.COMPANY_CODE,
-                    lang: Config.MESSAGE_CULTURE,
-                    friendlyErrorMessageOut: out sout,
-                    success: out bout);
+                Assignment valleraWorkorderDetails = this.ValleraAPI.Client.GetAssignment(Code: valleraWorkorder.Code,
+                    CompanyCode: Config.COMPANY_CODE,
+                    MessageCulture: Config.MESSAGE_CULTURE,
+                    Message: out sout,
+                    Success: out bout);
                 if (bout)
                 {
                     assignmentFilletInformation = valleraWorkorderDetails.NotifierReference;

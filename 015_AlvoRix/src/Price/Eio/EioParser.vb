@@ -25,19 +25,18 @@ Public Class EioParser
     End Function
 
     Private Function GetEioPostFromRow(s As String) As EioPost
-        ' An empty line makes s(0) throw. A type that parses but matches no case below yields
-        ' Nothing.
-        Dim [type] As Object = System.Enum.Parse(GetType(PostType), s(0))
-        Dim post As EioPost = Nothing
-        Select Case [type]
-            Case PostType.StartPost
+        ' An empty line makes s(0) throw. The codes are those of PostType: "ST", "30", "SL", and
+        ' "6" followed by the two-digit vendor code; any other row is a post of type None.
+        Dim post As EioPost = New EioPost With {.Posttype = PostType.None}
+        Select Case s(0) & Mid(s, 2, 1)
+            Case "ST"
                 post = New EioStartPost(s)
-            Case PostType.NamePost
+            Case "30"
                 post = New EioNamePost(s)
-            Case PostType.PricePost
-                post = New EioPricePost(s)
-            Case PostType.EndPost
+            Case "SL"
                 post = New EioEndPost(s)
+            Case Else
+                If s(0) = "6" Then post = New EioPricePost(s)
         End Select
         Return post
     End Function
@@ -61,9 +60,9 @@ Public Class EioParser
                 End If
             End If
         Next
-        ' The last article is yielded even with an empty price list, and is Nothing if the file
-        ' has no name posts.
-        Yield currentArticle
+        If Not IsNothing(currentArticle) AndAlso currentArticle.PriceList.Count > 0 Then
+            Yield currentArticle
+        End If
     End Function
 End Class
 End Namespace

@@ -35,5 +35,10 @@ Public Enum PostType
     ''' "SL"
     ''' </remarks>
     EndPost
+
+    ''' <summary>
+    ''' A row that is none of the above
+    ''' </summary>
+    None = -1
 End Enum
 End Namespace

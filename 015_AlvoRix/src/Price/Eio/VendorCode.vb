@@ -11,5 +11,9 @@ Public Enum VendorCode
     Elkedjan = 10
     Storel = 11
     EelTeknik = 13
+    ''' <summary>
+    ''' Elektroskandia's price posts; the code gives no code of its own for it, so it is EScandia's.
+    ''' </summary>
+    ElektroskandiaThreeSevenTwo = EScandia
 End Enum
 End Namespace

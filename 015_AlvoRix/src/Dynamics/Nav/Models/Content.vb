@@ -27,7 +27,7 @@ Namespace Dynamics.Nav.Models
         ''' Keys take only each element's local name, so elements differing only by namespace become
         ''' duplicate keys that the Item getter rejects.
         ''' </summary>
-        Public Sub New(props As IEnumerable(Of Xml.Linq.XElement))
+        Public Sub New(props As IEnumerable(Of Global.System.Xml.Linq.XElement))
             Try
                 Me.Properties = New List(Of NavProperty)
                 For Each e In props
@@ -42,7 +42,7 @@ Namespace Dynamics.Nav.Models
                 Throw New Exception("Error parsing props to Properties collection", ex)
             End Try
         End Sub
-        Public Property Item(ByVal key As String) As String
+        Default Public Property Item(ByVal key As String) As String
             Get
                 Try
                     ' A missing key throws NullReferenceException, reported by the general
@@ -85,15 +85,15 @@ Namespace Dynamics.Nav.Models
         End Property
 
 
-        Public Function GetSchema() As Xml.Schema.XmlSchema Implements IXmlSerializable.GetSchema
+        Public Function GetSchema() As Global.System.Xml.Schema.XmlSchema Implements IXmlSerializable.GetSchema
             Return Nothing
         End Function
 
-        Public Sub ReadXml(reader As Xml.XmlReader) Implements IXmlSerializable.ReadXml
+        Public Sub ReadXml(reader As Global.System.Xml.XmlReader) Implements IXmlSerializable.ReadXml
 
         End Sub
 
-        Public Sub WriteXml(writer As Xml.XmlWriter) Implements IXmlSerializable.WriteXml
+        Public Sub WriteXml(writer As Global.System.Xml.XmlWriter) Implements IXmlSerializable.WriteXml
             'Element name
             'Namespace
             writer.WriteStartElement(
@@ -114,15 +114,15 @@ Namespace Dynamics.Nav.Models
         Public Property Key As String
         Public Property Value As String
 
-        Public Function GetSchema() As Xml.Schema.XmlSchema Implements IXmlSerializable.GetSchema
+        Public Function GetSchema() As Global.System.Xml.Schema.XmlSchema Implements IXmlSerializable.GetSchema
             Return Nothing
         End Function
 
-        Public Sub ReadXml(reader As Xml.XmlReader) Implements IXmlSerializable.ReadXml
+        Public Sub ReadXml(reader As Global.System.Xml.XmlReader) Implements IXmlSerializable.ReadXml
 
         End Sub
 
-        Public Sub WriteXml(writer As Xml.XmlWriter) Implements IXmlSerializable.WriteXml
+        Public Sub WriteXml(writer As Global.System.Xml.XmlWriter) Implements IXmlSerializable.WriteXml
             writer.WriteElementString(Key, Value)
         End Sub
     End Class

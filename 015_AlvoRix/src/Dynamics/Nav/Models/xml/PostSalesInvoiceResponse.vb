@@ -56,4 +56,23 @@ Public Class PostSalesInvoiceResponse
         End Set
     End Property
 End Class
+
+<XmlType(AnonymousType:=True)>
+Public Class PostSalesInvoiceResponseMessages
+    Public Property Message As String
+End Class
+
+<XmlType(AnonymousType:=True)>
+Public Class PostSalesInvoiceResponseHeader
+    ''' <summary>
+    ''' Text, as the reply carries it; the caller parses the number.
+    ''' </summary>
+    Public Property DocumentNo As String
+End Class
+
+<XmlType(AnonymousType:=True)>
+Public Class PostSalesInvoiceResponseLine
+    Public Property LineNo As String
+    Public Property Status As String
+End Class
 End Namespace

@@ -327,5 +327,10 @@ Namespace Dynamics.Nav.Models.xml
         End Property
 
         Private _VehicleDimension As String
+
+        ''' <summary>
+        ''' "true" on the lines that take back an earlier posting; Nothing writes no element.
+        ''' </summary>
+        Public Property NegativeTime() As String
     End Class
 End Namespace

@@ -189,16 +189,12 @@ namespace GalleVik
                             // "&amp;" is passed through unchanged.
                             for (int j = 1; j < buffcharrep[k].Length; j++)
                             {
-                                if (buffer[i + j] != buffcharrep[k][j])
+                                if (i + j >= len || buffer[i + j] != buffcharrep[k][j])
                                 {
-                                    if (!found)
-                                    {
-                                        builder.Append(buffer[i]);
-                                    }
-
-                                    builder.Append(buffcharrep[k][j]);
+                                    builder.Append(buffcharrep[k]);
 
                                     found = true;
+                                    break;
                                 }
                             }
                         }

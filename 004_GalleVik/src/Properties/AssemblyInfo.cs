@@ -1,0 +1,4 @@
+using System.Runtime.CompilerServices;
+
+// IntegrationHelper is internal; its tests reach it through this.
+[assembly: InternalsVisibleTo("GalleVik.Tests")]

@@ -239,7 +239,7 @@ namespace NorbeMex
                 // not listed in the switch falls through and is returned like a success.
                 switch ((StatusCode)(returnObj.Status))
                 {
-                    case StatusCode.Success:
+                    case StatusCode.Ok:
                         break;
 
                     case StatusCode.ConnectionError:

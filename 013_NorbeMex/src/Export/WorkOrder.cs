@@ -20,6 +20,7 @@ namespace NorbeMex.Export
     using NorbeMex.Models.Response.Ams.Comment;
     using NorbeMex.Models.Response.Ams.WorkOrder;
     using MelroroLibrary.Enums;
+    using Entities = JalraTor.EntityFramework.Entities;
 
     /// <summary>
     /// Pushes changed work orders, comments and attachments to Cityworks, then records the sync
@@ -238,7 +239,7 @@ namespace NorbeMex.Export
                                         // last-name part.
                                         if (supervisor.str_name.Contains(" "))
                                             nameSearchList.Add(string.Join(", ",
-                                                supervisor.str_name.Split(new char[] { ' ' }, 2).Reverse()));
+                                                Enumerable.Reverse(supervisor.str_name.Split(new char[] { ' ' }, 2))));
                                         supervisorSid = CityWorkData.EmployeeList.FirstOrDefault(x => nameSearchList.Contains(x.FullName, StringComparer.OrdinalIgnoreCase))?.EmployeeSid;
                                     }
 

@@ -14,6 +14,7 @@ using NorbeMex.Models.Request.Ams.Attachments;
 using MelroroLibrary.Extensions;
 using MelroroLibrary.Logging;
 using MelroroLibrary.Serialization;
+using MelroroEnums;
 using System;
 using System.Collections.Generic;
 using System.Data;

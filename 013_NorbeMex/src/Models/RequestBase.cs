@@ -1,0 +1,10 @@
+namespace NorbeMex.Models
+{
+    /// <summary>
+    /// A service request record as returned by /Ams/ServiceRequest/ByIds.
+    /// </summary>
+    public class RequestBase
+    {
+        public int RequestId { get; set; }
+    }
+}

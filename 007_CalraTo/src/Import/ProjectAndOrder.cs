@@ -156,11 +156,11 @@ namespace CalraTo.Import
                         customValueMap.ValueList = db.object_value.Where(x => customValueMap.PropertyIdList.Contains(x.int_property.Value)).ToList();
                         officeList = db.office.ToList();
 
-                        // The apiKey parameter holds office aliases, one per line, as
+                        // The apiKey parameter holds office aliases, one per line (CRLF or LF), as
                         // "OfficeName=alias1,alias2". Lines without '=' are ignored, and only the
                         // text before the second '=' is used. A name that repeats gets its aliases
                         // appended.
-                        var officeAliastList = (System.Text.RegularExpressions.Regex.Split(apiKey, Environment.NewLine));
+                        var officeAliastList = (System.Text.RegularExpressions.Regex.Split(apiKey, "\r?\n"));
                         foreach (var item in officeAliastList)
                         {
                             if (item.Contains('='))
@@ -231,10 +231,10 @@ namespace CalraTo.Import
                         workorder.str_external_system = "Upsales";
                         project.time_created = workorder.time_created = DateTime.Now;
                         project.time_modified = workorder.time_modified = DateTime.Now;
-                        // The project start comes from the EndDate custom field and the workorder
-                        // start from StartDate. Both fall back to today and keep only the date. A
+                        // The project start comes from the OrderStart custom field and the workorder
+                        // start from DateStart. Both fall back to today and keep only the date. A
                         // value that DateTime.Parse cannot read throws and aborts the whole run.
-                        project.time_start = DateTime.Parse(GetCustomValue(model.custom, CustomFieldType.EndDate, DateTime.Now.ToString())).Date;
+                        project.time_start = DateTime.Parse(GetCustomValue(model.custom, CustomFieldType.OrderStart, DateTime.Now.ToString())).Date;
                         workorder.int_manager = project.int_manager = systemSalesmanId;
                         project.str_city = workorder.str_city = GetCustomValue(model.custom, CustomFieldType.City, string.Empty);
                         project.str_buyername = workorder.str_buyername = model.client?.name?.Truncate(50) ?? string.Empty;
@@ -259,7 +259,7 @@ namespace CalraTo.Import
                         workorder.str_workingsite = GetCustomValue(model.custom, CustomFieldType.WorkingSite, string.Empty).Truncate(255);
                         workorder.int_ordertype = type2OrderId;
                         workorder.str_description = GetCustomValue(model.custom, CustomFieldType.WorkorderDescription, string.Empty);
-                        workorder.time_start = DateTime.Parse(GetCustomValue(model.custom, CustomFieldType.StartDate, DateTime.Now.ToString())).Date;
+                        workorder.time_start = DateTime.Parse(GetCustomValue(model.custom, CustomFieldType.DateStart, DateTime.Now.ToString())).Date;
                         workorder.str_comment = GetWorkorderComment(model);
                         // int_custom fields get mapped value ids and str_customtext fields get raw
                         // model text cut to 255. Both go through the property and value lists

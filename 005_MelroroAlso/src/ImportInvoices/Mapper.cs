@@ -1,5 +1,6 @@
 using System;
 using JalraTor.EntityFramework;
+using MelroroLibrary.Enums;
 
 namespace Melroro.Also.ImportInvoices
 {

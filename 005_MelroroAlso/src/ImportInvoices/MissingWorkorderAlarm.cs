@@ -29,7 +29,7 @@ namespace Melroro.Also.ImportInvoices
                 return;
             }
 
-            var builder = new EmailBuilder(Layouts.Default);
+            var builder = new EmailBuilder(Layouts.DefaultLayout);
             builder.AddHeader1("ContractId kunde ej matchas mot en arbetsorder");
             builder.AddParagraph("Följande kunder/produkter kunde ej matchas mot en arbetsorder i Melroro. Byt ut ContractId i Also mot ett arbetsorder Id från Melroro");
             builder.AddTemplate(new TableTemplate(new Table

@@ -196,10 +196,10 @@ namespace JalraTor.EntityFramework.Mapping
                     return false;
                 }
 
-                // Walks the path right to left, checking only the direct parent name at each step.
+                // Walks the path right to left, one ancestor up at each step.
                 for (int i = mappedPath.Paths.Length - 2; i >= 0; i--)
                 {
-                    descendants = descendants.Where(x => x.Parent.Name.ToString().Equals(mappedPath.Paths[i], System.StringComparison.OrdinalIgnoreCase)).ToList();
+                    descendants = descendants.Where(x => x.Ancestors().Skip(mappedPath.Paths.Length - 2 - i).FirstOrDefault()?.Name.ToString().Equals(mappedPath.Paths[i], System.StringComparison.OrdinalIgnoreCase) == true).ToList();
 
                     if (!descendants.Any())
                     {

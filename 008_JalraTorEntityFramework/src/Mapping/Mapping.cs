@@ -12,8 +12,9 @@ namespace JalraTor.EntityFramework.Mapping
     {
         /// <summary>
         /// Sets every entity property named by a MapTo attribute on the model, treating the value
-        /// as Comparer does: decimals rounded to the scale, then the regex, then MaxLength. The
-        /// result is converted to the entity property's type; empty text gives null there.
+        /// as Comparer does: decimals rounded half away from zero to the scale, then the regex,
+        /// then MaxLength. The result is converted to the entity property's type; empty text gives
+        /// null there.
         /// </summary>
         public static T MapToDbObject<T>(this T dbObject, object model)
         {
@@ -35,11 +36,11 @@ namespace JalraTor.EntityFramework.Mapping
                 object value = prop.GetValue(model);
                 if (value is decimal dec && map.DecimalScale > -1)
                 {
-                    value = Math.Round(dec, map.DecimalScale);
+                    value = Math.Round(dec, map.DecimalScale, MidpointRounding.AwayFromZero);
                 }
                 if (value is double dbl && map.DecimalScale > -1)
                 {
-                    value = Math.Round(dbl, map.DecimalScale);
+                    value = Math.Round(dbl, map.DecimalScale, MidpointRounding.AwayFromZero);
                 }
 
                 if (value != null && (dbType == typeof(string) || !string.IsNullOrEmpty(map.RegexPattern) || map.MaxLength > 0))

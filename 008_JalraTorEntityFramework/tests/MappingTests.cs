@@ -78,7 +78,7 @@ namespace JalraTor.EntityFramework.Tests
         {
             var customer = new imported_customer { str_no = "C1", str_customer_category = "K" };
 
-            var data = SyncParameterMap.GetMappedData("B0=workorder.id,C1=imported_customer.str_customer_category", null, customer);
+            var data = SyncParameterMap.GetMappedData("B0=workorder.id,C1=imported_customer.str_customer_category", (workorder)null, customer);
 
             Assert.Equal(new Dictionary<string, string> { { "C1", "K" } }, data);
             Assert.Empty(SyncParameterMap.GetMappedData(null, customer));

@@ -65,7 +65,7 @@ Partial Module MelroroFortnox3
             For Each subset As ArticleSubset In articleSubsets.ArticleSubset
                 ' The full article is fetched one by one because Note, Active and
                 ' PurchasePrice are read from it rather than from the page item.
-                Dim fa As Article = connectorArticle.Get(subset.ArticleNumber)
+                Dim fa As FortnoxAPILibrary.Article = connectorArticle.Get(subset.ArticleNumber)
                 If connectorArticle.HasError Then
                     log(String.Format("Fortnox Error on melroro article import: {0}", connectorArticle.Error.Message))
                     Continue For

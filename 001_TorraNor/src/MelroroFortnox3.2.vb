@@ -69,7 +69,7 @@ Partial Module MelroroFortnox3
                         connector.RequestXml = True
                         connector.ResponseXml = True
 
-                        Dim newCustomer As New Customer()
+                        Dim newCustomer As New FortnoxAPILibrary.Customer()
 
                         newCustomer.Name = nodeContent(rs2("str_data"), "str_assigner", "")
                         entries2.Add("Name: " & nodeContent(rs2("str_data"), "str_assigner", ""))
@@ -683,7 +683,7 @@ Partial Module MelroroFortnox3
                                 For newI As Object = 0 To strNumberOfInvoiceRows - 1
 
 
-                                    Dim newInvoiceRow As SupplierInvoiceRow
+                                    Dim newInvoiceRow As FortnoxAPILibrary.SupplierInvoiceRow
 
                                     Dim strAccStartDate = nodeContent(rs2("str_data"), "row[" & newI & "]/time_accrual_start_date", "")
                                     Dim strAccMonths = nodeContent(rs2("str_data"), "row[" & newI & "]/int_accrual_months", "")
@@ -695,7 +695,7 @@ Partial Module MelroroFortnox3
                                     Dim isAccrualRow = strAccStartDate <> "" And strAccMonths <> "" And strAccAcount <> ""
 
                                     Try
-                                        newInvoiceRow = New SupplierInvoiceRow()
+                                        newInvoiceRow = New FortnoxAPILibrary.SupplierInvoiceRow()
 
                                         entries2.Add("ROW START")
 
@@ -1115,7 +1115,7 @@ Partial Module MelroroFortnox3
                             entries2.Add(IIf(sign = 1, "PLUS POST", "MINUS POST"))
                             Dim projectNo As String = postEntry.Value
 
-                            Dim newVoucher As New Voucher()
+                            Dim newVoucher As New FortnoxAPILibrary.Voucher()
                             newVoucher.Description = "Tidrapport " & nodeContent(rs2("str_data"), "id", "") & ", " & nodeContent(rs2("str_data"), "str_salesman", "")
                             entries2.Add("Description: " & newVoucher.Description)
                             newVoucher.TransactionDate = nodeContent(rs2("str_data"), "time_date", "")
@@ -1123,7 +1123,7 @@ Partial Module MelroroFortnox3
                             newVoucher.VoucherSeries = rs1("str_parameter11")
                             entries2.Add("VoucherSeries: " & newVoucher.VoucherSeries)
 
-                            Dim voucherRows As New List(Of VoucherRow)
+                            Dim voucherRows As New List(Of FortnoxAPILibrary.VoucherRow)
 
                             ' TOP 1 picks one rule, and each criterion matches its value or is
                             ' null. SQL Server sorts nulls first in ascending order, so a rule
@@ -1166,7 +1166,7 @@ Partial Module MelroroFortnox3
                                         If quantity * price <> 0 Then
                                             For Each side As String In {"debit", "credit"}
                                                 entries2.Add("ROW START")
-                                                Dim newVoucherRow As New VoucherRow()
+                                                Dim newVoucherRow As New FortnoxAPILibrary.VoucherRow()
                                                 newVoucherRow.Account = nodeContent(rs2("str_data"), "row[" & rowIndex & "]/" & IIf(side = "debit", "str_voucher_account", "str_voucher_counteraccount"), "")
                                                 entries2.Add("Account: " & newVoucherRow.Account)
                                                 newVoucherRow.TransactionInformation = nodeContent(rs2("str_data"), "row[" & rowIndex & "]/str_name", "")
@@ -1219,7 +1219,7 @@ Partial Module MelroroFortnox3
                             ' value, which is 0 if no voucher was created.
                             If voucherRows.Count > 0 Then
                                 newVoucher.VoucherRows = voucherRows
-                                Dim createdVoucher As Voucher
+                                Dim createdVoucher As FortnoxAPILibrary.Voucher
                                 Try
                                     createdVoucher = voucherConnector.Create(newVoucher)
                                 Catch ex As Exception

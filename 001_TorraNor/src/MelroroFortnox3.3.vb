@@ -145,7 +145,7 @@ Partial Module MelroroFortnox3
         Dim allArticles As Articles
 
         ' Article fetched and harmonized form the API.
-        Dim article As Article = Nothing
+        Dim article As FortnoxAPILibrary.Article = Nothing
 
         ' True whenever the full article list from Fortnox is updated. False when only the
         ' changes-list is fetched (articles changed since last fetch).
@@ -179,7 +179,7 @@ Partial Module MelroroFortnox3
             articleConnector.Page = pageNo
             articleConnector.Limit = pageSize
             articleConnector.SortBy = By.Article.ArticleNumber
-            articleConnector.SortOrder = Order.Ascending
+            articleConnector.SortOrder = Sort.Order.Ascending
             Try
                 allArticles = articleConnector.Find()
             Catch ex As IOException

@@ -24,7 +24,7 @@ Partial Module MelroroFortnox3
         'only get modified suppliers since last time
         If Not fullSync Then SCon.LastModified = LastModified
 
-        Dim response As Suppliers
+        Dim response As FortnoxAPILibrary.Suppliers
 
         Dim thisPage As Integer = 1
         Dim countQty As Integer = 0

@@ -76,7 +76,7 @@ Partial Module MelroroFortnox3
                         i = 0
 
                         'Hämtar info om varje voucher
-                        Dim insertVoucher As Voucher = voucherConnector.Get(voucherSummaries.VoucherSeries, voucherSummaries.VoucherNumber)
+                        Dim insertVoucher As FortnoxAPILibrary.Voucher = voucherConnector.Get(voucherSummaries.VoucherSeries, voucherSummaries.VoucherNumber)
 
                         ' A voucher that fails to load is logged and skipped, and it does not
                         ' advance the processed counter.

@@ -37,7 +37,7 @@ Partial Module MelroroFortnox3
         c.ResponseXml = True
 
         Dim currentPage As Integer = 0
-        Dim resultSet As SupplierInvoices
+        Dim resultSet As FortnoxAPILibrary.SupplierInvoices
         Dim importCount As Integer = 0
 
         ' Pages are 1-based, and the first page is always requested, even when there are no
@@ -60,7 +60,7 @@ Partial Module MelroroFortnox3
                 ' The page lists only subsets, so each invoice is fetched in full to get its rows.
                 ' If that fetch fails, only this invoice is skipped, and the sync time is not
                 ' saved for it.
-                Dim supplierInvoice As SupplierInvoice = c.Get(supplierInvoiceSubset.GivenNumber)
+                Dim supplierInvoice As FortnoxAPILibrary.SupplierInvoice = c.Get(supplierInvoiceSubset.GivenNumber)
 
                 If c.HasError Then
                     log(String.Format("Fortnox Error on supplierinvoice import: {0}", c.Error.Message))

@@ -11,6 +11,8 @@
 //   record and load its fields; AdkUpdate replaces the record found. AdkFind matches every field
 //   set; AdkFind2 matches text and flags exactly and numbers and dates from the value set upwards;
 //   records are searched in the order they were added (the sort order is kept, not used).
+// - AdkGetTimestampField names the field that holds a record's change time (for vouchers their
+//   creation date): AdkAdd sets it when the caller did not, AdkUpdate renews the change time.
 // - AdkCreateDataRow/AdkGetDataRow/AdkSetData/AdkGetData/AdkDeleteRow handle the rows of a record.
 // - Dates are longs: yyyyMMdd for a date, yyyyMMddHHmmss for a date and time.
 // - Errors come back with lRc <> 0 and a text from AdkGetErrorText.
@@ -43,7 +45,7 @@ namespace AdkNetWrapper
         public enum ADK_DATABASE { ADK_COMVER = 30 }
 
         private const int TextLength = 255;
-        // The field that AdkAdd and AdkUpdate stamp with the time of the change, when the caller set none.
+        // The field that AdkAdd (when the caller set none) and AdkUpdate stamp with the time of the change.
         private const int ChangedField = 1000;
 
         private sealed class Record
@@ -189,6 +191,7 @@ namespace AdkNetWrapper
             return InCompany(pData, (r, table) =>
             {
                 if (r.Position < 0 || r.Position >= table.Count) return Fail(4, "No record is found to update");
+                r.Fields.Remove(ChangedField);
                 Stamp(r);
                 table[r.Position] = r.Snapshot();
                 return Ok;

@@ -251,6 +251,8 @@ namespace FortnoxAPILibrary.Connectors
                 property.SetValue(target, Enum.Parse(type, text, true), null);
             else if (type == typeof(int) && int.TryParse(text, NumberStyles.Integer, CultureInfo.InvariantCulture, out var number))
                 property.SetValue(target, number, null);
+            else if (type == typeof(double) && double.TryParse(text, NumberStyles.Float, CultureInfo.InvariantCulture, out var real))
+                property.SetValue(target, real, null);
         }
 
         // The first name declared for the value (an enum may give one value two names).

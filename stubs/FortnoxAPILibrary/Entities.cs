@@ -1,6 +1,7 @@
 // Stand-in for the Fortnox client library (not served by any registry): the resources that the
 // callers send and read. Values are kept as the text the service exchanges (numbers with a
-// decimal point, "true"/"false", dates as yyyy-MM-dd); a property left Nothing is not sent.
+// decimal point, "true"/"false", dates as yyyy-MM-dd), except where a caller reads a number;
+// a property left Nothing is not sent.
 // A resource travels as an element of its class name with one child element per property;
 // a list travels inside an element of the property's name. A list answer (Articles, Customers,
 // ...) carries TotalResources and TotalPages as attributes and one element per subset.
@@ -126,7 +127,8 @@ namespace FortnoxAPILibrary
         public string Credit { get; set; }
         public string Total { get; set; }
         public string TotalVAT { get; set; }
-        public string TotalToPay { get; set; }
+        /// <summary>A number: the callers read it as one.</summary>
+        public double? TotalToPay { get; set; }
         public string Cancelled { get; set; }
         public string Sent { get; set; }
         public List<InvoiceRow> InvoiceRows { get; set; } = new List<InvoiceRow>();

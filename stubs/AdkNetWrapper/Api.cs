@@ -8,8 +8,9 @@
 //   value by field id, AdkGet* read it; a field's type is that of the value stored (text, number,
 //   flag or date), text for a field never set. Text fields report a length of 255.
 // - AdkAdd appends the record to its database; AdkFind/AdkFind2/AdkFirst position on a stored
-//   record and load its fields; AdkUpdate replaces the record found. AdkFind matches every field
-//   set; AdkFind2 matches text and flags exactly and numbers and dates from the value set upwards;
+//   record and load its fields; AdkUpdate replaces the record found. AdkFind and AdkFirst match
+//   every field set (none set: the first record); AdkFind2 matches text and flags exactly and
+//   numbers and dates from the value set upwards;
 //   records are searched in the order they were added (the sort order is kept, not used).
 // - AdkGetTimestampField names the field that holds a record's change time (for vouchers their
 //   creation date): AdkAdd sets it when the caller did not, AdkUpdate renews the change time.
@@ -216,7 +217,7 @@ namespace AdkNetWrapper
 
         public static ADKERROR AdkFirst(int pData)
         {
-            return InCompany(pData, (r, table) => table.Count == 0 ? Fail(3, "No record found") : Load(r, table, 0));
+            return Position(pData, false);
         }
 
         private static ADKERROR Position(int pData, bool fromValue)

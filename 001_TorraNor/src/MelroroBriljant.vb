@@ -9,7 +9,7 @@ Imports System.Security.Cryptography.X509Certificates
 Imports System.Web.UI.WebControls
 
 
-Module MelroroBriljant
+Partial Module MelroroBriljant
 
     ''' <summary>
     ''' Private to the module and kept for the process's lifetime; starts empty.

@@ -3,7 +3,7 @@ Imports System.IO
 Imports JalraTor.EntityFramework
 Imports AdkNetWrapper
 
-Module MelroroSyncHandler
+Partial Module MelroroSyncHandler
     Public adkError As Api.ADKERROR
     Public int_status = 0
     Private externalSyncToProcessCompanies As List(Of Integer)

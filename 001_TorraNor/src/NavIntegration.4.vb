@@ -1,3 +1,4 @@
+Imports System.Linq
 Imports JalraTor
 Imports JalraTor.Models
 Imports AlvoRix.Dynamics.Nav.Actions
@@ -21,126 +22,77 @@ Partial Module NavIntegration
                 Exit Sub
             Case externalSyncImportDynamicsNavCustomer
                 Dim filter = GetFilterString(resync, GetFromDate("imported_customer", lastSync, resync, company))
-                Using db As New MelroroContext(dsn)
-                    For Each p In navEntries(New NavCustomerList, filter)
-                        Dim no As String = p("No")
-                        Dim row = db.imported_customer.FirstOrDefault(Function(r) r.int_company = company AndAlso r.str_no = no)
-                        If row Is Nothing Then db.imported_customer.Add(MapToImportedCustomer(company, p)) Else SetDataOnCustomerInDb(p, row)
-                    Next
-                    db.SaveChanges()
-                End Using
+                importNav(Of imported_customer)(New NavCustomerList, filter, Function(db) db.imported_customer, Function(p) MapToImportedCustomer(company, p),
+                    Function(e) Function(r) r.int_company = company AndAlso r.str_no = e.str_no, AddressOf SetDataOnCustomerInDb)
             Case externalSyncImportDynamicsNavArticle
                 GetFromDate("imported_article", lastSync, resync, company)
-                Dim endpoint As New NavItemList
-                Using db As New MelroroContext(dsn)
-                    For Each p In navEntries(endpoint, "")
-                        Dim no As String = p("No")
-                        Dim row = db.imported_article.FirstOrDefault(Function(r) r.int_company = company AndAlso r.str_no = no)
-                        If row Is Nothing Then db.imported_article.Add(endpoint.MapToImportedEntity(company, p)) Else endpoint.SetDataOnEntityInDb(p, row)
-                    Next
-                    db.SaveChanges()
-                End Using
+                Dim items As New NavItemList
+                importNav(Of imported_article)(items, "", Function(db) db.imported_article, Function(p) items.MapToImportedEntity(company, p),
+                    Function(e) Function(r) r.int_company = company AndAlso r.str_no = e.str_no, AddressOf items.SetDataOnEntityInDb)
             Case externalSyncImportDynamicsNavMelroroArticle
-                Dim endpoint As New NavItemList
-                Using db As New MelroroContext(dsn)
-                    For Each p In navEntries(endpoint, "")
-                        Dim no As String = p("No")
-                        Dim row = db.article.FirstOrDefault(Function(r) r.str_no = no)
-                        If row Is Nothing Then db.article.Add(endpoint.MapToImportedEntity(p)) Else endpoint.SetDataOnEntityInDb(p, row)
-                    Next
-                    db.SaveChanges()
-                End Using
+                Dim items As New NavItemList
+                importNav(Of JalraTor.Models.article)(items, "", Function(db) db.article, Function(p) items.MapToImportedEntity(p),
+                    Function(e) Function(r) r.str_no = e.str_no, AddressOf items.SetDataOnEntityInDb)
             Case externalSyncImportDynamicsNavSupplierinvoice
                 GetFromDate("imported_supplierinvoice", lastSync, resync, company)
                 Dim invoices As New NavPurchaseInvoiceHeader
                 Dim credits As New NavPurchaseCreditMemoHeader
-                Using db As New MelroroContext(dsn)
-                    For Each isCredit In {False, True}
-                        For Each p In navEntries(If(isCredit, CType(credits, NavEndpoint), invoices), "")
-                            Dim entity As imported_supplierinvoice = If(isCredit, credits.MapToSupplierinvoice(company, p), invoices.MapToSupplierinvoice(company, p))
-                            If entity Is Nothing Then Continue For
-                            Dim row = db.imported_supplierinvoice.FirstOrDefault(Function(r) r.int_company = company AndAlso r.int_documentno = entity.int_documentno AndAlso r.str_supplierinvoicetype = entity.str_supplierinvoicetype)
-                            If row Is Nothing Then
-                                db.imported_supplierinvoice.Add(entity)
-                            ElseIf isCredit Then
-                                credits.SetDataOnEntityInDb(p, row)
-                            Else
-                                invoices.SetDataOnEntityInDb(p, row)
-                            End If
-                        Next
-                    Next
-                    db.SaveChanges()
-                End Using
+                Dim sameInvoice As Func(Of imported_supplierinvoice, Expressions.Expression(Of Func(Of imported_supplierinvoice, Boolean))) =
+                    Function(e) Function(r) r.int_company = company AndAlso r.int_documentno = e.int_documentno AndAlso r.str_supplierinvoicetype = e.str_supplierinvoicetype
+                importNav(Of imported_supplierinvoice)(invoices, "", Function(db) db.imported_supplierinvoice, Function(p) invoices.MapToSupplierinvoice(company, p), sameInvoice, AddressOf invoices.SetDataOnEntityInDb)
+                importNav(Of imported_supplierinvoice)(credits, "", Function(db) db.imported_supplierinvoice, Function(p) credits.MapToSupplierinvoice(company, p), sameInvoice, AddressOf credits.SetDataOnEntityInDb)
             Case externalSyncImportDynamicsNavProjects
                 GetFromDate("imported_project", lastSync, resync, company)
-                Dim endpoint As New NavJobProjectList
-                Using db As New MelroroContext(dsn)
-                    For Each p In navEntries(endpoint, "")
-                        Dim no As String = p("No")
-                        Dim row = db.imported_project.FirstOrDefault(Function(r) r.int_company = company AndAlso r.str_code_of_project = no)
-                        If row Is Nothing Then db.imported_project.Add(endpoint.MapToImportedProject(company, p)) Else endpoint.SetDataOnEntryInDb(p, row)
-                    Next
-                    db.SaveChanges()
-                End Using
+                Dim projects As New NavJobProjectList
+                importNav(Of imported_project)(projects, "", Function(db) db.imported_project, Function(p) projects.MapToImportedProject(company, p),
+                    Function(e) Function(r) r.int_company = company AndAlso r.str_code_of_project = e.str_code_of_project, AddressOf projects.SetDataOnEntryInDb)
             Case externalSyncImportDynamicsNavSuppliers
                 GetFromDate("imported_supplier", lastSync, resync, company)
-                Dim endpoint As New NavVendorList
-                Using db As New MelroroContext(dsn)
-                    For Each p In navEntries(endpoint, "")
-                        Dim no As String = p("No")
-                        Dim row = db.imported_supplier.FirstOrDefault(Function(r) r.int_company = company AndAlso r.str_number = no)
-                        If row Is Nothing Then db.imported_supplier.Add(endpoint.MapToImportedSupplier(company, p)) Else endpoint.SetDataOnSupplierInDb(p, row)
-                    Next
-                    db.SaveChanges()
-                End Using
+                Dim vendors As New NavVendorList
+                importNav(Of imported_supplier)(vendors, "", Function(db) db.imported_supplier, Function(p) vendors.MapToImportedSupplier(company, p),
+                    Function(e) Function(r) r.int_company = company AndAlso r.str_number = e.str_number, AddressOf vendors.SetDataOnSupplierInDb)
             Case externalSyncImportDynamicsNavAccounts
                 GetFromDate("imported_account", lastSync, resync, company)
-                Dim endpoint As New NavGlAccount
-                Using db As New MelroroContext(dsn)
-                    For Each p In navEntries(endpoint, "")
-                        Dim no As String = p("No")
-                        Dim row = db.imported_account.FirstOrDefault(Function(r) r.int_company = company AndAlso r.str_number = no)
-                        If row Is Nothing Then db.imported_account.Add(endpoint.MapToImportedAccount(company, p)) Else endpoint.SetDataOnAccountInDb(p, row)
-                    Next
-                    db.SaveChanges()
-                End Using
+                Dim accounts As New NavGlAccount
+                importNav(Of imported_account)(accounts, "", Function(db) db.imported_account, Function(p) accounts.MapToImportedAccount(company, p),
+                    Function(e) Function(r) r.int_company = company AndAlso r.str_number = e.str_number, AddressOf accounts.SetDataOnAccountInDb)
             Case externalSyncImportDynamicsNavPrice
                 GetFromDate("imported_price", lastSync, resync, company)
-                Dim endpoint As New NavItemPricetemplateLines
-                Using db As New MelroroContext(dsn)
-                    For Each p In navEntries(endpoint, "")
-                        Dim entity = endpoint.MapToImportedPrice(company, p)
-                        Dim row = db.imported_price.FirstOrDefault(Function(r) r.int_company = company AndAlso r.str_pricelist = entity.str_pricelist AndAlso r.str_no = entity.str_no)
-                        If row Is Nothing Then db.imported_price.Add(entity) Else endpoint.SetDataOnEntityInDb(p, row)
-                    Next
-                    db.SaveChanges()
-                End Using
+                Dim prices As New NavItemPricetemplateLines
+                importNav(Of imported_price)(prices, "", Function(db) db.imported_price, Function(p) prices.MapToImportedPrice(company, p),
+                    Function(e) Function(r) r.int_company = company AndAlso r.str_pricelist = e.str_pricelist AndAlso r.str_no = e.str_no, AddressOf prices.SetDataOnEntityInDb)
             Case externalSyncImportDynamicsNavPricelist
                 GetFromDate("imported_pricelist", lastSync, resync, company)
-                Dim endpoint As New NavPriceList
-                Using db As New MelroroContext(dsn)
-                    For Each p In navEntries(endpoint, "")
-                        Dim no As String = p("Code")
-                        Dim row = db.imported_pricelist.FirstOrDefault(Function(r) r.int_company = company AndAlso r.str_no = no)
-                        If row Is Nothing Then db.imported_pricelist.Add(endpoint.MapToImportedPricelist(company, p)) Else endpoint.SetDataOnEntityInDb(p, row)
-                    Next
-                    db.SaveChanges()
-                End Using
+                Dim pricelists As New NavPriceList
+                importNav(Of imported_pricelist)(pricelists, "", Function(db) db.imported_pricelist, Function(p) pricelists.MapToImportedPricelist(company, p),
+                    Function(e) Function(r) r.int_company = company AndAlso r.str_no = e.str_no, AddressOf pricelists.SetDataOnEntityInDb)
             Case externalSyncImportDynamicsNavSupplierinvoicePayment
                 GetFromDate("imported_supplierinvoice_payment", lastSync, resync, company)
-                Dim endpoint As New NavDetailedVendorLedgerEntries
-                Using db As New MelroroContext(dsn)
-                    For Each p In navEntries(endpoint, "")
-                        Dim entity = endpoint.MapToSupplierinvoicePayment(company, p)
-                        Dim row = db.imported_supplierinvoice_payment.FirstOrDefault(Function(r) r.int_company = company AndAlso r.int_documentno = entity.int_documentno AndAlso r.int_rownum = entity.int_rownum)
-                        If row Is Nothing Then db.imported_supplierinvoice_payment.Add(entity) Else endpoint.SetDataOnEntryinDb(p, row)
-                    Next
-                    db.SaveChanges()
-                End Using
+                Dim payments As New NavDetailedVendorLedgerEntries
+                importNav(Of imported_supplierinvoice_payment)(payments, "", Function(db) db.imported_supplierinvoice_payment, Function(p) payments.MapToSupplierinvoicePayment(company, p),
+                    Function(e) Function(r) r.int_company = company AndAlso r.int_documentno = e.int_documentno AndAlso r.int_rownum = e.int_rownum, Sub(p, row) payments.SetDataOnEntryinDb(p, row))
             Case Else
                 Exit Sub
         End Select
         recordTimeSync()
+    End Sub
+
+    ''' <summary>
+    ''' Stores the entries of one NAV resource in a table: each entry is mapped, and the row that sameRow
+    ''' finds for it is updated, or the mapped row is added. An entry that does not map is skipped.
+    ''' </summary>
+    Private Sub importNav(Of T As Class)(endpoint As NavEndpoint, filter As String, rows As Func(Of MelroroContext, Data.Entity.DbSet(Of T)), map As Func(Of Content, T),
+                                         sameRow As Func(Of T, Expressions.Expression(Of Func(Of T, Boolean))), update As Action(Of Content, T))
+        Using db As New MelroroContext(dsn)
+            Dim table = rows(db)
+            For Each p In navEntries(endpoint, filter)
+                Dim entity = map(p)
+                If entity Is Nothing Then Continue For
+                Dim row = table.FirstOrDefault(sameRow(entity))
+                If row Is Nothing Then table.Add(entity) Else update(p, row)
+            Next
+            db.SaveChanges()
+        End Using
     End Sub
 
     ''' <summary>

@@ -1,5 +1,3 @@
-Imports System.Net
-Imports System.Net.Sockets
 Imports AlvoRix.DeDu.Actions
 Imports AlvoRix.DeDu.Models
 
@@ -8,47 +6,23 @@ Imports AlvoRix.DeDu.Models
 ''' </summary>
 Public Class DeDuRequestsTests
 
-    Private Shared Function FreePort() As Integer
-        Dim probe As New TcpListener(IPAddress.Loopback, 0)
-        probe.Start()
-        Dim port = CType(probe.LocalEndpoint, IPEndPoint).Port
-        probe.Stop()
-        Return port
-    End Function
-
-    ' Answers one request with the given status and returns what it received.
-    Private Shared Async Function ServeOnce(listener As HttpListener, status As Integer) As Task(Of (Path As String, Auth As String, Body As String))
-        Dim context = Await listener.GetContextAsync()
-        Dim body As String
-        Using reader As New IO.StreamReader(context.Request.InputStream)
-            body = reader.ReadToEnd()
-        End Using
-        context.Response.StatusCode = status
-        context.Response.AddHeader("ID", "4711")
-        context.Response.Close()
-        Return (context.Request.Url.AbsolutePath, context.Request.Headers("Authorization"), body)
-    End Function
-
     <Fact>
     Public Async Function Task_is_posted_as_xml_with_basic_credentials() As Task
-        Dim baseUrl = $"http://127.0.0.1:{FreePort()}/DeDUService/"
-        Using listener As New HttpListener()
-            listener.Prefixes.Add(baseUrl)
-            listener.Start()
+        Using server As New LocalServer("DeDUService/")
             Dim logged As New List(Of String)
             Requests.log = AddressOf logged.Add
-            Requests.url = baseUrl
+            Requests.url = server.Url
             Dim task As New DeDuTask With {.Description = "Läckande kran", .SendTaskMail = 1,
                 .Profession = New Profession With {.Id = 3}, .[Structure] = New [Structure] With {.DestinationId = 42},
                 .ReportedBy = New User With {.Name = "Anna", .Phone = "046-123456"}}
 
-            Dim served = ServeOnce(listener, 200)
+            Dim served = server.ServeOnce(200, header:="ID", headerValue:="4711")
             Dim response = Await Requests.TaskAsync("CreateTask", task, "user", "pwd")
             Dim received = Await served
 
             Assert.Equal("4711", response.Headers.GetValues("ID").First())
-            Assert.Equal("/DeDUService/CreateTask", received.Path)
-            Assert.Equal("Basic " & Convert.ToBase64String(Text.Encoding.UTF8.GetBytes("user:pwd")), received.Auth)
+            Assert.Equal("/DeDUService/CreateTask", received.PathAndQuery)
+            Assert.Equal("Basic " & Convert.ToBase64String(Text.Encoding.UTF8.GetBytes("user:pwd")), received.Headers("Authorization"))
             Dim sent = XDocument.Parse(received.Body).Root
             Assert.Equal("Task", sent.Name.LocalName)
             Assert.Equal("Läckande kran", sent.Element("Description").Value)
@@ -58,8 +32,8 @@ Public Class DeDuRequestsTests
             Assert.Null(sent.Element("TaskPriority"))
 
             ' A refused task is an error for the caller, and the answer is logged.
-            served = ServeOnce(listener, 400)
-            Await Assert.ThrowsAsync(Of Http.HttpRequestException)(Function() Requests.TaskAsync("UpdateTask", task, "user", "wrong"))
+            served = server.ServeOnce(400)
+            Await Assert.ThrowsAsync(Of System.Net.Http.HttpRequestException)(Function() Requests.TaskAsync("UpdateTask", task, "user", "wrong"))
             Await served
             Assert.Contains(logged, Function(l) l.Contains("UpdateTask answered 400"))
         End Using

@@ -157,4 +157,29 @@ Public Class NavExportTests
         Assert.Equal("externt", external.JobPostingGroup)
     End Sub
 
+    <Fact>
+    Public Sub Payload_is_posted_as_escaped_text_in_a_soap_envelope()
+        Using server As New LocalServer("NAV/WS/")
+            Dim nav As New Export(AddressOf _log.Add) With {.UserName = "u", .Password = "p"}
+            Dim payload = "<?xml version=""1.0"" encoding=""utf-16""?>" & vbCrLf & "<TimeTransaction>" & vbCrLf &
+                "  <JobJournalLine>" & vbCrLf & vbTab & "<Description>Rör &amp; kopplingar</Description>" & vbCrLf & "  </JobJournalLine>" & vbCrLf & "</TimeTransaction>"
+
+            Dim served = server.ServeOnce(200, "<reply>ok</reply>")
+            Dim reply = nav.MakeRequest(server.Url & "WS_ImportXMLToNav", payload, "PostProjectJournalLineXml")
+            Dim request = served.Result
+
+            Assert.Equal("<reply>ok</reply>", reply)
+            Assert.Equal("urn:microsoft-dynamics-schemas/codeunit/WS_ImportXMLToNav:PostProjectJournalLineXml", request.Headers("SOAPAction"))
+            Dim ws As XNamespace = "urn:microsoft-dynamics-schemas/codeunit/WS_ImportXMLToNav"
+            Dim txtXml = XDocument.Parse(request.Body).Descendants(ws + "PostProjectJournalLineXml").Elements(ws + "txtXml").Single().Value
+            Assert.StartsWith("<?xml version=""1.0"" encoding=""utf-8""?><TimeTransaction><JobJournalLine><Description>", txtXml)
+            Assert.Equal("Rör & kopplingar", XDocument.Parse(txtXml).Root.Element("JobJournalLine").Element("Description").Value)
+
+            served = server.ServeOnce(500, "<fault/>")
+            Dim ex = Assert.Throws(Of Exception)(Function() nav.MakeRequest(server.Url & "WS_ImportXMLToNav", payload, "PostProjectJournalLineXml"))
+            Assert.StartsWith("Error on webrequest", ex.Message)
+            served.Wait()
+        End Using
+    End Sub
+
 End Class

@@ -47,4 +47,25 @@ Public Class NavImportTests
         Assert.Contains("No: 121, No: 121B", repeated.Message)
     End Sub
 
+    <Fact>
+    Public Async Function A_page_is_fetched_with_its_paging_and_filter() As Task
+        Using server As New LocalServer("NAV/OData/")
+            Dim logged As New List(Of String)
+            Dim reader As New Import(AddressOf logged.Add) With {.BaseUrl = server.Url.TrimEnd("/"c), .UserName = "u", .Password = "p"}
+
+            Dim served = server.ServeOnce(200, Page)
+            Dim feed = Await reader.GetResources(New NavItemList(), New PaginationInfo With {.Top = 100, .Skip = 200, .Filters = "No eq '120'"})
+
+            Assert.Equal("/NAV/OData/ItemList?$top=100&$skip=200&$filter=No eq '120'", (Await served).PathAndQuery)
+            Assert.Equal({"120", "121"}, feed.Entries.Select(Function(e) e.Content.Properties(0).Value).ToArray())
+
+            ' An error answer gives an empty page.
+            served = server.ServeOnce(500, "<error><message>Fel</message></error>")
+            Dim failed = Await reader.GetResources(New NavItemList(), New PaginationInfo())
+            Assert.Equal("/NAV/OData/ItemList?", (Await served).PathAndQuery)
+            Assert.Empty(failed.Entries)
+            Assert.Contains(logged, Function(l) l.StartsWith("Error in result"))
+        End Using
+    End Function
+
 End Class

@@ -764,7 +764,7 @@ Public Module MelroroCommon
     Public Function numbers(data)
         Dim c As String
         numbers = ""
-        For i = 1 To Len(data)
+        For i = 1 To Len(CStr(data))
             c = Mid(data, i, 1)
             If Asc(c) >= 48 And Asc(c) <= 57 Then
                 numbers = numbers & c

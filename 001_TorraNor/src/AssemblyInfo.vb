@@ -1,0 +1,4 @@
+Imports System.Runtime.CompilerServices
+
+' The modules are Friend; the VB tests call them.
+<Assembly: InternalsVisibleTo("TorraNor.Tests")>

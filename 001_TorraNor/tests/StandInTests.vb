@@ -1,0 +1,132 @@
+Imports System.Data.SqlClient
+
+' Jobs that read their settings from the current external_sync_config row (rs1), as the dispatcher
+' hands it to them, against the SQL Server stand-in (stubs/SqlServer/standin.sh starts it;
+' STANDIN_DSN overrides where it listens). Outside services are a local listener.
+Public Class StandInTests
+    Implements IDisposable
+
+    Private Shared ReadOnly Property Dsn As String
+        Get
+            Return If(Environment.GetEnvironmentVariable("STANDIN_DSN"), "Data Source=127.0.0.1,14330;Initial Catalog=melroro;User ID=sa;Password=standin")
+        End Get
+    End Property
+
+    Private ReadOnly rowConnection As New SqlConnection(Dsn)
+    Private ReadOnly company As Integer = New Random().Next(100000, 900000)
+
+    Public Sub New()
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("sv-SE")
+        MelroroCommon.dsn = Dsn
+        MelroroCommon.conn2 = New SqlConnection(Dsn)
+        MelroroCommon.conn2.Open()
+        MelroroCommon.conn3 = New SqlConnection(Dsn)
+        MelroroCommon.conn3.Open()
+        rowConnection.Open()
+    End Sub
+
+    ''' <summary>Stores a config row and makes it the current row.</summary>
+    Private Function UseConfigRow(resourceType As Integer, ParamArray parameters As String()) As Integer
+        Dim names = parameters.Select(Function(p, i) "str_parameter" & (i + 1)).ToArray()
+        Dim cmd As New SqlCommand($"insert into external_sync_config (int_company, int_resourcetype, int_status, str_name{String.Concat(names.Select(Function(n) ", " & n))}) " &
+                                  $"values (@company, @type, 1, 'test'{String.Concat(names.Select(Function(n) ", @" & n))}); select scope_identity()", rowConnection)
+        cmd.Parameters.AddWithValue("@company", company)
+        cmd.Parameters.AddWithValue("@type", resourceType)
+        For i = 0 To parameters.Length - 1
+            cmd.Parameters.AddWithValue("@" & names(i), parameters(i))
+        Next
+        Dim id = CInt(cmd.ExecuteScalar())
+        MelroroCommon.rs1 = New SqlCommand("select * from external_sync_config where id = " & id, rowConnection).ExecuteReader()
+        MelroroCommon.rs1.Read()
+        Return id
+    End Function
+
+    Private Function Scalar(sql As String) As Object
+        Using conn As New SqlConnection(Dsn)
+            conn.Open()
+            Return New SqlCommand(sql, conn).ExecuteScalar()
+        End Using
+    End Function
+
+    <Fact>
+    Public Async Function FortnoxXmlRequestsCarryTheRowsDatabaseAndToken() As Task
+        Using server As New LocalServer("fortnox/")
+            UseConfigRow(MelroroCommon.externalSyncImportFortnoxArticle, server.Url, "db1", "tok")
+
+            Dim served = server.ServeOnce(200, "<articles><article><no>1</no></article></articles>")
+            Dim reply = MelroroFortnox.FNRequestGet("articles", New Dictionary(Of String, String) From {{"page", "2"}})
+            Assert.Equal("/fortnox/articles.php?db=db1&token=tok&page=2", (Await served).PathAndQuery)
+            Assert.Equal("1", reply.Root.Element("article").Element("no").Value)
+
+            served = server.ServeOnce(200, "<error><code>2000</code></error>")
+            Dim ex = Assert.Throws(Of Exception)(Function() MelroroFortnox.FNRequestSet("<invoice><text>A &amp; B</text></invoice>", "invoice"))
+            Dim request = Await served
+            Assert.Equal("/fortnox/invoice.php?db=db1&token=tok", request.PathAndQuery)
+            Assert.Equal("xml=" & Web.HttpUtility.UrlEncode("<invoice><text>A &amp; B</text></invoice>"), request.Body)
+            Assert.StartsWith("FN export: Fel #", ex.Message)
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub ProjectSegmentsFollowTheConfiguredFormat()
+        Try
+            Assert.Equal(45, MelroroCommon.getProjectSegments("12-3-45", 2))
+            Assert.Equal(0, MelroroCommon.getProjectSegments("12", 1))
+            MelroroCommon.project_format_without_dash = 1
+            MelroroCommon.project_format_0_length = 2
+            MelroroCommon.project_format_1_length = 2
+            Assert.Equal(3, MelroroCommon.getProjectSegments("1203045", 1))
+            Assert.Equal(45, MelroroCommon.getProjectSegments("1203045", 2))
+            Assert.Equal(0, MelroroCommon.getProjectSegments("12-03-045", 2))
+
+            ' Without digits for segment 0 it comes from the project with the other two segments.
+            Dim second = New Random().Next(10, 99)
+            Scalar($"insert into project (int_project0, int_project1, int_project2) values (77, {second}, 4321)")
+            MelroroCommon.project_format_0_length = 0
+            Assert.Equal(77, MelroroCommon.getProjectSegments($"{second}4321", 0))
+        Finally
+            MelroroCommon.project_format_without_dash = 0
+            MelroroCommon.project_format_0_length = 0
+            MelroroCommon.project_format_1_length = 0
+        End Try
+    End Sub
+
+    Private Shared Function VendorFeed(ParamArray vendors As (No As String, Name As String)()) As String
+        Return "<feed xmlns=""http://www.w3.org/2005/Atom"" xmlns:d=""http://schemas.microsoft.com/ado/2007/08/dataservices"" " &
+            "xmlns:m=""http://schemas.microsoft.com/ado/2007/08/dataservices/metadata""><id>VendorList</id><title>VendorList</title><updated>2024-03-01T10:00:00Z</updated>" &
+            String.Concat(vendors.Select(Function(v) $"<entry><id>{v.No}</id><category term=""NAV.VendorList"" /><link rel=""edit"" href=""VendorList('{v.No}')"" /><title /><updated>2024-03-01T10:00:00Z</updated><author><name /></author>" &
+                "<content type=""application/xml""><m:properties>" &
+                $"<d:No>{v.No}</d:No><d:Name>{v.Name}</d:Name><d:Registration_No>556000-0000</d:Registration_No><d:Phone_No>08-123</d:Phone_No>" &
+                "<d:Address>Gatan 1</d:Address><d:Address_2 /><d:Post_Code>111 22</d:Post_Code><d:City>Stad</d:City><d:Payment_Terms_Code>30</d:Payment_Terms_Code>" &
+                "<d:Home_Page /><d:E_Mail>a@b.example</d:E_Mail><d:Blocked> </d:Blocked></m:properties></content></entry>")) &
+            "</feed>"
+    End Function
+
+    <Fact>
+    Public Async Function NavSupplierImportAddsNewAndUpdatesKnownSuppliers() As Task
+        Using server As New LocalServer("NAV/OData/")
+            Dim configId = UseConfigRow(MelroroCommon.externalSyncImportDynamicsNavSuppliers, server.Url.TrimEnd("/"c), "dom/user", "pw")
+
+            Dim served = server.ServeOnce(200, VendorFeed(("L1", "Grossist AB"), ("L2", "Rör AB")))
+            NavIntegration.SyncHandlerNav()
+            Assert.Equal("/NAV/OData/VendorList?", (Await served).PathAndQuery)
+
+            served = server.ServeOnce(200, VendorFeed(("L2", "Rör och Värme AB")))
+            NavIntegration.SyncHandlerNav()
+            Await served
+
+            Assert.Equal(2, CInt(Scalar($"select count(*) from imported_supplier where int_company = {company}")))
+            Assert.Equal("Rör och Värme AB", Scalar($"select str_name from imported_supplier where int_company = {company} and str_number = 'L2'"))
+            Assert.False(IsDBNull(Scalar($"select time_sync from external_sync_config where id = {configId}")))
+        End Using
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        MelroroCommon.rs1?.Close()
+        rowConnection.Dispose()
+        MelroroCommon.conn2.Dispose()
+        MelroroCommon.conn3.Dispose()
+        MelroroCommon.dsn = ""
+    End Sub
+
+End Class

@@ -40,6 +40,12 @@ Public Class CommonTests
         Assert.Equal("", MelroroCommon.nodeContent(xml, "order/price", ""))
     End Sub
 
+    Friend Shared Sub SetProjectFormat(withoutDash As Integer, length0 As Integer, length1 As Integer)
+        MelroroCommon.project_format_without_dash = withoutDash
+        MelroroCommon.project_format_0_length = length0
+        MelroroCommon.project_format_1_length = length1
+    End Sub
+
     <Fact>
     Public Sub ProjectStringFollowsTheConfiguredFormat()
         Try
@@ -47,14 +53,10 @@ Public Class CommonTests
             Assert.Equal("12-3-45", MelroroCommon.getProjectString(12, 3, 45))
             Assert.Equal("12-3-", MelroroCommon.getProjectString(12, 3, 0))
             Assert.Equal("", MelroroCommon.getProjectString(0, 3, 45))
-            MelroroCommon.project_format_without_dash = 1
-            MelroroCommon.project_format_0_length = 4
-            MelroroCommon.project_format_1_length = 2
+            SetProjectFormat(1, 4, 2)
             Assert.Equal("123405678", MelroroCommon.getProjectString(1234, 5, 678))
         Finally
-            MelroroCommon.project_format_without_dash = 0
-            MelroroCommon.project_format_0_length = 0
-            MelroroCommon.project_format_1_length = 0
+            CommonTests.SetProjectFormat(0, 0, 0)
         End Try
     End Sub
 

@@ -72,9 +72,7 @@ Public Class StandInTests
         Try
             Assert.Equal(45, MelroroCommon.getProjectSegments("12-3-45", 2))
             Assert.Equal(0, MelroroCommon.getProjectSegments("12", 1))
-            MelroroCommon.project_format_without_dash = 1
-            MelroroCommon.project_format_0_length = 2
-            MelroroCommon.project_format_1_length = 2
+            CommonTests.SetProjectFormat(1, 2, 2)
             Assert.Equal(3, MelroroCommon.getProjectSegments("1203045", 1))
             Assert.Equal(45, MelroroCommon.getProjectSegments("1203045", 2))
             Assert.Equal(0, MelroroCommon.getProjectSegments("12-03-045", 2))
@@ -85,9 +83,7 @@ Public Class StandInTests
             MelroroCommon.project_format_0_length = 0
             Assert.Equal(77, MelroroCommon.getProjectSegments($"{second}4321", 0))
         Finally
-            MelroroCommon.project_format_without_dash = 0
-            MelroroCommon.project_format_0_length = 0
-            MelroroCommon.project_format_1_length = 0
+            CommonTests.SetProjectFormat(0, 0, 0)
         End Try
     End Sub
 

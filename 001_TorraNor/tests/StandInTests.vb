@@ -117,6 +117,50 @@ Public Class StandInTests
         End Using
     End Function
 
+    <Fact>
+    Public Sub JalnevexExportWritesQueuedInvoicesToTheFolder()
+        Dim folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())).FullName
+        Try
+            Dim entry = CInt(Scalar($"insert into external_sync (int_company, int_objecttype, int_task, str_data, int_attempts) values ({company}, 4, 0, '<no>1</no><sum>100</sum>', 0); select scope_identity()"))
+            Dim configId = UseConfigRow(112, folder)
+            Threading.Thread.Sleep(2100) ' the queue's company list is cached for two seconds
+            MelroroJalnevex.syncHandlerJalnevex()
+
+            Dim written = Directory.GetFiles(folder)
+            Assert.Single(written)
+            Assert.StartsWith($"invoice.{entry}.", Path.GetFileName(written(0)))
+            Assert.Equal("<invoice><no>1</no><sum>100</sum></invoice>", XDocument.Load(written(0)).ToString(SaveOptions.DisableFormatting))
+            Assert.False(IsDBNull(Scalar($"select time_completed from external_sync where id = {entry}")))
+            Assert.Equal(1, CInt(Scalar($"select int_attempts from external_sync where id = {entry}")))
+            Assert.Equal(CStr(entry), CStr(Scalar($"select str_synckey from external_sync_config where id = {configId}")))
+        Finally
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub VismaExportAddsQueuedCustomersToTheCompany()
+        Dim folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())).FullName
+        Try
+            Dim entry = CInt(Scalar($"insert into external_sync (int_company, int_objecttype, int_task, str_data, int_attempts) values ({company}, 0, 0, " &
+                                    "'<str_no>1001</str_no><str_assigner>Kund AB</str_assigner><str_invoice_city>Stad</str_invoice_city>', 0); select scope_identity()"))
+            UseConfigRow(MelroroCommon.externalSyncExportVisma, "adk", folder, "0", "", "")
+            Threading.Thread.Sleep(2100) ' the queue's company list is cached for two seconds
+            MelroroVisma.syncHandlerVisma()
+
+            Assert.False(IsDBNull(Scalar($"select time_completed from external_sync where id = {entry}")))
+            Assert.Equal(1001, CInt(Scalar($"select int_writebackid from external_sync where id = {entry}")))
+            Dim customer = AdkNetWrapper.Api.AdkCreateData(0)
+            AdkNetWrapper.Api.AdkSetStr(customer, 0, "1001")
+            Assert.Equal(0, AdkNetWrapper.Api.AdkFind(customer).lRc)
+            Assert.Equal("Kund AB", MelroroVisma.getAdkValue(customer, "1", False, False))
+        Finally
+            AdkNetWrapper.Api.AdkClose()
+            MelroroCommon.open_visma_path = ""
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         MelroroCommon.rs1?.Close()
         rowConnection.Dispose()

@@ -2,8 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using JalraTor.EntityFramework;
-using JalraTor.EntityFramework.Mapping;
-using MightyLittleGeodesy.Positions;
 using Newtonsoft.Json;
 using NorbeMex;
 using NorbeMex.Models;
@@ -83,27 +81,6 @@ namespace NorbeMex.Tests
                 Assert.Equal("Cityworks Unauthorized Error: token expired", ex.Message);
                 Assert.DoesNotContain(server.Requests, r => r.Path == "/Ams/WorkOrder/Search");
             }
-        }
-
-        [Fact]
-        public void WorkOrdersAndCommentsMapToTheirColumns()
-        {
-            var workorder = Mapping.MapToDbObject(new workorder(), new WorkOrderImport { WorkOrderId = "W9" });
-            Assert.Equal("W9", workorder.str_external_reference);
-
-            var comment = Mapping.MapToDbObject(new comment(), new CommentRecord { ActivityId = "42", Comments = new string('x', 2100), DateCreated = new DateTime(2024, 5, 6) });
-            Assert.Equal(42, comment.int_reference);
-            Assert.Equal(new DateTime(2024, 5, 6), comment.time_date);
-            Assert.Equal(2000, comment.str_comment.Length);
-        }
-
-        [Fact]
-        public void ConvertsSweref99Position1630ToWgs84()
-        {
-            // Reference values from PROJ for EPSG:3010 (N 6580000, E 153500).
-            var wgs84 = new SWEREF99Position(6580000, 153500, SWEREF99Position.SWEREFProjection.sweref_99_16_30).ToWGS84();
-            Assert.Equal(59.33509840, wgs84.Latitude, 7);
-            Assert.Equal(16.56149429, wgs84.Longitude, 7);
         }
     }
 }

@@ -14,9 +14,10 @@ namespace NorbeMex.Models
         #region public properties
         /// <summary>
         /// MapTo ties the work order id to the str_external_reference column, so renaming the
-        /// property does not change the stored column.
+        /// property does not change the stored column. It is the identity the import compares
+        /// local and remote work orders by.
         /// </summary>
-        [MapTo("str_external_reference")]
+        [MapTo("str_external_reference", true)]
         public string WorkOrderId { get; set; }
         public int DomainId { get; set; }
         public int ProjectSid { get; set; }

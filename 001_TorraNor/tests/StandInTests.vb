@@ -161,6 +161,34 @@ Public Class StandInTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub LundagrossistenPriceFileAddsAndUpdatesArticles()
+        Dim file = Path.GetTempFileName()
+        Dim supplier = "Lunda-" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Try
+            If Scalar("select count(*) from object_property where str_name = 'article_supplier'") = 0 Then Scalar("insert into object_property (str_name) values ('article_supplier')")
+            If Scalar("select count(*) from object_property where str_name = 'article_unit'") = 0 Then Scalar("insert into object_property (str_name) values ('article_unit')")
+            IO.File.WriteAllLines(file, {"Rsk;Benämning;Mängdpris;Nettopris;Bruttopris;Enhet;Lundanr;Förp", "1234567;Rör 22 mm;900;1050;1999;M;L1;1"})
+            UseConfigRow(176, file, "LG", supplier, "", "0")
+            MelroroPriceImport.syncHandlerPriceImport(Nothing)
+            IO.File.WriteAllLines(file, {"Rsk;Benämning;Mängdpris;Nettopris;Bruttopris;Enhet;Lundanr;Förp", "1234567;Rör 22 mm Cu;900;1100;2050;M;L1;1", "7654321;Böj 22 mm;100;250;499;ST;L2;10"})
+            MelroroPriceImport.syncHandlerPriceImport(Nothing)
+
+            Dim supplierNo = Scalar($"select int_no from object_value where str_name = '{supplier}'")
+            Assert.Equal(2, CInt(Scalar($"select count(*) from article where int_supplier = {supplierNo}")))
+            Using conn As New SqlConnection(Dsn)
+                conn.Open()
+                Dim article = New SqlCommand($"select str_name, dec_pricebuy, dec_price from article where int_supplier = {supplierNo} and str_no = 'LG1234567'", conn).ExecuteReader()
+                Assert.True(article.Read())
+                Assert.Equal("Rör 22 mm Cu", article("str_name"))
+                Assert.Equal(11D, CDec(article("dec_pricebuy")))
+                Assert.Equal(20.5D, CDec(article("dec_price")))
+            End Using
+        Finally
+            IO.File.Delete(file)
+        End Try
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         MelroroCommon.rs1?.Close()
         rowConnection.Dispose()

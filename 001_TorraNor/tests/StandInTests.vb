@@ -48,6 +48,26 @@ Public Class StandInTests
         End Using
     End Function
 
+    ''' <summary>The rows of a query, their fields joined by "|" (numbers and dates as Swedish text).</summary>
+    Private Function Rows(sql As String) As String()
+        Dim result As New List(Of String)
+        Using conn As New SqlConnection(Dsn)
+            conn.Open()
+            Using reader = New SqlCommand(sql, conn).ExecuteReader()
+                While reader.Read()
+                    result.Add(String.Join("|", Enumerable.Range(0, reader.FieldCount).Select(Function(i) Format(reader(i)))))
+                End While
+            End Using
+        End Using
+        Return result.ToArray()
+    End Function
+
+    Private Shared Function Format(value As Object) As String
+        If TypeOf value Is Date Then Return CDate(value).ToString("yyyy-MM-dd")
+        If TypeOf value Is Decimal OrElse TypeOf value Is Double Then Return CDbl(value).ToString()
+        Return value.ToString()
+    End Function
+
     <Fact>
     Public Async Function FortnoxXmlRequestsCarryTheRowsDatabaseAndToken() As Task
         Using server As New LocalServer("fortnox/")
@@ -188,6 +208,34 @@ Public Class StandInTests
             IO.File.Delete(file)
         End Try
     End Sub
+
+    <Fact>
+    Public Async Function AhlsellEdiFileBecomesAnEdinoteWithItsLines() As Task
+        Dim folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())).FullName
+        Using web As New LocalServer("web/")
+            Try
+                IO.File.WriteAllText(Path.Combine(folder, "order.edi"),
+                    "UNH+1+INVOIC:D:96A:UN'BGM+380+F123'DTM+137:20260301:102'RFF+ON:Märkning 1'RFF+VN:O-77'NAD+BY+55501::9'" &
+                    "NAD+SU+7300009++AHLSELL SVERIGE AB'CTA+OC+:Anna'LIN+1++5012345:SA'PIA+5+5012345:SA'IMD+F++:::Kabel EKK'" &
+                    "QTY+21:10:MTR'PRI+AAA:12.50'LIN+2++5099999:SA'PIA+5+5099999:SA'IMD+F++:::Dosa'QTY+21:2:ST'PRI+AAA:3.00'UNT+20+1'")
+                UseConfigRow(149, "55501", folder, "12")
+                MelroroCommon.system_base_full_url = web.Url
+                MelroroCommon.system_hash = "h"
+                Dim served = web.ServeOnce(200, "ok")
+                MelroroEdiImport.syncHandlerEdiImport()
+
+                Dim edinote = CInt(Scalar($"select id from edinote where int_company = {company}"))
+                Assert.Equal($"/web/edinote_priceupdate.asp?int_edinote={edinote}&hash=h", (Await served).PathAndQuery)
+                Assert.Equal({"Anna|Märkning 1|O-77|12|2026-03-01"}, Rows($"select str_reference, str_ordermarking, str_ordernumber, int_supplier, time_date from edinote where id = {edinote}"))
+                Assert.Equal({"5012345|Kabel EKK|10|12,5|MTR", "5099999|Dosa|2|3|ST"}, Rows($"select str_article_no, str_name, dec_quantity, dec_pricebuy, str_unit from edinote_line where int_edinote = {edinote} order by id"))
+                Assert.Empty(Directory.GetFiles(folder))
+                Assert.Single(Directory.GetFiles(Path.Combine(folder, "history")))
+            Finally
+                MelroroCommon.system_base_full_url = Nothing
+                Directory.Delete(folder, True)
+            End Try
+        End Using
+    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
         MelroroCommon.rs1?.Close()

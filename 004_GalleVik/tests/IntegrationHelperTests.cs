@@ -6,6 +6,9 @@ using Xunit;
 
 namespace GalleVik.Tests
 {
+    // IntegrationHelper keeps one shared instance, and Mono reads the client endpoints badly when
+    // two threads build the first clients at once, so these classes do not run side by side.
+    [Collection("ERP clients")]
     public class IntegrationHelperTests
     {
         static readonly XNamespace Q = SoapListener.QueryNs;

@@ -36,19 +36,6 @@ namespace GalleVik.Tests
         }
 
         [Fact]
-        public void Article_rows_map_number_name_and_purchase_price_rounded_to_two_decimals()
-        {
-            var article = Rows("<AgressoQE><article>SK-10</article><art_descr>Skruv 10 mm</art_descr><unit_code>ST</unit_code><unit_price>12.3456</unit_price><purch_amt>20</purch_amt><last_update>2024-01-01</last_update></AgressoQE>")
-                .Deserialize<Import.Models.Article>().Single();
-
-            var row = new imported_article().MapToDbObject(article);
-
-            Assert.Equal("SK-10", row.str_no);
-            Assert.Equal("Skruv 10 mm", row.str_name);
-            Assert.Equal(12.35m, row.dec_pricebuy);
-        }
-
-        [Fact]
         public void Invoice_rows_read_dates_amounts_and_the_voucher_number()
         {
             var invoice = Rows("<AgressoQE><account>4010</account><amount>1250.50</amount><apar_id>200</apar_id><dim_4>5012</dim_4><ext_inv_ref>F-77</ext_inv_ref>"

@@ -19,6 +19,9 @@ namespace GalleVik.Tests
     [Collection("ERP clients")]
     public class StandInJobTests : IDisposable
     {
+        // Effort hooks into EF's configuration when it first loads, which must come before EF's first use here.
+        static StandInJobTests() => System.Runtime.CompilerServices.RuntimeHelpers.RunClassConstructor(typeof(Effort.DbConnectionFactory).TypeHandle);
+
         static string Dsn => Environment.GetEnvironmentVariable("STANDIN_DSN")
             ?? "Data Source=127.0.0.1,14330;Initial Catalog=melroro;User ID=sa;Password=standin";
 

@@ -83,20 +83,118 @@ namespace GalleVik.Tests
                 return db.external_sync.AsNoTracking().Single(x => x.id == id);
         }
 
+        // Runs one import job of this test's company on the rows of its view.
+        external_sync_config Import(ResourceType job, string rows, Action<external_sync_config> settings = null)
+        {
+            using (var erp = View("Vy", rows))
+            {
+                var config = new external_sync_config { int_company = company, int_resourcetype = (int)job, int_status = 1, str_parameter1 = erp.Url, str_parameter5 = "Vy" };
+                settings?.Invoke(config);
+                return Run(config);
+            }
+        }
+
         [Fact]
         public void ArticleImport_adds_new_view_rows_and_updates_changed_ones_for_the_company()
         {
             Add(new imported_article { int_company = company, str_no = "SK-10", str_name = "Skruv" });
-            string rows = "<AgressoQE><article>SK-10</article><art_descr>Skruv M10</art_descr><unit_price>1.5</unit_price><last_update>2024-01-01T00:00:00</last_update></AgressoQE>"
-                        + "<AgressoQE><article>MU-10</article><art_descr>Mutter M10</art_descr><unit_price>0.456</unit_price><last_update>2024-01-01T00:00:00</last_update></AgressoQE>";
 
-            using (var erp = View("Artiklar", rows))
-                Run(new external_sync_config { int_company = company, int_resourcetype = (int)ResourceType.ArticleImport, int_status = 1, str_parameter1 = erp.Url, str_parameter5 = "Artiklar" });
+            Import(ResourceType.ArticleImport,
+                  "<AgressoQE><article>SK-10</article><art_descr>Skruv M10</art_descr><unit_price>1.5</unit_price><last_update>2024-01-01T00:00:00</last_update></AgressoQE>"
+                + "<AgressoQE><article>MU-10</article><art_descr>Mutter M10</art_descr><unit_price>0.456</unit_price><last_update>2024-01-01T00:00:00</last_update></AgressoQE>");
 
             using (var db = Entities.ConnectToSqlServer(Dsn))
             {
                 var articles = db.imported_article.Where(x => x.int_company == company).OrderBy(x => x.str_no).ToList();
                 Assert.Equal(new[] { ("MU-10", "Mutter M10", (decimal?)0.46m), ("SK-10", "Skruv M10", 1.5m) }, articles.Select(x => (x.str_no, x.str_name, x.dec_pricebuy)));
+            }
+        }
+
+        [Fact]
+        public void CustomerImport_adds_customers_and_skips_one_whose_address_is_too_long()
+        {
+            Import(ResourceType.CustomerImport,
+                  "<AgressoQE><apar_id>100</apar_id><apar_name>Bygg AB</apar_name><address>Storgatan  1\n Box 4</address><place>Umeå</place><motpart>Stor</motpart><last_update>2024-01-01T00:00:00</last_update></AgressoQE>"
+                + $"<AgressoQE><apar_id>101</apar_id><apar_name>Lång AB</apar_name><address>{new string('x', 50)}</address><last_update>2024-01-01T00:00:00</last_update></AgressoQE>");
+
+            using (var db = Entities.ConnectToSqlServer(Dsn))
+            {
+                var customer = db.imported_customer.Single(x => x.int_company == company);
+                Assert.Equal(("100", "Bygg AB", "Storgatan 1 Box 4", "Umeå", "Stor"), (customer.str_no, customer.str_assigner, customer.str_invoice_address1, customer.str_invoice_city, customer.str_customer_category));
+            }
+        }
+
+        [Fact]
+        public void PriceImport_stores_the_sales_price_of_each_article_rounded_to_two_decimals()
+        {
+            Import(ResourceType.PriceImport, "<AgressoQE><article>SK-10</article><sales_amt>19.999</sales_amt><last_update>2024-01-01T00:00:00</last_update></AgressoQE>");
+
+            using (var db = Entities.ConnectToSqlServer(Dsn))
+            {
+                var price = db.imported_price.Single(x => x.int_company == company);
+                Assert.Equal(("SK-10", (decimal?)20.00m), (price.str_no, price.dec_price));
+            }
+        }
+
+        [Fact]
+        public void SupplierImport_with_status_2_replaces_the_companys_suppliers_with_the_view()
+        {
+            Add(new imported_supplier { int_company = company, str_number = "OLD", str_name = "Borta AB" });
+
+            Import(ResourceType.SupplierImport,
+                "<AgressoQE><apar_id>200</apar_id><apar_name>Rör &amp; Son</apar_name><address>Box 12</address><e_mail>a@ror.se, b@ror.se</e_mail><last_update>2024-01-01T00:00:00</last_update></AgressoQE>",
+                c => c.int_status = 2);
+
+            using (var db = Entities.ConnectToSqlServer(Dsn))
+            {
+                var supplier = db.imported_supplier.Single(x => x.int_company == company);
+                Assert.Equal(("200", "Rör & Son", "a@ror.se,b@ror.se"), (supplier.str_number, supplier.str_name, supplier.str_email));
+            }
+        }
+
+        [Fact]
+        public void ProjectImport_stores_the_view_projects_for_the_company()
+        {
+            Import(ResourceType.ProjectImport, "<AgressoQE><dim_value>4711</dim_value><description>Skolan</description><customer>100</customer><period_from>202401</period_from><last_update>2024-01-01T00:00:00</last_update></AgressoQE>");
+
+            using (var db = Entities.ConnectToSqlServer(Dsn))
+            {
+                var project = db.imported_project.Single(x => x.int_company == company);
+                Assert.Equal(("4711", "Skolan", "100", "202401"), (project.str_code_of_project, project.str_name, project.str_customer_number, project.str_date_of_beginning));
+            }
+        }
+
+        [Fact]
+        public void MelroroArticleImport_creates_articles_with_their_units_and_links_them_to_the_company()
+        {
+            string no = "MA-" + company, unit = "U" + company;
+
+            Import(ResourceType.MelroroArticleImport, $"<AgressoQE><article>{no}</article><art_descr>Kabel</art_descr><unit_code>{unit}</unit_code><unit_price>12.5</unit_price><purch_amt>20</purch_amt></AgressoQE>");
+
+            using (var db = Entities.ConnectToSqlServer(Dsn))
+            {
+                var article = db.article.Single(x => x.str_no == no);
+                Assert.Equal(("Kabel", (decimal?)12.5m, (decimal?)20m), (article.str_name, article.dec_pricebuy, article.dec_price));
+                Assert.Equal(article.int_unit, db.object_value.Single(x => x.str_name == unit).int_no);
+                Assert.Equal(article.id, db.article_imported_link.Single(x => x.int_company == company && x.str_imported_articleno == no).int_article);
+            }
+        }
+
+        [Fact]
+        public void MelroroProjectImport_creates_a_project_numbered_from_the_dimension_with_the_default_customers_details()
+        {
+            Add(new imported_customer { int_company = company, str_no = "K" + company, str_assigner = "Bygg AB", str_invoice_city = "Umeå" });
+
+            Import(ResourceType.MelroroProjectImport, $"<AgressoQE><dim_value>55{company}</dim_value><description>Skolan</description><period_from>202401</period_from></AgressoQE>",
+                c => { c.str_parameter6 = "3"; c.str_parameter10 = "K" + company; });
+
+            using (var db = Entities.ConnectToSqlServer(Dsn))
+            {
+                string dimension = "55" + company;
+                // Read whole: a filtered select of this wide table is a statement the stand-in cannot take yet.
+                var project = db.project.AsNoTracking().ToList().Single(x => x.str_project == dimension);
+                Assert.Equal((55, company, "Skolan", 3, "K" + company, "Bygg AB", "Umeå", new DateTime(2024, 1, 1)),
+                    (project.int_project1.Value, project.int_project2.Value, project.str_workingsite, project.int_office.Value, project.str_no, project.str_assigner, project.str_invoice_city, project.time_start.Value));
             }
         }
 

@@ -1,11 +1,9 @@
 using System.Collections.Generic;
 using System.Linq;
-using System.Net;
-using System.Net.Sockets;
 using System.Reflection;
 using System.Text;
-using System.Threading.Tasks;
 using JalraTor.EntityFramework;
+using Melroro.Tests;
 using Melroro.Tools.Email.Models;
 using Xunit;
 
@@ -40,31 +38,18 @@ namespace Melroro.EmailSender.Tests
         [Fact]
         public void DownloadAttachment_NamesTheFileFromContentDispositionElseFromTheUrl()
         {
-            var listener = new TcpListener(IPAddress.Loopback, 0);
-            listener.Start();
-            var prefix = $"http://127.0.0.1:{((IPEndPoint)listener.LocalEndpoint).Port}/";
-            listener.Stop();
-            using (var http = new HttpListener())
+            using (var web = new LocalHttp((context, body) =>
             {
-                http.Prefixes.Add(prefix);
-                http.Start();
-                var served = Task.Run(() =>
-                {
-                    for (var i = 0; i < 2; i++)
-                    {
-                        var context = http.GetContext();
-                        if (context.Request.Url.AbsolutePath == "/report")
-                            context.Response.AddHeader("Content-Disposition", "attachment; filename=\"rapport.pdf\"");
-                        context.Response.ContentType = "application/pdf";
-                        var body = Encoding.UTF8.GetBytes("%PDF" + context.Request.Url.AbsolutePath);
-                        context.Response.OutputStream.Write(body, 0, body.Length);
-                        context.Response.Close();
-                    }
-                });
+                if (context.Request.Url.AbsolutePath == "/report")
+                    context.Response.AddHeader("Content-Disposition", "attachment; filename=\"rapport.pdf\"");
+                context.Response.ContentType = "application/pdf";
+                return "%PDF" + context.Request.Url.AbsolutePath;
+            }))
+            {
                 var sender = new SyncProviders.EmailSender("", new external_sync_config());
 
-                var named = (Attachment)Call(sender, "DownloadAttachment", prefix + "report");
-                var fromUrl = (Attachment)Call(sender, "DownloadAttachment", prefix + "files/lista.pdf");
+                var named = (Attachment)Call(sender, "DownloadAttachment", web.Url + "report");
+                var fromUrl = (Attachment)Call(sender, "DownloadAttachment", web.Url + "files/lista.pdf");
 
                 Assert.Equal("rapport.pdf", named.FileName);
                 Assert.Equal("application/pdf", named.ContentType);

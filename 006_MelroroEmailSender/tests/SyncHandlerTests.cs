@@ -1,10 +1,7 @@
 using System;
 using System.Linq;
-using System.Net;
-using System.Net.Sockets;
-using System.Text;
-using System.Threading.Tasks;
 using JalraTor.EntityFramework;
+using Melroro.Tests;
 using Xunit;
 
 namespace Melroro.EmailSender.Tests
@@ -18,27 +15,18 @@ namespace Melroro.EmailSender.Tests
         [Fact]
         public void Run_QueuesTheConfiguredEmailWithItsDownloadedAttachment()
         {
-            var listener = new TcpListener(IPAddress.Loopback, 0);
-            listener.Start();
-            var prefix = $"http://127.0.0.1:{((IPEndPoint)listener.LocalEndpoint).Port}/";
-            listener.Stop();
-            using (var http = new HttpListener())
+            using (var web = new LocalHttp((context, body) =>
             {
-                http.Prefixes.Add(prefix);
-                http.Start();
-                Task.Run(() =>
-                {
-                    var context = http.GetContext();
-                    context.Response.ContentType = "application/pdf";
-                    context.Response.OutputStream.Write(Encoding.ASCII.GetBytes("%PDF-1.4"), 0, 8);
-                    context.Response.Close();
-                });
+                context.Response.ContentType = "application/pdf";
+                return "%PDF-1.4";
+            }))
+            {
                 var subject = "Veckorapport " + Guid.NewGuid().ToString("N");
                 var config = new external_sync_config
                 {
                     int_resourcetype = (int)ResourceType.EmailSender, str_parameter1 = subject, str_parameter2 = "noreply@kund.se",
                     str_parameter3 = "a@kund.se", str_parameter4 = "b@kund.se", str_parameter7 = "Hej!\r\nRapporten bifogas.",
-                    str_parameter8 = prefix + "files/rapport.pdf"
+                    str_parameter8 = web.Url + "files/rapport.pdf"
                 };
                 using (var db = Entities.ConnectToSqlServer(Dsn))
                 {

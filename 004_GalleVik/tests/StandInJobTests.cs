@@ -201,11 +201,12 @@ namespace GalleVik.Tests
         [Fact]
         public void SyncId_numbers_the_preinvoice_and_queues_its_work_order_which_the_export_writes_as_a_tab_separated_file()
         {
-            var manager = Add(new salesman { str_username = "kalle" + company, int_company = company });
+            // The order has no manager: the queued data holds an empty element for it, and the
+            // file names the configured user instead.
             var preinvoice = Add(new preinvoice { str_assigner = "Bygg AB" });
             var order = Add(new workorderview
             {
-                int_company = company, int_preinvoice = preinvoice.id, int_manager = manager.id, str_no = "K" + company, str_workingsite = "Storgatan 1",
+                int_company = company, int_preinvoice = preinvoice.id, str_no = "K" + company, str_workingsite = "Storgatan 1",
                 int_status = 1, int_custom2 = 88000, int_custom3 = 101, int_custom5 = 7, str_project = "P-9",
                 time_created = new DateTime(2024, 5, 20), time_modified = new DateTime(2024, 6, 1, 8, 30, 0),
             });
@@ -226,7 +227,7 @@ namespace GalleVik.Tests
 
             string[] lines = File.ReadAllLines(Path.Combine(folder, $"AO_{order.id}.txt"), Encoding.GetEncoding(1252));
             Assert.Equal("client\tdescription\tdim_value\tlast_update\tperiod_from\tperiod_to\tstatus\tuser_id\tdim1\tdim2\tdim5\tdim6\tdim7\tcustomer_number", lines[0]);
-            Assert.Equal(new[] { "EN", "Storgatan 1", order.id.ToString(), "2024-06-01 08:30:00", "202404", "209912", "N", "kalle" + company, "7", "88000", "101", "Stor", "P-9", "K" + company }, lines[1].Split('\t'));
+            Assert.Equal(new[] { "EN", "Storgatan 1", order.id.ToString(), "2024-06-01 08:30:00", "202404", "209912", "N", "system", "7", "88000", "101", "Stor", "P-9", "K" + company }, lines[1].Split('\t'));
             Assert.NotNull(Queued(queued.id).time_completed);
         }
 

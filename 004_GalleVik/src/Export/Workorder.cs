@@ -41,7 +41,7 @@ namespace GalleVik.Export
                     var customer = melroro.imported_customer.FirstOrDefault(x => x.str_no == workorder.Str_no);
                     // A missing manager converts to zero, and with no matching salesman the user
                     // column falls back to the closed-status parameter.
-                    var managerId = Convert.ToInt32(workorder.Int_manager);
+                    var managerId = workorder.Int_manager.ToInt();
                     var salesman = melroro.salesman.FirstOrDefault(x => x.id == managerId)?.str_username ?? DefaultStatusClosed;
                     var rowList = new List<List<string>>();
                     //Rubriker

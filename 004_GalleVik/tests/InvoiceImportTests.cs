@@ -48,6 +48,40 @@ namespace GalleVik.Tests
             + "<AgressoQE><doc_index_2>300123</doc_index_2><doc_type>LEVFAKTURA</doc_type><doc_guid>g-faktura</doc_guid><file_name>faktura</file_name><file_suffix>pdf</file_suffix><title>Faktura</title></AgressoQE>"
             + "<AgressoQE><doc_index_2>300123</doc_index_2><doc_type>LEVFAKTURA</doc_type><doc_guid>g-html</doc_guid><file_name>Faktura</file_name><file_suffix>html</file_suffix><title>Faktura.html</title></AgressoQE>";
 
+        // Answers the ERP views and archive for the given rows and files (filtered on the voucher),
+        // and the CloudConvert account with no minutes left.
+        static SoapListener Erp(string rows, string files) => new SoapListener((op, call) =>
+        {
+            switch (op)
+            {
+                case "GetTemplateList": return "<TemplateHeaderList><TemplateHeader><TemplateId>1</TemplateId><Name>Levfakturor</Name></TemplateHeader><TemplateHeader><TemplateId>2</TemplateId><Name>Fakturafiler</Name></TemplateHeader></TemplateHeaderList>";
+                case "GetSearchCriteria": return "<SearchCriteriaPropertiesList><SearchCriteriaProperties><ColumnName>doc_index_2</ColumnName><RestrictionType /><FromValue /><ToValue /></SearchCriteriaProperties></SearchCriteriaPropertiesList>";
+                case "GetTemplateResultOptions": return "<RemoveHiddenColumns>false</RemoveHiddenColumns>";
+                case "GetTemplateResultAsXML":
+                    XElement input = call.Element(Q + "input");
+                    string voucher = input.Descendants(Q + "FromValue").Single().Value;
+                    string result = input.Element(Q + "TemplateId").Value == "1" ? rows : string.Concat(XElement.Parse("<r>" + files + "</r>").Elements().Where(x => x.Element("doc_index_2").Value == voucher));
+                    return "<TemplateResult>" + new XText("<Agresso>" + result + "</Agresso>") + "</TemplateResult>";
+                case "CheckOut":
+                    return "<Revision><FileContent>" + Convert.ToBase64String(Pdf(call.Descendants().First(x => x.Name.LocalName == "DocId").Value)) + "</FileContent></Revision>";
+                case "CancelCheckOut": return "";
+                case "/cloudconvert/user": return "{\"minutes\": 0}";
+            }
+            throw new InvalidOperationException(op);
+        });
+
+        static external_sync_config Run(Entities db, SoapListener erp)
+        {
+            var config = new external_sync_config { int_company = 7, int_resourcetype = (int)ResourceType.InvoiceImport, str_parameter1 = erp.Url, str_parameter5 = "Levfakturor", str_parameter6 = "Fakturafiler", str_parameter9 = erp.Url.Replace("service.svc", "cloudconvert"), str_parameter10 = "nyckel" };
+            db.external_sync_config.Add(config);
+            db.SaveChanges();
+
+            var job = new Import.Invoice("dsn", config);
+            typeof(Import.Invoice).GetField("_db", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(job, db);
+            job.Run();
+            return config;
+        }
+
         [Fact]
         public void InvoiceImport_stores_each_new_voucher_with_its_work_order_lines_and_the_archived_files_merged_into_one_pdf()
         {
@@ -58,35 +92,9 @@ namespace GalleVik.Tests
                 db.imported_supplier.Add(new imported_supplier { str_number = "200", str_name = "Rör & Son AB" });
                 db.SaveChanges();
 
-                string rows = string.Format(Lines, order.id);
-                using (var erp = new SoapListener((op, call) =>
+                using (var erp = Erp(string.Format(Lines, order.id), Files))
                 {
-                    switch (op)
-                    {
-                        case "GetTemplateList": return "<TemplateHeaderList><TemplateHeader><TemplateId>1</TemplateId><Name>Levfakturor</Name></TemplateHeader><TemplateHeader><TemplateId>2</TemplateId><Name>Fakturafiler</Name></TemplateHeader></TemplateHeaderList>";
-                        case "GetSearchCriteria": return "<SearchCriteriaPropertiesList><SearchCriteriaProperties><ColumnName>doc_index_2</ColumnName><RestrictionType /><FromValue /><ToValue /></SearchCriteriaProperties></SearchCriteriaPropertiesList>";
-                        case "GetTemplateResultOptions": return "<RemoveHiddenColumns>false</RemoveHiddenColumns>";
-                        case "GetTemplateResultAsXML":
-                            XElement input = call.Element(Q + "input");
-                            string voucher = input.Descendants(Q + "FromValue").Single().Value;
-                            string result = input.Element(Q + "TemplateId").Value == "1" ? rows : voucher == "300123" ? Files : "";
-                            return "<TemplateResult>" + new XText("<Agresso>" + result + "</Agresso>") + "</TemplateResult>";
-                        case "CheckOut":
-                            return "<Revision><FileContent>" + Convert.ToBase64String(Pdf(call.Descendants().First(x => x.Name.LocalName == "DocId").Value)) + "</FileContent></Revision>";
-                        case "CancelCheckOut": return "";
-                    }
-                    throw new InvalidOperationException(op);
-                }))
-                {
-                    var config = new external_sync_config { int_company = 7, int_resourcetype = (int)ResourceType.InvoiceImport, str_parameter1 = erp.Url, str_parameter5 = "Levfakturor", str_parameter6 = "Fakturafiler" };
-                    db.external_sync_config.Add(config);
-                    db.SaveChanges();
-
-                    var job = new Import.Invoice("dsn", config);
-                    typeof(Import.Invoice).GetField("_db", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(job, db);
-                    job.Run();
-
-                    Assert.Null(config.str_syncerror);
+                    Assert.Null(Run(db, erp).str_syncerror);
                     var checkedOut = erp.Calls.Where(x => x.Name.LocalName == "CheckOut").Select(x => x.Descendants().First(y => y.Name.LocalName == "DocId").Value);
                     Assert.Equal(new[] { "g-faktura", "g-bilaga" }, checkedOut);
                 }
@@ -98,6 +106,27 @@ namespace GalleVik.Tests
                 Assert.Contains("g-faktura", System.Text.Encoding.ASCII.GetString(pdf.GetPageContent(1)));
                 var line = db.supplierinvoice_line.Single();
                 Assert.Equal((invoice.id, 1, "4010", 1000m, order.id, "P-9", ""), (line.int_supplierinvoice.Value, line.int_lineno.Value, line.str_account_number, line.dec_amount.Value, line.int_workorder.Value, line.str_project, line.str_invoicetext));
+            }
+        }
+
+        [Fact]
+        public void InvoiceImport_leaves_out_a_voucher_whose_file_needs_conversion_when_no_CloudConvert_minutes_are_left()
+        {
+            using (var db = new Entities(Effort.DbConnectionFactory.CreateTransient()))
+            {
+                var order = new workorder { str_project = "P-9" };
+                db.workorder.Add(order);
+                db.SaveChanges();
+                string files = "<AgressoQE><doc_index_2>300123</doc_index_2><doc_type>LEVFAKTURA</doc_type><doc_guid>g-docx</doc_guid><file_name>offert</file_name><file_suffix>docx</file_suffix><title>Offert</title></AgressoQE>";
+
+                using (var erp = Erp(string.Format(Lines, order.id), files))
+                {
+                    Assert.Equal("1 faktura vart inte processad, taket för konvertering nådd.", Run(db, erp).str_syncerror);
+                    Assert.Equal("apikey=nyckel", erp.Calls.Single(x => x.Name == "http").Value);
+                }
+
+                Assert.Empty(db.supplierinvoice);
+                Assert.Empty(db.supplierinvoice_line);
             }
         }
     }

@@ -259,6 +259,28 @@ namespace GalleVik.Tests
         }
 
         [Fact]
+        public void Export_writes_the_preinvoices_included_supplier_invoice_files_beside_the_order_with_their_DS05_index()
+        {
+            var preinvoice = Add(new preinvoice { str_assigner = "Bygg AB" });
+            var included = Add(new supplierinvoice { int_company = company, str_supplier_name = "Rör & Son", str_invoice_number = "F-77", int_documentno = 300123, bin_invoice = new byte[] { 37, 80, 68, 70 } });
+            var excluded = Add(new supplierinvoice { int_company = company, str_supplier_name = "Annan", str_invoice_number = "F-78", int_documentno = 300124, bin_invoice = new byte[] { 1 } });
+            Add(new supplierinvoice_line { int_supplierinvoice = included.id, int_preinvoice = preinvoice.id });
+            Add(new supplierinvoice_line { int_supplierinvoice = excluded.id, int_preinvoice = preinvoice.id, int_exclude = 1 });
+            Add(new external_sync { int_company = company, int_objecttype = 2, int_task = 1, int_writebackid = preinvoice.id.ToString(), time_created = DateTime.Now,
+                str_data = $"<str_no>K{company}</str_no><int_manager>0</int_manager><int_buildservice>0</int_buildservice><int_office>1</int_office><row><str_type_of_row>A</str_type_of_row><str_name>Skruv</str_name><dec_pricesum>25</dec_pricesum></row>" });
+
+            Run(new external_sync_config { int_company = company, int_resourcetype = (int)ResourceType.Export, str_parameter1 = "EN", str_parameter4 = folder, str_parameter9 = "'LG04_'yyMMdd'##'" });
+
+            XNamespace D = "http://services.agresso.com/schema/ABWDocument/2005/05/13";
+            string order = Path.GetFileNameWithoutExtension(Directory.GetFiles(folder, "LG04_*.xml").Single());
+            XElement document = XDocument.Load(Path.Combine(folder, $"DS05_{order}.xml")).Root.Element(D + "Documents").Element(D + "Document");
+            Assert.Equal(("EN", (80100000 + preinvoice.id).ToString()), (document.Element(D + "DocIndex1").Value, document.Element(D + "DocIndex2").Value));
+            string file = $"RrSonF77300123{preinvoice.id}.pdf";
+            Assert.EndsWith(file, document.Element(D + "Pages").Elements(D + "Page").Single().Element(D + "Filename").Value);
+            Assert.Equal(included.bin_invoice, File.ReadAllBytes(Path.Combine(folder, file)));
+        }
+
+        [Fact]
         public void ExportTimereport_books_an_approved_report_as_a_voucher_whose_lines_cancel_out()
         {
             var order = Add(new workorder { int_custom5 = 7 });

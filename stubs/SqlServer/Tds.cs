@@ -334,6 +334,14 @@ namespace SqlServerStandIn
                 case 0x32: typeName = "bit"; return r.Byte() != 0;
                 case 0x3E: typeName = "float"; return BitConverter.ToDouble(r.Bytes(8), 0);
                 case 0x3D: { typeName = "datetime"; int days = r.Int(); uint ticks = (uint)r.Int(); return new DateTime(1900, 1, 1).AddDays(days).AddTicks((long)Math.Round(ticks * (TimeSpan.TicksPerSecond / 300.0))); }
+                case 0x63: case 0x23: case 0x22:
+                    {
+                        // NTEXT/TEXT/IMAGE: SqlClient sends long strings so
+                        r.Int(); if (type != 0x22) r.Bytes(5); typeName = type == 0x22 ? "bytea" : "text";
+                        int n = r.Int(); if (n == -1) return null;
+                        var b = r.Bytes(n);
+                        return type == 0x22 ? (object)b : type == 0x63 ? Encoding.Unicode.GetString(b) : Encoding.GetEncoding(1252).GetString(b);
+                    }
                 case 0x1F: typeName = "text"; return null;
                 default: throw new NotSupportedException("parameter type 0x" + type.ToString("X2"));
             }

@@ -1,0 +1,55 @@
+Imports System.Configuration
+Imports System.Data.SqlClient
+Imports System.Globalization
+Imports System.Threading
+Imports Serilog
+
+Module MelroroMain
+
+    ''' <summary>
+    ''' Reads the connection string "dsn" and the setting "int_group" from TorraNor.exe.config, and
+    ''' runs the dispatcher and the report, cleaner, zip, PDF-merge and PDF-to-PNG loops each on its
+    ''' own thread, beside the e-mail threads, until Ctrl+C (SIGINT; under Mono only in a terminal).
+    ''' Then it aborts the loops and exits.
+    ''' </summary>
+    Sub Main()
+        Dim culture As New CultureInfo("sv-SE", False)
+        CultureInfo.DefaultThreadCurrentCulture = culture
+        CultureInfo.DefaultThreadCurrentUICulture = culture
+        Thread.CurrentThread.CurrentCulture = culture
+        Thread.CurrentThread.CurrentUICulture = culture
+
+        dsn = ConfigurationManager.ConnectionStrings("dsn").ConnectionString
+        int_group = CInt(ConfigurationManager.AppSettings("int_group"))
+        Serilog.Log.Logger = New LoggerConfiguration().WriteTo.File(LOG_FOLDER & "reporthandler-.log", rollingInterval:=RollingInterval.Day).CreateLogger()
+        log("rekylservice " & melroroServiceVersion & " starting, group " & int_group)
+
+        ' Without the database the loops still start: syncHandler retries every 30 seconds.
+        Try
+            ReadSystemConfiguration(New SqlConnection(dsn))
+            resetSyncStatusesInGroup(New SqlConnection(dsn), int_group)
+        Catch ex As Exception
+            log("Could not read the system configuration: " & ex.ToString)
+        End Try
+
+        Dim loops As ThreadStart() = {AddressOf syncHandler, AddressOf reportmainloop, AddressOf cleanermainloop,
+                                      AddressOf zipmainloop, AddressOf pdfmergemainloop, AddressOf pdftopngmainloop}
+        Dim threads = loops.Select(Function(l) New Thread(l) With {.IsBackground = True}).ToList()
+        threads.ForEach(Sub(t) t.Start())
+        Melroro.Postmark.Startup.Run(dsn)
+
+        Dim stopping As New ManualResetEvent(False)
+        AddHandler Console.CancelKeyPress, Sub(sender, e)
+                                               e.Cancel = True
+                                               stopping.Set()
+                                           End Sub
+        stopping.WaitOne()
+        log("rekylservice stopping")
+        threads.ForEach(Sub(t) t.Abort())
+        threads.ForEach(Sub(t) t.Join(5000))
+        log("rekylservice stopped")
+        ' Mono waits for background threads at exit, and the report loop sleeps 60 s in its Catch.
+        Environment.Exit(0)
+    End Sub
+
+End Module

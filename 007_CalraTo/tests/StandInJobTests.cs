@@ -111,5 +111,67 @@ namespace CalraTo.Tests
                 Assert.Equal(article.id, db.article_imported_link.Single(x => x.int_company == company && x.str_imported_articleno == no).int_article);
             }
         }
+
+        [Fact]
+        public void OrderImportCreatesProjectWorkOrderLinesAndWriteBackAndCopiesTheFiles()
+        {
+            int project1 = company % 1000 + 1000;
+            var custom = new Dictionary<int, string>
+            {
+                [13] = $"{project1} Ort{company}", [20] = "2024-05-02", [26] = "2024-05-06", [9] = "Storgatan 1", [34] = "Anna Ek", [17] = "Lund",
+            };
+            answers["/api/orders/"] = new object[]
+            {
+                new { id = company, description = "Värmepump", date = "2024-05-01", notes = "Ring först",
+                      client = new { id = company, name = "Kund AB" }, user = new { name = "Säljare", email = "s@example.com" },
+                      custom = custom.Select(c => new { fieldId = c.Key, value = c.Value }),
+                      orderRow = new[] { new { productId = 77, quantity = 2.0, price = 100.0, discount = 10.0, product = new { name = "Pump" } } } },
+                new { id = company + 1 },
+            };
+            answers["/api/accounts/"] = new[] { new { id = company, phone = "040-1" } };
+            answers["/files/files/"] = new[] { new { id = 5, filename = "offert.pdf", mimetype = "application/pdf" } };
+
+            // projectview is a table on the stand-in, not a view over project: rows are laid ready for
+            // the ids the next projects will get, and removed afterwards.
+            int next;
+            using (var db = Entities.ConnectToSqlServer(Dsn))
+            {
+                var reserve = db.project.Add(new project { int_company = company });
+                db.SaveChanges();
+                next = reserve.id + 1;
+                for (int id = next; id < next + 20; id++)
+                    db.Database.ExecuteSqlCommand("insert into projectview (id, int_company) values (@p0, @p1)", id, company);
+            }
+            try
+            {
+                Run(210, $"Kontor-{company}=Annan,Ort{company}\r\nOther=x",
+                new office { str_name = $"Kontor-{company}" },
+                new workorder { int_company = company, str_external_reference = (company + 1).ToString() });
+
+            using (var db = Entities.ConnectToSqlServer(Dsn))
+            {
+                var wo = db.workorder.Single(x => x.int_company == company && x.str_external_reference == company.ToString());
+                var project = db.project.Single(x => x.int_company == company && x.int_project1 == project1);
+                int office = db.office.Single(x => x.str_name == "Kontor-" + company).id;
+                Assert.Equal((project1, project1, project.int_project2, project.str_project), (project.int_project1.Value, wo.int_project1.Value, wo.int_project2, wo.str_project));
+                Assert.Equal((office, office), (project.int_office.Value, wo.int_office.Value));
+                Assert.Equal((new DateTime(2024, 5, 2), new DateTime(2024, 5, 6)), (project.time_start.Value, wo.time_start.Value));
+                Assert.Equal(("Upsales", 6, 3, "Storgatan 1", "Anna Ek", "040-1"), (wo.str_external_system, wo.int_status.Value, wo.int_ordertype.Value, wo.str_workingsite, wo.str_contactperson, wo.str_buyerphone));
+                var line = db.preinvoice_line_manual.Single(x => x.int_workorder == wo.id);
+                Assert.Equal(("77", "Pump", 2m, 100m, 10m), (line.str_article_no, line.str_name, line.dec_quantity.Value, line.dec_price.Value, line.dec_discount.Value));
+                var writeBack = db.external_sync.Single(x => x.int_company == company);
+                Assert.Equal((1, 0, project.id.ToString()), (writeBack.int_objecttype.Value, writeBack.int_task.Value, writeBack.int_writebackid));
+                Assert.Contains($"<int_company>{company}</int_company>", writeBack.str_data);
+                var upload = server.Requests.Single(r => r.Path == "/vb/FileManager/Upload");
+                Assert.Contains($"project%2f{HttpUtility.UrlEncode(project.str_project)}%2ffiler", upload.Query, StringComparison.OrdinalIgnoreCase);
+                Assert.Contains("filename=\"offert.pdf\"", upload.Body);
+            }
+            }
+            finally
+            {
+                using (var db = Entities.ConnectToSqlServer(Dsn))
+                    db.Database.ExecuteSqlCommand("delete from projectview where int_company = @p0", company);
+            }
+        }
     }
 }

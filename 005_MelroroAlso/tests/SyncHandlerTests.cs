@@ -9,6 +9,10 @@ namespace Melroro.Also.Tests
     /// <summary>The import as the program starts it, on the SQL Server stand-in (stubs/SqlServer/standin.sh).</summary>
     public class SyncHandlerTests
     {
+        // Effort hooks into EF's configuration when it first loads, which must come before EF's first
+        // use here, as the Effort tests of this assembly may run at the same time.
+        static SyncHandlerTests() => System.Runtime.CompilerServices.RuntimeHelpers.RunClassConstructor(typeof(Effort.DbConnectionFactory).TypeHandle);
+
         private static string Dsn => Environment.GetEnvironmentVariable("STANDIN_DSN")
             ?? "Data Source=127.0.0.1,14330;Initial Catalog=melroro;User ID=sa;Password=standin";
 

@@ -106,6 +106,15 @@ DO $$ DECLARE op text; fn text; BEGIN
     BEGIN EXECUTE format('CREATE OPERATOR compat.%s (LEFTARG = text, RIGHTARG = citext, FUNCTION = compat.%I)', op, fn || '_tc'); EXCEPTION WHEN duplicate_function OR duplicate_object THEN NULL; END;
   END LOOP;
 END $$;
+-- bit values (booleans here) compared with 0 and 1, as in EF's CASE ... THEN cast(1 as bit) ... END = 0
+CREATE OR REPLACE FUNCTION compat.bool_eq_int(boolean, integer) RETURNS boolean IMMUTABLE LANGUAGE sql AS 'SELECT $1 = ($2 <> 0)';
+CREATE OR REPLACE FUNCTION compat.int_eq_bool(integer, boolean) RETURNS boolean IMMUTABLE LANGUAGE sql AS 'SELECT ($1 <> 0) = $2';
+CREATE OR REPLACE FUNCTION compat.bool_ne_int(boolean, integer) RETURNS boolean IMMUTABLE LANGUAGE sql AS 'SELECT $1 <> ($2 <> 0)';
+CREATE OR REPLACE FUNCTION compat.int_ne_bool(integer, boolean) RETURNS boolean IMMUTABLE LANGUAGE sql AS 'SELECT ($1 <> 0) <> $2';
+DO $$ BEGIN CREATE OPERATOR compat.= (LEFTARG = boolean, RIGHTARG = integer, FUNCTION = compat.bool_eq_int); EXCEPTION WHEN duplicate_function OR duplicate_object THEN NULL; END $$;
+DO $$ BEGIN CREATE OPERATOR compat.= (LEFTARG = integer, RIGHTARG = boolean, FUNCTION = compat.int_eq_bool); EXCEPTION WHEN duplicate_function OR duplicate_object THEN NULL; END $$;
+DO $$ BEGIN CREATE OPERATOR compat.<> (LEFTARG = boolean, RIGHTARG = integer, FUNCTION = compat.bool_ne_int); EXCEPTION WHEN duplicate_function OR duplicate_object THEN NULL; END $$;
+DO $$ BEGIN CREATE OPERATOR compat.<> (LEFTARG = integer, RIGHTARG = boolean, FUNCTION = compat.int_ne_bool); EXCEPTION WHEN duplicate_function OR duplicate_object THEN NULL; END $$;
 DO $$ BEGIN
   CREATE OPERATOR compat.+ (LEFTARG = text, RIGHTARG = text, FUNCTION = textcat);
 EXCEPTION WHEN duplicate_function THEN NULL; END $$;

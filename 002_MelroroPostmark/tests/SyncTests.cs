@@ -55,7 +55,7 @@ namespace Melroro.Postmark.Tests
                 $"<appSettings><add key=\"postmark_base_url\" value=\"{Postmark.Url}\" /></appSettings>");
         }
 
-        [Fact(Skip = "waits for the SQL Server stand-in to compare bit columns with 0/1 (EF: int_draft_state = 0 gives: operator does not exist: integer = boolean)")]
+        [Fact]
         public void SendEmailSync_SendsAWaitingEmailToItsReceiversAndMarksThemSent()
         {
             var subject = "Faktura " + Guid.NewGuid().ToString("N");
@@ -91,7 +91,7 @@ namespace Melroro.Postmark.Tests
             }
         }
 
-        [Fact(Skip = "waits for the SQL Server stand-in to compare bit columns with 0/1 (EF: int_draft_state = 0 gives: operator does not exist: integer = boolean)")]
+        [Fact]
         public void SendEmailSync_MarksTheReceiversFailedWhenPostmarkRefusesTheEmail()
         {
             var subject = "Faktura " + Guid.NewGuid().ToString("N");

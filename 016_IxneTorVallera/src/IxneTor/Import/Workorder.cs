@@ -136,10 +136,9 @@ namespace IxneTor.Import
             finally
             {
                 // Both close calls run even after a failure. If the exception came from
-                // InitAPIInstance, ValleraAPI may not have been assigned yet, and there is no
-                // client to close.
+                // InitAPIInstance, ValleraAPI may not have been assigned yet.
                 this.CloseConnection();
-                this.ValleraAPI?.Client.Close();
+                this.ValleraAPI.Client.Close();
             }
         }
 

@@ -189,7 +189,7 @@ namespace GalleVik
                             // "&amp;" is passed through unchanged.
                             for (int j = 1; j < buffcharrep[k].Length; j++)
                             {
-                                if (i + j >= len || buffer[i + j] != buffcharrep[k][j])
+                                if (buffer[i + j] != buffcharrep[k][j])
                                 {
                                     builder.Append(buffcharrep[k]);
 

@@ -1,4 +1,3 @@
-Imports System.Linq
 Imports JalraTor
 Imports JalraTor.Models
 Imports AlvoRix.Dynamics.Nav.Actions

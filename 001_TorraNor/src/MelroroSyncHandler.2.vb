@@ -10,7 +10,7 @@ Partial Module MelroroSyncHandler
     Public Sub processExportQueue(objectTypes As Integer(), processEntry As Action)
         If Not externalSyncToProcessExists(CInt(rs1.Item("int_company"))) Then Exit Sub
         Dim sql As String = "select * from external_sync with (nolock) where time_completed is null and int_company = @int_company " &
-            "and int_objecttype in (" & Join(objectTypes.Select(Function(t) CStr(t)).ToArray(), ",") & ") " &
+            "and int_objecttype in (" & Join(objectTypes.Select(Function(t, n) "@t" & n).ToArray(), ",") & ") " &
             "and ( (isnull(int_attempts, 0) = 0) or " &
             "(isnull(int_attempts, 0) = 1 and datediff(second,time_executed, getdate()) > 600) or " &
             "(isnull(int_attempts, 0) = 2 and datediff(second,time_executed, getdate()) > 7200) or " &
@@ -18,6 +18,7 @@ Partial Module MelroroSyncHandler
             "and (isnull(int_attempts, 0) = 0 or isnull(int_noretry, 0) = 0) order by int_company, id"
         query = New SqlCommand(sql, conn2)
         query.Parameters.AddWithValue("@int_company", rs1.Item("int_company"))
+        For n As Integer = 0 To objectTypes.Length - 1 : query.Parameters.AddWithValue("@t" & n, objectTypes(n)) : Next
         rs2 = query.ExecuteReader()
         While rs2.Read()
             id = rs2.Item("id")

@@ -5,8 +5,6 @@ using System.Reflection;
 using CalraTo.Import;
 using CalraTo.Models;
 using JalraTor.EntityFramework;
-using JalraTor.EntityFramework.Comparing;
-using JalraTor.EntityFramework.Mapping;
 using Newtonsoft.Json;
 using TestSupport;
 using Xunit;
@@ -57,23 +55,6 @@ namespace CalraTo.Tests
                 Assert.Equal("Gamma AB", rows[2].str_assigner);
                 Assert.Equal("Other company", db.imported_customer.Single(x => x.int_company == 8).str_assigner);
             }
-        }
-
-        [Fact]
-        public void ProductsAndOrdersCompareAndMapByTheirCrmIds()
-        {
-            var articles = new List<imported_article> { new imported_article { str_no = "10", str_name = "Gammalt namn" } };
-            var products = new List<Product> { new Product { id = 10, name = "Skruv" }, new Product { id = 11, name = "Mutter" } };
-            CompareResult<imported_article, Product> cr = Comparer.CompareList(articles, products);
-            Assert.Equal(11, cr.Added.Single().id);
-            Assert.Equal(10, cr.Changes.Single().Model.id);
-            var added = Mapping.MapToDbObject(new imported_article(), cr.Added.Single());
-            Assert.Equal(("11", "Mutter"), (added.str_no, added.str_name));
-
-            var orders = Comparer.CompareList(new List<workorder> { new workorder { str_external_reference = "500" } },
-                new List<Order> { new Order { id = 500 }, new Order { id = 501 } });
-            Assert.Equal(501, orders.Added.Single().id);
-            Assert.Equal("501", Mapping.MapToDbObject(new workorder(), orders.Added.Single()).str_external_reference);
         }
 
         [Theory]

@@ -2,7 +2,7 @@ Imports System.Data.SqlClient
 
 ' The program's start-up reads and the dispatcher's loop against the SQL Server stand-in
 ' (stubs/SqlServer/standin.sh starts it; STANDIN_DSN overrides where it listens).
-Public Class DispatcherTests
+Partial Public Class DispatcherTests
 
     Private Shared ReadOnly Property Dsn As String
         Get
@@ -38,30 +38,41 @@ Public Class DispatcherTests
         Assert.Equal(1, CInt(Execute("select int_activity from external_sync_config where id = @p0", resync)))
     End Sub
 
-    <Fact>
-    Public Sub DispatcherRunsADueRowAndRecordsItsCompletion()
-        Dim group = New Random().Next(100000, 900000)
-        Dim company = CInt(Execute("insert into company (str_name) values ('Dispatcher test'); select scope_identity()"))
-        ' Due: active, never run, no time window; a resource type that no handler acts on.
-        Dim due = CInt(Execute("insert into external_sync_config (int_company, int_resourcetype, int_group, int_status, int_activity, int_interval, int_priority, " &
-                               "time_startafter, time_startbefore, time_resyncafter, time_resyncbefore, int_resyncinterval) " &
-                               "values (@p0, 9999, @p1, 1, 0, 3600, 0, '', '', '', '', 0); select scope_identity()", company, group))
-        ' Not due: ran a minute ago with an hour's interval.
-        Dim notDue = CInt(Execute("insert into external_sync_config (int_company, int_resourcetype, int_group, int_status, int_activity, int_interval, int_priority, " &
-                                  "time_startafter, time_startbefore, time_resyncafter, time_resyncbefore, int_resyncinterval, time_lastrun) " &
-                                  "values (@p0, 9999, @p1, 1, 0, 3600, 0, '', '', '', '', 0, dateadd(minute, -1, getdate())); select scope_identity()", company, group))
+    ''' <summary>A config row of the group that is due unless it ran at lastRun: active, no time window, an hour's
+    ''' interval. Parameters not given are empty, as the program's rows have them (the handlers read them as text).</summary>
+    Private Shared Function InsertConfigRow(company As Integer, group As Integer, resourceType As Integer, lastRun As Object, ParamArray parameters As String()) As Integer
+        Dim names = Enumerable.Range(1, 20).Select(Function(n) "str_parameter" & n).ToArray()
+        Dim values = Enumerable.Range(0, 20).Select(Function(i) If(i < parameters.Length, parameters(i), "")).ToArray()
+        Return CInt(Execute("insert into external_sync_config (int_company, int_resourcetype, int_group, int_status, int_activity, int_interval, int_priority, " &
+                            "time_startafter, time_startbefore, time_resyncafter, time_resyncbefore, int_resyncinterval, time_lastrun, " & String.Join(", ", names) & ") " &
+                            "values (@p0, @p1, @p2, 1, 0, 3600, 0, '', '', '', '', 0, @p3" & String.Concat(Enumerable.Range(4, 20).Select(Function(i) ", @p" & i)) & "); select scope_identity()",
+                            New Object() {company, resourceType, group, If(lastRun, DBNull.Value)}.Concat(values).ToArray()))
+    End Function
+
+    ''' <summary>Runs the dispatcher of the group on its own thread until the row's run is recorded as completed.</summary>
+    Private Shared Sub RunDispatcherUntilCompleted(group As Integer, configId As Integer, seconds As Integer)
         MelroroCommon.dsn = Dsn
         MelroroCommon.int_group = group
         Dim dispatcher As New Threading.Thread(AddressOf MelroroSyncHandler.syncHandler) With {.IsBackground = True}
         dispatcher.Start()
         Try
-            Dim deadline = Now.AddSeconds(30)
-            While IsDBNull(Execute("select time_lastruncompleted from external_sync_config where id = @p0", due)) AndAlso Now < deadline
+            Dim deadline = Now.AddSeconds(seconds)
+            While IsDBNull(Execute("select time_lastruncompleted from external_sync_config where id = @p0", configId)) AndAlso Now < deadline
                 Threading.Thread.Sleep(200)
             End While
         Finally
             dispatcher.Abort()
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub DispatcherRunsADueRowAndRecordsItsCompletion()
+        Dim group = New Random().Next(100000, 900000)
+        Dim company = CInt(Execute("insert into company (str_name) values ('Dispatcher test'); select scope_identity()"))
+        ' A resource type that no handler acts on; the second row ran a minute ago, so it is not due.
+        Dim due = InsertConfigRow(company, group, 9999, Nothing)
+        Dim notDue = InsertConfigRow(company, group, 9999, Now.AddMinutes(-1))
+        RunDispatcherUntilCompleted(group, due, 30)
         Assert.False(IsDBNull(Execute("select time_lastruncompleted from external_sync_config where id = @p0", due)))
         Assert.Equal(0, CInt(Execute("select int_activity from external_sync_config where id = @p0", due)))
         Assert.True(IsDBNull(Execute("select time_lastruncompleted from external_sync_config where id = @p0", notDue)))

@@ -77,26 +77,13 @@ Partial Public Class DispatcherTests
     Public Sub RapidMailAttachmentBecomesAMatterAndTheMailIsDeleted()
         Dim group = New Random().Next(100000, 900000)
         Dim company = CInt(Execute("insert into company (str_name) values ('Rapid test'); select scope_identity()"))
-        ' The unused parameters are empty, as the program's rows have them (the other handlers read them as text).
-        Dim unused = Enumerable.Range(5, 16).Select(Function(n) "str_parameter" & n).ToArray()
-        Dim config = CInt(Execute("insert into external_sync_config (int_company, int_resourcetype, int_group, int_status, int_activity, int_interval, int_priority, " &
-                                  "time_startafter, time_startbefore, time_resyncafter, time_resyncbefore, int_resyncinterval, str_parameter1, str_parameter2, str_parameter3, str_parameter4, " &
-                                  String.Join(", ", unused) & ") values (@p0, 13, @p1, 1, 0, 3600, 0, '', '', '', '', 0, '127.0.0.1', 'rapid', 'secret', 'Order@Example.com'" &
-                                  String.Concat(unused.Select(Function(n) ", ''")) & "); select scope_identity()", company, group))
+        Dim config = InsertConfigRow(company, group, 13, Nothing, "127.0.0.1", "rapid", "secret", "Order@Example.com")
         Dim listener As New TcpListener(IPAddress.Loopback, 110)
         listener.Start()
         Dim pop3 = Task.Run(Function() ServePop3(listener, {Mail("other@example.com", False), Mail("Orders <order@example.com>", True)}))
-        MelroroCommon.dsn = Dsn
-        MelroroCommon.int_group = group
-        Dim dispatcher As New Threading.Thread(AddressOf MelroroSyncHandler.syncHandler) With {.IsBackground = True}
-        dispatcher.Start()
         Try
-            Dim deadline = Now.AddSeconds(60)
-            While IsDBNull(Execute("select time_lastruncompleted from external_sync_config where id = @p0", config)) AndAlso Now < deadline
-                Threading.Thread.Sleep(200)
-            End While
+            RunDispatcherUntilCompleted(group, config, 60)
         Finally
-            dispatcher.Abort()
             listener.Stop()
         End Try
 

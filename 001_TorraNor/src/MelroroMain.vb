@@ -2,6 +2,8 @@ Imports System.Configuration
 Imports System.Data.SqlClient
 Imports System.Globalization
 Imports System.Threading
+Imports Mono.Unix
+Imports Mono.Unix.Native
 Imports Serilog
 
 Module MelroroMain
@@ -9,7 +11,7 @@ Module MelroroMain
     ''' <summary>
     ''' Reads the connection string "dsn" and the setting "int_group" from TorraNor.exe.config, and
     ''' runs the dispatcher and the report, cleaner, zip, PDF-merge and PDF-to-PNG loops each on its
-    ''' own thread, beside the e-mail threads, until Ctrl+C (SIGINT; under Mono only in a terminal).
+    ''' own thread, beside the e-mail threads, until it is told to stop (SIGTERM, or SIGINT from Ctrl+C).
     ''' Then it aborts the loops and exits.
     ''' </summary>
     Sub Main()
@@ -38,12 +40,8 @@ Module MelroroMain
         threads.ForEach(Sub(t) t.Start())
         Melroro.Postmark.Startup.Run(dsn)
 
-        Dim stopping As New ManualResetEvent(False)
-        AddHandler Console.CancelKeyPress, Sub(sender, e)
-                                               e.Cancel = True
-                                               stopping.Set()
-                                           End Sub
-        stopping.WaitOne()
+        ' Mono raises no event for SIGTERM, and for SIGINT only in a terminal; UnixSignal sees both.
+        UnixSignal.WaitAny({New UnixSignal(Signum.SIGTERM), New UnixSignal(Signum.SIGINT)})
         log("rekylservice stopping")
         threads.ForEach(Sub(t) t.Abort())
         threads.ForEach(Sub(t) t.Join(5000))

@@ -19,6 +19,11 @@ namespace MightyLittleGeodesy.Positions
             "PARAMETER[\"latitude_of_origin\",0],PARAMETER[\"central_meridian\",16.5],PARAMETER[\"scale_factor\",1]," +
             "PARAMETER[\"false_easting\",150000],PARAMETER[\"false_northing\",0],UNIT[\"metre\",1]]";
 
+        // Built once: the WKT and the projection never change between positions.
+        private static readonly MathTransform ToWgs84Transform = new CoordinateTransformationFactory()
+            .CreateFromCoordinateSystems((CoordinateSystem)new CoordinateSystemFactory().CreateFromWkt(Sweref99_16_30), GeographicCoordinateSystem.WGS84)
+            .MathTransform;
+
         public double Latitude { get; }
         public double Longitude { get; }
         public SWEREFProjection Projection { get; }
@@ -33,10 +38,7 @@ namespace MightyLittleGeodesy.Positions
 
         public WGS84Position ToWGS84()
         {
-            var grid = (CoordinateSystem)new CoordinateSystemFactory().CreateFromWkt(Sweref99_16_30);
-            var transform = new CoordinateTransformationFactory()
-                .CreateFromCoordinateSystems(grid, GeographicCoordinateSystem.WGS84).MathTransform;
-            (double lon, double lat) = transform.Transform(Longitude, Latitude);
+            (double lon, double lat) = ToWgs84Transform.Transform(Longitude, Latitude);
             return new WGS84Position(lat, lon);
         }
     }

@@ -17,7 +17,7 @@ Module MelroroSupplierinvoice
             Case Else
                 Exit Sub
         End Select
-        recordTimeSync()
+        UpdateSyncTime(esc.id)
     End Sub
 
     ''' <summary>

@@ -40,11 +40,4 @@ Partial Module MelroroSyncHandler
         rs2.Close()
     End Sub
 
-    ''' <summary>Stamps time_sync on the current config row after an import.</summary>
-    Public Sub recordTimeSync()
-        query = New SqlCommand("update external_sync_config set time_sync = getdate() where id = @id", conn2)
-        query.Parameters.AddWithValue("@id", rs1.Item("id"))
-        query.ExecuteNonQuery()
-    End Sub
-
 End Module

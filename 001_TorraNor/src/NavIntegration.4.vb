@@ -73,7 +73,7 @@ Partial Module NavIntegration
             Case Else
                 Exit Sub
         End Select
-        recordTimeSync()
+        UpdateSyncTime(rs1("id"))
     End Sub
 
     ''' <summary>

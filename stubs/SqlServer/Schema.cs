@@ -37,7 +37,6 @@ CREATE OR REPLACE FUNCTION compat.db_name() RETURNS text LANGUAGE sql AS 'SELECT
 CREATE OR REPLACE FUNCTION compat.space(integer) RETURNS text LANGUAGE sql AS $$SELECT repeat(' ', $1)$$;
 CREATE OR REPLACE FUNCTION compat.str(numeric) RETURNS text LANGUAGE sql AS 'SELECT round($1)::text';
 CREATE OR REPLACE FUNCTION compat.iif(boolean, anyelement, anyelement) RETURNS anyelement LANGUAGE sql AS 'SELECT CASE WHEN $1 THEN $2 ELSE $3 END';
-CREATE OR REPLACE FUNCTION compat.rowcount() RETURNS integer LANGUAGE sql AS 'SELECT 1';
 CREATE OR REPLACE FUNCTION compat.serverproperty(text) RETURNS text LANGUAGE sql AS
   $$SELECT CASE lower($1) WHEN 'engineedition' THEN '3' WHEN 'productversion' THEN '13.0.4001.0' WHEN 'edition' THEN 'Standard Edition' ELSE NULL END$$;
 CREATE OR REPLACE FUNCTION compat.scope_identity() RETURNS bigint LANGUAGE plpgsql AS
@@ -171,26 +170,14 @@ EXCEPTION WHEN duplicate_function THEN NULL; END $$;
             return sql.ToString();
         }
 
+        /// <summary>A column's type: the store type's PostgreSQL twin, with strings as citext (compared without regard to case).</summary>
         static string StoreType(XElement p)
         {
-            string type = ((string)p.Attribute("Type")).ToLowerInvariant().Split('(')[0];
-            switch (type)
-            {
-                case "int": return "integer";
-                case "bigint": return "bigint";
-                case "smallint": case "tinyint": return "smallint";
-                case "bit": return "boolean";
-                case "decimal": case "numeric":
-                    return "numeric(" + ((string)p.Attribute("Precision") ?? "18") + "," + ((string)p.Attribute("Scale") ?? "2") + ")";
-                case "money": case "smallmoney": return "numeric(19,4)";
-                case "float": return "double precision";
-                case "real": return "real";
-                case "datetime": case "datetime2": case "smalldatetime": case "date": case "datetimeoffset": return "timestamp";
-                case "time": return "time";
-                case "uniqueidentifier": return "uuid";
-                case "varbinary": case "binary": case "image": case "rowversion": case "timestamp": return "bytea";
-                default: return "citext";
-            }
+            string name = ((string)p.Attribute("Type")).Split('(')[0].ToLowerInvariant();
+            string args = name == "decimal" || name == "numeric"
+                ? "(" + ((string)p.Attribute("Precision") ?? "18") + "," + ((string)p.Attribute("Scale") ?? "2") + ")" : "";
+            string pg = Translator.PgType(name, args) ?? "text";
+            return pg == "text" ? "citext" : pg;
         }
     }
 }

@@ -20,6 +20,7 @@ namespace SqlServerStandIn
         readonly string pgConnectionString;
         NpgsqlConnection pg;
         NpgsqlTransaction transaction;
+        bool dateFirstSet;  // a SET LANGUAGE/DATEFIRST of this session, which a reset undoes
         long transactionId;
         static long nextTransactionId;
 
@@ -62,7 +63,8 @@ namespace SqlServerStandIn
         void Reset()
         {
             if (transaction != null) { try { transaction.Rollback(); } catch { } transaction = null; }
-            if (pg != null) Exec("SELECT set_config('compat.datefirst', '7', false)");
+            if (dateFirstSet) Exec("SELECT set_config('compat.datefirst', '7', false)");
+            dateFirstSet = false;
         }
 
         void PreLogin()
@@ -93,6 +95,7 @@ namespace SqlServerStandIn
             var r = new TdsReader(body);
             r.Int(); r.Int();
             int packetSize = r.Int();
+            bool packetSizeTaken = packetSize >= 512 && packetSize <= 32767;
             r.Position = 36 + 4 * 8; // after the offsets of HostName .. Language: the Database offset and length
             int dbOffset = r.UShort(), dbLength = r.UShort();
             string database = dbLength > 0 ? Encoding.Unicode.GetString(body, dbOffset, dbLength * 2) : "master";
@@ -112,14 +115,11 @@ namespace SqlServerStandIn
             w.EnvChange(1, database, "master");
             w.EnvChange(7, TokenWriter.Collation, new byte[0]);
             w.EnvChange(2, "us_english", "");
-            if (packetSize >= 512 && packetSize <= 32767)
-            {
-                w.EnvChange(4, packetSize.ToString(), "4096");
-            }
+            if (packetSizeTaken) w.EnvChange(4, packetSize.ToString(), "4096");
             w.LoginAck();
             w.Done(0xFD, 0, 0, 0);
             tds.Send(PacketType.Reply, w.ToArray());
-            if (packetSize >= 512 && packetSize <= 32767) tds.PacketSize = packetSize;
+            if (packetSizeTaken) tds.PacketSize = packetSize;
         }
 
         void Batch(byte[] body)
@@ -147,7 +147,7 @@ namespace SqlServerStandIn
                 {
                     string name = r.BVarChar();
                     r.Byte(); // status
-                    object value = ParameterReader.Read(r, out _);
+                    object value = ParameterReader.Read(r);
                     values.Add((name, value));
                 }
             }
@@ -215,6 +215,7 @@ namespace SqlServerStandIn
             using (var cmd = new NpgsqlCommand(sql, pg)) cmd.ExecuteNonQuery();
         }
 
+        static readonly bool Trace = Environment.GetEnvironmentVariable("STANDIN_TRACE") == "1";
         static readonly Regex VariablePattern = new Regex(@"@(p_[A-Za-z0-9_]+)");
 
         /// <summary>Runs every statement of the text; each result set or row count becomes tokens, the last DONE
@@ -229,7 +230,7 @@ namespace SqlServerStandIn
                 w.Done(doneToken, TokenWriter.DoneError, 0, 0);
                 return;
             }
-            if (Environment.GetEnvironmentVariable("STANDIN_TRACE") == "1")
+            if (Trace)
                 Console.WriteLine("T-SQL: " + sql + "\n  PG: " + string.Join(" ;; ", statements.Select(s => s.Sql ?? ("SET " + s.SetOption))));
             if (statements.Count == 0) { w.Done(doneToken, 0, 0, 0); return; }
             for (int i = 0; i < statements.Count; i++)
@@ -249,6 +250,7 @@ namespace SqlServerStandIn
                         {
                             Exec("SELECT set_config('compat.datefirst', '" + int.Parse(st.SetValue.Trim()) + "', false)");
                         }
+                        dateFirstSet |= st.SetOption == "LANGUAGE" || st.SetOption == "DATEFIRST";
                         w.Done(doneToken, more, 0xBE, 0);
                         continue;
                     }
@@ -259,7 +261,7 @@ namespace SqlServerStandIn
                     var pgError = ex as PostgresException;
                     int number = pgError == null ? 50000 : pgError.SqlState == "23505" ? 2627 : pgError.SqlState == "42P01" ? 208 : pgError.SqlState == "42703" ? 207 : pgError.SqlState == "23502" ? 515 : pgError.SqlState == "57014" ? 0 : 50000;
                     string message = pgError != null ? pgError.MessageText : ex.Message;
-                    if (Environment.GetEnvironmentVariable("STANDIN_TRACE") == "1") Console.WriteLine("  ERROR: " + message + " in " + st.Sql);
+                    if (Trace) Console.WriteLine("  ERROR: " + message + " in " + st.Sql);
                     if (transaction != null && transaction.IsCompleted) transaction = null;
                     w.Error(number, message);
                     w.Done(doneToken, TokenWriter.DoneError, 0, 0);
@@ -303,10 +305,10 @@ namespace SqlServerStandIn
                             w.Done(doneToken, more | TokenWriter.DoneCount, 0xC1, rows.Count);
                         }
                     } while (reader.NextResult());
-                    if (reader.FieldCount == 0 || st.Verb != "SELECT")
+                    if (reader.FieldCount == 0)
                     {
                         int curCmd = st.Verb == "INSERT" ? 0xC3 : st.Verb == "UPDATE" ? 0xC5 : st.Verb == "DELETE" ? 0xC4 : 0xC1;
-                        if (reader.FieldCount == 0) w.Done(doneToken, more | TokenWriter.DoneCount, curCmd, Math.Max(0, reader.RecordsAffected));
+                        w.Done(doneToken, more | TokenWriter.DoneCount, curCmd, Math.Max(0, reader.RecordsAffected));
                     }
                 }
             }

@@ -93,7 +93,6 @@ namespace SqlServerStandIn
         public byte[] Bytes(int n) { var v = new byte[n]; Buffer.BlockCopy(data, Position, v, 0, n); Position += n; return v; }
         public string Unicode(int chars) { var v = Encoding.Unicode.GetString(data, Position, chars * 2); Position += chars * 2; return v; }
         public string BVarChar() => Unicode(Byte());
-        public string UsVarChar() => Unicode(UShort());
 
         /// <summary>Skips ALL_HEADERS (transaction descriptor etc.) at the start of a request.</summary>
         public void SkipAllHeaders()
@@ -127,7 +126,6 @@ namespace SqlServerStandIn
         readonly BinaryWriter w;
         public TokenWriter() { w = new BinaryWriter(buffer, Encoding.Unicode); }
         public byte[] ToArray() => buffer.ToArray();
-        public long Length => buffer.Length;
 
         public void Byte(byte b) => w.Write(b);
         public void UShort(int v) => w.Write((ushort)v);
@@ -267,17 +265,17 @@ namespace SqlServerStandIn
     /// <summary>Reads the TYPE_INFO and value of one RPC parameter into a CLR value.</summary>
     static class ParameterReader
     {
-        public static object Read(TdsReader r, out string typeName)
+        public static object Read(TdsReader r)
         {
             byte type = r.Byte();
             switch (type)
             {
-                case 0x26: { r.Byte(); typeName = "int"; int n = r.Byte(); if (n == 0) return null; return n == 1 ? (object)(int)r.Byte() : n == 2 ? (object)(int)(short)r.UShort() : n == 4 ? (object)r.Int() : r.Long(); }
-                case 0x68: { r.Byte(); typeName = "bit"; int n = r.Byte(); if (n == 0) return null; return r.Byte() != 0; }
-                case 0x6D: { r.Byte(); typeName = "float"; int n = r.Byte(); if (n == 0) return null; return n == 4 ? (double)BitConverter.ToSingle(r.Bytes(4), 0) : BitConverter.ToDouble(r.Bytes(8), 0); }
+                case 0x26: { r.Byte(); int n = r.Byte(); if (n == 0) return null; return n == 1 ? (object)(int)r.Byte() : n == 2 ? (object)(int)(short)r.UShort() : n == 4 ? (object)r.Int() : r.Long(); }
+                case 0x68: { r.Byte(); int n = r.Byte(); if (n == 0) return null; return r.Byte() != 0; }
+                case 0x6D: { r.Byte(); int n = r.Byte(); if (n == 0) return null; return n == 4 ? (double)BitConverter.ToSingle(r.Bytes(4), 0) : BitConverter.ToDouble(r.Bytes(8), 0); }
                 case 0x6A: case 0x6C:
                     {
-                        r.Byte(); r.Byte(); byte scale = r.Byte(); typeName = "decimal";
+                        r.Byte(); r.Byte(); byte scale = r.Byte();
                         int n = r.Byte(); if (n == 0) return null;
                         bool positive = r.Byte() == 1;
                         var mag = r.Bytes(n - 1);
@@ -286,68 +284,74 @@ namespace SqlServerStandIn
                         for (int i = 0; i < scale; i++) d /= 10m;
                         return positive ? d : -d;
                     }
-                case 0x6E: { r.Byte(); typeName = "decimal"; int n = r.Byte(); if (n == 0) return null; if (n == 4) return r.Int() / 10000m; long hi = (uint)r.Int(); long lo = (uint)r.Int(); return ((hi << 32) | lo) / 10000m; }
+                case 0x6E: { r.Byte(); int n = r.Byte(); if (n == 0) return null; if (n == 4) return r.Int() / 10000m; long hi = (uint)r.Int(); long lo = (uint)r.Int(); return ((hi << 32) | lo) / 10000m; }
                 case 0x6F:
                     {
-                        r.Byte(); typeName = "datetime"; int n = r.Byte(); if (n == 0) return null;
+                        r.Byte(); int n = r.Byte(); if (n == 0) return null;
                         if (n == 4) { int d = r.UShort(); int m = r.UShort(); return new DateTime(1900, 1, 1).AddDays(d).AddMinutes(m); }
-                        int days = r.Int(); uint ticks = (uint)r.Int();
-                        return new DateTime(1900, 1, 1).AddDays(days).AddTicks((long)Math.Round(ticks * (TimeSpan.TicksPerSecond / 300.0)));
+                        return DateTime1900(r);
                     }
-                case 0x28: { typeName = "date"; int n = r.Byte(); if (n == 0) return null; return new DateTime(1, 1, 1).AddDays(Days(r)); }
-                case 0x29: { byte scale = r.Byte(); typeName = "time"; int n = r.Byte(); if (n == 0) return null; return TimeSpan.FromTicks(TimeTicks(r, n, scale)); }
+                case 0x28: { int n = r.Byte(); if (n == 0) return null; return new DateTime(1, 1, 1).AddDays(Days(r)); }
+                case 0x29: { byte scale = r.Byte(); int n = r.Byte(); if (n == 0) return null; return TimeSpan.FromTicks(TimeTicks(r, n, scale)); }
                 case 0x2A:
                     {
-                        byte scale = r.Byte(); typeName = "datetime"; int n = r.Byte(); if (n == 0) return null;
+                        byte scale = r.Byte(); int n = r.Byte(); if (n == 0) return null;
                         long t = TimeTicks(r, n - 3, scale);
                         return new DateTime(1, 1, 1).AddDays(Days(r)).AddTicks(t);
                     }
                 case 0x2B:
                     {
-                        byte scale = r.Byte(); typeName = "datetime"; int n = r.Byte(); if (n == 0) return null;
+                        byte scale = r.Byte(); int n = r.Byte(); if (n == 0) return null;
                         long t = TimeTicks(r, n - 5, scale);
                         var utc = new DateTime(1, 1, 1).AddDays(Days(r)).AddTicks(t);
                         short offset = (short)r.UShort();
                         return utc.AddMinutes(offset);
                     }
-                case 0x24: { r.Byte(); typeName = "uuid"; int n = r.Byte(); if (n == 0) return null; return new Guid(r.Bytes(16)); }
+                case 0x24: { r.Byte(); int n = r.Byte(); if (n == 0) return null; return new Guid(r.Bytes(16)); }
                 case 0xE7: case 0xEF: case 0xA7: case 0xAF:
                     {
-                        int max = r.UShort(); r.Bytes(5); typeName = "text";
+                        int max = r.UShort(); r.Bytes(5);
                         bool unicode = type == 0xE7 || type == 0xEF;
                         byte[] b;
                         if (max == 0xFFFF) b = r.Plp();
                         else { int n = r.UShort(); b = n == 0xFFFF ? null : r.Bytes(n); }
-                        if (b == null) return null;
-                        return unicode ? Encoding.Unicode.GetString(b) : Encoding.GetEncoding(1252).GetString(b);
+                        return b == null ? null : Text(b, unicode);
                     }
                 case 0xA5: case 0xAD:
                     {
-                        int max = r.UShort(); typeName = "bytea";
+                        int max = r.UShort();
                         if (max == 0xFFFF) return r.Plp();
                         int n = r.UShort(); return n == 0xFFFF ? null : r.Bytes(n);
                     }
-                case 0x38: typeName = "int"; return r.Int();
-                case 0x7F: typeName = "int"; return r.Long();
-                case 0x34: typeName = "int"; return (int)(short)r.UShort();
-                case 0x30: typeName = "int"; return (int)r.Byte();
-                case 0x32: typeName = "bit"; return r.Byte() != 0;
-                case 0x3E: typeName = "float"; return BitConverter.ToDouble(r.Bytes(8), 0);
-                case 0x3D: { typeName = "datetime"; int days = r.Int(); uint ticks = (uint)r.Int(); return new DateTime(1900, 1, 1).AddDays(days).AddTicks((long)Math.Round(ticks * (TimeSpan.TicksPerSecond / 300.0))); }
+                case 0x38: return r.Int();
+                case 0x7F: return r.Long();
+                case 0x34: return (int)(short)r.UShort();
+                case 0x30: return (int)r.Byte();
+                case 0x32: return r.Byte() != 0;
+                case 0x3E: return BitConverter.ToDouble(r.Bytes(8), 0);
+                case 0x3D: return DateTime1900(r);
                 case 0x63: case 0x23: case 0x22:
                     {
                         // NTEXT/TEXT/IMAGE: SqlClient sends long strings so
-                        r.Int(); if (type != 0x22) r.Bytes(5); typeName = type == 0x22 ? "bytea" : "text";
+                        r.Int(); if (type != 0x22) r.Bytes(5);
                         int n = r.Int(); if (n == -1) return null;
                         var b = r.Bytes(n);
-                        return type == 0x22 ? (object)b : type == 0x63 ? Encoding.Unicode.GetString(b) : Encoding.GetEncoding(1252).GetString(b);
+                        return type == 0x22 ? (object)b : Text(b, type == 0x63);
                     }
-                case 0x1F: typeName = "text"; return null;
+                case 0x1F: return null;
                 default: throw new NotSupportedException("parameter type 0x" + type.ToString("X2"));
             }
         }
 
         static byte[] Concat(byte[] a, byte[] b) { var c = new byte[a.Length + b.Length]; a.CopyTo(c, 0); b.CopyTo(c, a.Length); return c; }
+        static string Text(byte[] b, bool unicode) => unicode ? Encoding.Unicode.GetString(b) : Encoding.GetEncoding(1252).GetString(b);
+
+        /// <summary>DATETIME: days since 1900-01-01, then 1/300 seconds since midnight.</summary>
+        static DateTime DateTime1900(TdsReader r)
+        {
+            int days = r.Int(); uint ticks = (uint)r.Int();
+            return new DateTime(1900, 1, 1).AddDays(days).AddTicks((long)Math.Round(ticks * (TimeSpan.TicksPerSecond / 300.0)));
+        }
         static int Days(TdsReader r) { var b = r.Bytes(3); return b[0] | (b[1] << 8) | (b[2] << 16); }
         static long TimeTicks(TdsReader r, int n, byte scale)
         {

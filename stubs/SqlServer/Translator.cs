@@ -157,10 +157,8 @@ namespace SqlServerStandIn
             var statements = new List<Statement>();
             foreach (var raw in Split(Tokenize(sql)))
             {
-                var tokens = raw.Where(t => true).ToList();
-                var first = tokens.FirstOrDefault(t => t.Kind != TokenKind.Space);
-                var words = tokens.Where(t => t.Kind != TokenKind.Space).ToList();
-                var st = new Statement { Verb = first?.Text.ToUpperInvariant() };
+                var words = raw.Where(t => t.Kind != TokenKind.Space).ToList();
+                var st = new Statement { Verb = words.FirstOrDefault()?.Text.ToUpperInvariant() };
                 if (st.Verb == "SET" && words.Count >= 2 && words[1].Kind == TokenKind.Word)
                 {
                     st.SetOption = words[1].Text.ToUpperInvariant();
@@ -168,8 +166,7 @@ namespace SqlServerStandIn
                     statements.Add(st);
                     continue;
                 }
-                tokens = Rewrite(tokens);
-                st.Sql = string.Concat(tokens.Select(t => t.Text)).Trim();
+                st.Sql = string.Concat(Rewrite(raw).Select(t => t.Text)).Trim();
                 statements.Add(st);
             }
             return statements;
@@ -207,8 +204,14 @@ namespace SqlServerStandIn
         static string MapType(List<Token> type)
         {
             var words = type.Where(x => x.Kind != TokenKind.Space).ToList();
-            string name = words.Count > 0 ? words[0].Text.ToLowerInvariant() : "text";
-            string args = string.Concat(words.Skip(1).Select(x => x.Text));
+            string name = words.Count > 0 ? words[0].Text : "text", args = string.Concat(words.Skip(1).Select(x => x.Text));
+            return PgType(name, args) ?? name.ToLowerInvariant() + args;
+        }
+
+        /// <summary>The PostgreSQL type of a SQL Server type name and its arguments, e.g. ("decimal", "(18,2)"); null for a name it does not know.</summary>
+        public static string PgType(string name, string args)
+        {
+            name = name.ToLowerInvariant();
             switch (name)
             {
                 case "varchar": case "nvarchar": case "char": case "nchar": case "text": case "ntext": case "sysname": return "text";
@@ -218,13 +221,14 @@ namespace SqlServerStandIn
                 case "bit": return "boolean";
                 case "decimal": case "numeric": return "numeric" + args;
                 case "money": case "smallmoney": return "numeric(19,4)";
-                case "float": case "real": return "double precision";
-                case "datetime": case "datetime2": case "smalldatetime": return "timestamp";
+                case "float": return "double precision";
+                case "real": return "real";
+                case "datetime": case "datetime2": case "smalldatetime": case "datetimeoffset": return "timestamp";
                 case "date": return "date";
                 case "time": return "time";
                 case "uniqueidentifier": return "uuid";
-                case "varbinary": case "binary": case "image": return "bytea";
-                default: return name + args;
+                case "varbinary": case "binary": case "image": case "rowversion": case "timestamp": return "bytea";
+                default: return null;
             }
         }
 
@@ -243,7 +247,12 @@ namespace SqlServerStandIn
                 {
                     string v = tok.Text.ToLowerInvariant();
                     if (v == "@@identity") { o.Add(new Token(TokenKind.Word, "scope_identity()")); continue; }
-                    if (v == "@@rowcount") { o.Add(new Token(TokenKind.Word, "compat.rowcount()")); continue; }
+                    if (v == "@@rowcount")
+                    {
+                        // EF's insert reads "WHERE @@ROWCOUNT > 0 AND ...": the INSERT before it has either inserted or thrown.
+                        int a = NextNonSpace(t, i), b = NextNonSpace(t, a), c = NextNonSpace(t, b);
+                        if (c < t.Count && t[a].IsSymbol(">") && t[b].Text == "0" && t[c].Is("AND")) { i = c; continue; }
+                    }
                     o.Add(new Token(TokenKind.Variable, "@p_" + tok.Text.Substring(1))); // EF names them @0, @1 ...
                     continue;
                 }
@@ -329,7 +338,6 @@ namespace SqlServerStandIn
                         o.Add(tok); o.Add(new Token(TokenKind.Word, tok.Is("INSERT") ? " INTO" : " FROM"));
                         continue;
                     }
-                    if (tok.Is("NOLOCK") || tok.Is("ROWLOCK") || tok.Is("READPAST") || tok.Is("UPDLOCK")) { o.Add(tok); continue; }
                 }
                 if (tok.IsSymbol("(") && IsBareHint(t, i))
                 {
@@ -337,19 +345,6 @@ namespace SqlServerStandIn
                     continue;
                 }
                 o.Add(tok);
-            }
-            // "WHERE @@ROWCOUNT > 0 AND" in EF's insert: the INSERT before it has either inserted or thrown.
-            var text = o;
-            for (int k = 0; k + 4 < text.Count; k++)
-            {
-                if (text[k].Text == "compat.rowcount()")
-                {
-                    int a = NextNonSpace(text, k), b = NextNonSpace(text, a), c = NextNonSpace(text, b);
-                    if (a < text.Count && text[a].IsSymbol(">") && b < text.Count && text[b].Text == "0" && c < text.Count && text[c].Is("AND"))
-                    {
-                        text.RemoveRange(k, c - k + 1);
-                    }
-                }
             }
             return o;
         }

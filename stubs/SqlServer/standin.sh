@@ -9,6 +9,7 @@ root=$(cd "$here/../.." && pwd)
 pgport=${STANDIN_PG_PORT:-54329}
 port=${STANDIN_PORT:-14330}
 data=${STANDIN_DATA:-/tmp/sqlserver-standin}
+listening() { (exec 3<>"/dev/tcp/127.0.0.1/$port") 2>/dev/null; }
 as_pg() { if [ "$(id -u)" = 0 ]; then runuser -u postgres -- "$@"; else "$@"; fi; }
 
 if ! ls /usr/lib/postgresql/*/bin/pg_ctl >/dev/null 2>&1; then
@@ -34,10 +35,10 @@ psql -h 127.0.0.1 -p "$pgport" -U postgres -tAc "SELECT 1 FROM pg_database WHERE
 
 exe="$here/bin/Debug/net48/SqlServerStandIn.exe"
 [ -f "$exe" ] || dotnet build "$here/SqlServer.csproj" -v q >/dev/null
-if ! (exec 3<>/dev/tcp/127.0.0.1/$port) 2>/dev/null; then
+if ! listening; then
   nohup mono "$exe" "$port" "Host=127.0.0.1;Port=$pgport;Username=postgres;Database=melroro" \
     "$root/008_JalraTorEntityFramework/src/JalraTorModel.ssdl" > "$data/standin.log" 2>&1 &
-  for _ in $(seq 1 60); do (exec 3<>/dev/tcp/127.0.0.1/$port) 2>/dev/null && break; sleep 0.5; done
+  for _ in $(seq 1 60); do listening && break; sleep 0.5; done
 fi
-(exec 3<>/dev/tcp/127.0.0.1/$port) 2>/dev/null || { cat "$data/standin.log"; echo "the stand-in did not start" >&2; exit 1; }
+listening || { cat "$data/standin.log"; echo "the stand-in did not start" >&2; exit 1; }
 echo "SQL Server stand-in on 127.0.0.1,$port (log: $data/standin.log)"

@@ -14,23 +14,23 @@ namespace PostmarkDotNet
 {
     public class PostmarkClient
     {
-        private readonly string _serverToken;
         private readonly string _apiBaseUri;
-        private readonly TimeSpan _timeout;
+        // One HTTP client for every request of this client: the token, timeout and Accept header are the same for all.
+        private readonly HttpClient _client;
 
         public PostmarkClient(string serverToken, string apiBaseUri = "https://api.postmarkapp.com", int requestTimeoutInSeconds = 30)
         {
-            _serverToken = serverToken;
             _apiBaseUri = apiBaseUri.TrimEnd('/');
-            _timeout = TimeSpan.FromSeconds(requestTimeoutInSeconds);
+            _client = new HttpClient { Timeout = TimeSpan.FromSeconds(requestTimeoutInSeconds) };
+            _client.DefaultRequestHeaders.Accept.Add(new MediaTypeWithQualityHeaderValue("application/json"));
+            _client.DefaultRequestHeaders.Add("X-Postmark-Server-Token", serverToken);
         }
 
         /// <summary>POST /email. HTTP errors come back as the response's status, not as exceptions.</summary>
         public async Task<PostmarkResponse> SendMessageAsync(PostmarkMessage message)
         {
             var json = JsonConvert.SerializeObject(message, new JsonSerializerSettings { NullValueHandling = NullValueHandling.Ignore });
-            using (var client = CreateHttpClient())
-            using (var reply = await client.PostAsync(_apiBaseUri + "/email", new StringContent(json, Encoding.UTF8, "application/json")).ConfigureAwait(false))
+            using (var reply = await _client.PostAsync(_apiBaseUri + "/email", new StringContent(json, Encoding.UTF8, "application/json")).ConfigureAwait(false))
             {
                 var body = await reply.Content.ReadAsStringAsync().ConfigureAwait(false);
                 PostmarkResponse response;
@@ -65,22 +65,13 @@ namespace PostmarkDotNet
                 .Where(p => p.Value != null)
                 .Select(p => p.Key + "=" + Uri.EscapeDataString(p.Value is bool ? p.Value.ToString().ToLowerInvariant() : p.Value.ToString())));
             var uri = _apiBaseUri + apiPath + (query.Length > 0 ? "?" + query : "");
-            using (var client = CreateHttpClient())
-            using (var reply = await client.SendAsync(new HttpRequestMessage(verb ?? HttpMethod.Get, uri)).ConfigureAwait(false))
+            using (var reply = await _client.SendAsync(new HttpRequestMessage(verb ?? HttpMethod.Get, uri)).ConfigureAwait(false))
             {
                 var body = await reply.Content.ReadAsStringAsync().ConfigureAwait(false);
                 if (!reply.IsSuccessStatusCode)
                     throw new HttpRequestException(string.Format("Postmark answered {0}: {1}", (int)reply.StatusCode, body));
                 return JsonConvert.DeserializeObject<TResponse>(body);
             }
-        }
-
-        private HttpClient CreateHttpClient()
-        {
-            var client = new HttpClient { Timeout = _timeout };
-            client.DefaultRequestHeaders.Accept.Add(new MediaTypeWithQualityHeaderValue("application/json"));
-            client.DefaultRequestHeaders.Add("X-Postmark-Server-Token", _serverToken);
-            return client;
         }
     }
 }

@@ -34,8 +34,8 @@ psql -h 127.0.0.1 -p "$pgport" -U postgres -tAc "SELECT 1 FROM pg_database WHERE
   psql -h 127.0.0.1 -p "$pgport" -U postgres -qc "CREATE DATABASE melroro"
 
 exe="$here/bin/Debug/net48/SqlServerStandIn.exe"
-[ -f "$exe" ] || dotnet build "$here/SqlServer.csproj" -v q >/dev/null
 if ! listening; then
+  dotnet build "$here/SqlServer.csproj" -v q -nologo >/dev/null
   nohup mono "$exe" "$port" "Host=127.0.0.1;Port=$pgport;Username=postgres;Database=melroro" \
     "$root/008_JalraTorEntityFramework/src/JalraTorModel.ssdl" > "$data/standin.log" 2>&1 &
   for _ in $(seq 1 60); do listening && break; sleep 0.5; done

@@ -52,12 +52,10 @@ namespace PostmarkDotNet
         public int ErrorCode { get; set; }
         public Guid MessageID { get; set; }
         public DateTime SubmittedAt { get; set; }
-        public string To { get; set; }
     }
 
     public class PostmarkBounces
     {
-        public int TotalCount { get; set; }
         public List<PostmarkBounce> Bounces { get; set; }
     }
 

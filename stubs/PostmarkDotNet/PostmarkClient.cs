@@ -56,16 +56,16 @@ namespace PostmarkDotNet
         }
 
         /// <summary>
-        /// Sends a request without a body; the parameters that are not null go into the query string.
+        /// Sends a GET request; the parameters that are not null go into the query string.
         /// A reply that is not a success throws an HttpRequestException with the status and body.
         /// </summary>
-        protected async Task<TResponse> ProcessNoBodyRequestAsync<TResponse>(string apiPath, IDictionary<string, object> parameters = null, HttpMethod verb = null)
+        protected async Task<TResponse> ProcessNoBodyRequestAsync<TResponse>(string apiPath, IDictionary<string, object> parameters)
         {
-            var query = string.Join("&", (parameters ?? new Dictionary<string, object>())
+            var query = string.Join("&", parameters
                 .Where(p => p.Value != null)
                 .Select(p => p.Key + "=" + Uri.EscapeDataString(p.Value is bool ? p.Value.ToString().ToLowerInvariant() : p.Value.ToString())));
             var uri = _apiBaseUri + apiPath + (query.Length > 0 ? "?" + query : "");
-            using (var reply = await _client.SendAsync(new HttpRequestMessage(verb ?? HttpMethod.Get, uri)).ConfigureAwait(false))
+            using (var reply = await _client.GetAsync(uri).ConfigureAwait(false))
             {
                 var body = await reply.Content.ReadAsStringAsync().ConfigureAwait(false);
                 if (!reply.IsSuccessStatusCode)

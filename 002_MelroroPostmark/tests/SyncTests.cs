@@ -9,6 +9,7 @@ using Melroro.Postmark.SendEmail;
 using Melroro.Tests;
 using Newtonsoft.Json.Linq;
 using Xunit;
+using static JalraTor.EntityFramework.Tests.StandIn;
 
 namespace Melroro.Postmark.Tests
 {
@@ -18,9 +19,6 @@ namespace Melroro.Postmark.Tests
     /// </summary>
     public class SyncTests
     {
-        private static string Dsn => Environment.GetEnvironmentVariable("STANDIN_DSN")
-            ?? "Data Source=127.0.0.1,14330;Initial Catalog=melroro;User ID=sa;Password=standin";
-
         private static int AddEmail(string subject, string externalId, int status, params string[] receivers)
         {
             using (var db = Entities.ConnectToSqlServer(Dsn))

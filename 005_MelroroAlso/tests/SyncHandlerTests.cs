@@ -3,6 +3,7 @@ using System.Linq;
 using JalraTor.EntityFramework;
 using Melroro.Tests;
 using Xunit;
+using static JalraTor.EntityFramework.Tests.StandIn;
 
 namespace Melroro.Also.Tests
 {
@@ -12,9 +13,6 @@ namespace Melroro.Also.Tests
         // Effort hooks into EF's configuration when it first loads, which must come before EF's first
         // use here, as the Effort tests of this assembly may run at the same time.
         static SyncHandlerTests() => System.Runtime.CompilerServices.RuntimeHelpers.RunClassConstructor(typeof(Effort.DbConnectionFactory).TypeHandle);
-
-        private static string Dsn => Environment.GetEnvironmentVariable("STANDIN_DSN")
-            ?? "Data Source=127.0.0.1,14330;Initial Catalog=melroro;User ID=sa;Password=standin";
 
         [Fact]
         public void Run_StoresTheNewChargeAsAManualLineAndAsksTheWebAppToPriceIt()

@@ -3,15 +3,13 @@ using System.Linq;
 using JalraTor.EntityFramework;
 using Melroro.Tests;
 using Xunit;
+using static JalraTor.EntityFramework.Tests.StandIn;
 
 namespace Melroro.EmailSender.Tests
 {
     /// <summary>The job as the program starts it, on the SQL Server stand-in (stubs/SqlServer/standin.sh).</summary>
     public class SyncHandlerTests
     {
-        private static string Dsn => Environment.GetEnvironmentVariable("STANDIN_DSN")
-            ?? "Data Source=127.0.0.1,14330;Initial Catalog=melroro;User ID=sa;Password=standin";
-
         [Fact]
         public void Run_QueuesTheConfiguredEmailWithItsDownloadedAttachment()
         {

@@ -6,6 +6,7 @@ using JalraTor.EntityFramework;
 using Newtonsoft.Json;
 using TestSupport;
 using Xunit;
+using static JalraTor.EntityFramework.Tests.StandIn;
 
 namespace CalraTo.Tests
 {
@@ -19,9 +20,6 @@ namespace CalraTo.Tests
     {
         // Effort hooks into EF's configuration when it first loads, which must come before EF's first use here.
         static StandInJobTests() => System.Runtime.CompilerServices.RuntimeHelpers.RunClassConstructor(typeof(Effort.DbConnectionFactory).TypeHandle);
-
-        private static string Dsn => Environment.GetEnvironmentVariable("STANDIN_DSN")
-            ?? "Data Source=127.0.0.1,14330;Initial Catalog=melroro;User ID=sa;Password=standin";
 
         private readonly int company = new Random().Next(100000, 900000);
         private readonly Dictionary<string, object> answers = new Dictionary<string, object>();

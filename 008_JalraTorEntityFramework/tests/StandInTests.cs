@@ -2,6 +2,7 @@ using System;
 using System.Data.SqlClient;
 using System.Linq;
 using Xunit;
+using static JalraTor.EntityFramework.Tests.StandIn;
 
 namespace JalraTor.EntityFramework.Tests
 {
@@ -13,9 +14,6 @@ namespace JalraTor.EntityFramework.Tests
     {
         // Effort hooks into EF's configuration when it first loads, which must come before EF's first use here.
         static StandInTests() => System.Runtime.CompilerServices.RuntimeHelpers.RunClassConstructor(typeof(Effort.DbConnectionFactory).TypeHandle);
-
-        public static string Dsn => Environment.GetEnvironmentVariable("STANDIN_DSN")
-            ?? "Data Source=127.0.0.1,14330;Initial Catalog=melroro;User ID=sa;Password=standin";
 
         [Fact]
         public void ConnectToSqlServer_inserts_reads_and_saves_an_external_sync_config_row()

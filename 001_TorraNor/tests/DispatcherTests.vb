@@ -4,23 +4,6 @@ Imports System.Data.SqlClient
 ' (stubs/SqlServer/standin.sh starts it; STANDIN_DSN overrides where it listens).
 Partial Public Class DispatcherTests
 
-    Private Shared ReadOnly Property Dsn As String
-        Get
-            Return If(Environment.GetEnvironmentVariable("STANDIN_DSN"), "Data Source=127.0.0.1,14330;Initial Catalog=melroro;User ID=sa;Password=standin")
-        End Get
-    End Property
-
-    Private Shared Function Execute(sql As String, ParamArray values As Object()) As Object
-        Using conn As New SqlConnection(Dsn)
-            conn.Open()
-            Dim cmd As New SqlCommand(sql, conn)
-            For i = 0 To values.Length - 1
-                cmd.Parameters.AddWithValue("@p" & i, values(i))
-            Next
-            Return cmd.ExecuteScalar()
-        End Using
-    End Function
-
     <Fact>
     Public Sub ReadSystemConfigurationLoadsTheSettingsAndResetMarksTheGroupIdle()
         Execute("delete from meta_setting where str_property in ('system_name', 'sync_debug', 'admin_email')")

@@ -6,12 +6,6 @@ Imports System.Data.SqlClient
 Public Class StandInTests
     Implements IDisposable
 
-    Private Shared ReadOnly Property Dsn As String
-        Get
-            Return If(Environment.GetEnvironmentVariable("STANDIN_DSN"), "Data Source=127.0.0.1,14330;Initial Catalog=melroro;User ID=sa;Password=standin")
-        End Get
-    End Property
-
     Private ReadOnly rowConnection As New SqlConnection(Dsn)
     Private ReadOnly company As Integer = New Random().Next(100000, 900000)
 
@@ -39,13 +33,6 @@ Public Class StandInTests
         MelroroCommon.rs1 = New SqlCommand("select * from external_sync_config where id = " & id, rowConnection).ExecuteReader()
         MelroroCommon.rs1.Read()
         Return id
-    End Function
-
-    Private Function Scalar(sql As String) As Object
-        Using conn As New SqlConnection(Dsn)
-            conn.Open()
-            Return New SqlCommand(sql, conn).ExecuteScalar()
-        End Using
     End Function
 
     ''' <summary>The rows of a query, their fields joined by "|" (numbers and dates as Swedish text).</summary>
@@ -99,7 +86,7 @@ Public Class StandInTests
 
             ' Without digits for segment 0 it comes from the project with the other two segments.
             Dim second = New Random().Next(10, 99)
-            Scalar($"insert into project (int_project0, int_project1, int_project2) values (77, {second}, 4321)")
+            Execute($"insert into project (int_project0, int_project1, int_project2) values (77, {second}, 4321)")
             MelroroCommon.project_format_0_length = 0
             Assert.Equal(77, MelroroCommon.getProjectSegments($"{second}4321", 0))
         Finally
@@ -131,9 +118,9 @@ Public Class StandInTests
             NavIntegration.SyncHandlerNav()
             Await served
 
-            Assert.Equal(2, CInt(Scalar($"select count(*) from imported_supplier where int_company = {company}")))
-            Assert.Equal("Rör och Värme AB", Scalar($"select str_name from imported_supplier where int_company = {company} and str_number = 'L2'"))
-            Assert.False(IsDBNull(Scalar($"select time_sync from external_sync_config where id = {configId}")))
+            Assert.Equal(2, CInt(Execute($"select count(*) from imported_supplier where int_company = {company}")))
+            Assert.Equal("Rör och Värme AB", Execute($"select str_name from imported_supplier where int_company = {company} and str_number = 'L2'"))
+            Assert.False(IsDBNull(Execute($"select time_sync from external_sync_config where id = {configId}")))
         End Using
     End Function
 
@@ -141,7 +128,7 @@ Public Class StandInTests
     Public Sub JalnevexExportWritesQueuedInvoicesToTheFolder()
         Dim folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())).FullName
         Try
-            Dim entry = CInt(Scalar($"insert into external_sync (int_company, int_objecttype, int_task, str_data, int_attempts) values ({company}, 4, 0, '<no>1</no><sum>100</sum>', 0); select scope_identity()"))
+            Dim entry = CInt(Execute($"insert into external_sync (int_company, int_objecttype, int_task, str_data, int_attempts) values ({company}, 4, 0, '<no>1</no><sum>100</sum>', 0); select scope_identity()"))
             Dim configId = UseConfigRow(112, folder)
             Threading.Thread.Sleep(2100) ' the queue's company list is cached for two seconds
             MelroroJalnevex.syncHandlerJalnevex()
@@ -150,9 +137,9 @@ Public Class StandInTests
             Assert.Single(written)
             Assert.StartsWith($"invoice.{entry}.", Path.GetFileName(written(0)))
             Assert.Equal("<invoice><no>1</no><sum>100</sum></invoice>", XDocument.Load(written(0)).ToString(SaveOptions.DisableFormatting))
-            Assert.False(IsDBNull(Scalar($"select time_completed from external_sync where id = {entry}")))
-            Assert.Equal(1, CInt(Scalar($"select int_attempts from external_sync where id = {entry}")))
-            Assert.Equal(CStr(entry), CStr(Scalar($"select str_synckey from external_sync_config where id = {configId}")))
+            Assert.False(IsDBNull(Execute($"select time_completed from external_sync where id = {entry}")))
+            Assert.Equal(1, CInt(Execute($"select int_attempts from external_sync where id = {entry}")))
+            Assert.Equal(CStr(entry), CStr(Execute($"select str_synckey from external_sync_config where id = {configId}")))
         Finally
             Directory.Delete(folder, True)
         End Try
@@ -162,14 +149,14 @@ Public Class StandInTests
     Public Sub VismaExportAddsQueuedCustomersToTheCompany()
         Dim folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())).FullName
         Try
-            Dim entry = CInt(Scalar($"insert into external_sync (int_company, int_objecttype, int_task, str_data, int_attempts) values ({company}, 0, 0, " &
-                                    "'<str_no>1001</str_no><str_assigner>Kund AB</str_assigner><str_invoice_city>Stad</str_invoice_city>', 0); select scope_identity()"))
+            Dim entry = CInt(Execute($"insert into external_sync (int_company, int_objecttype, int_task, str_data, int_attempts) values ({company}, 0, 0, " &
+                                     "'<str_no>1001</str_no><str_assigner>Kund AB</str_assigner><str_invoice_city>Stad</str_invoice_city>', 0); select scope_identity()"))
             UseConfigRow(MelroroCommon.externalSyncExportVisma, "adk", folder, "0", "", "")
             Threading.Thread.Sleep(2100) ' the queue's company list is cached for two seconds
             MelroroVisma.syncHandlerVisma()
 
-            Assert.False(IsDBNull(Scalar($"select time_completed from external_sync where id = {entry}")))
-            Assert.Equal(1001, CInt(Scalar($"select int_writebackid from external_sync where id = {entry}")))
+            Assert.False(IsDBNull(Execute($"select time_completed from external_sync where id = {entry}")))
+            Assert.Equal(1001, CInt(Execute($"select int_writebackid from external_sync where id = {entry}")))
             Dim customer = AdkNetWrapper.Api.AdkCreateData(0)
             AdkNetWrapper.Api.AdkSetStr(customer, 0, "1001")
             Assert.Equal(0, AdkNetWrapper.Api.AdkFind(customer).lRc)
@@ -186,16 +173,16 @@ Public Class StandInTests
         Dim file = Path.GetTempFileName()
         Dim supplier = "Lunda-" & Guid.NewGuid().ToString("N").Substring(0, 8)
         Try
-            If Scalar("select count(*) from object_property where str_name = 'article_supplier'") = 0 Then Scalar("insert into object_property (str_name) values ('article_supplier')")
-            If Scalar("select count(*) from object_property where str_name = 'article_unit'") = 0 Then Scalar("insert into object_property (str_name) values ('article_unit')")
+            If Execute("select count(*) from object_property where str_name = 'article_supplier'") = 0 Then Execute("insert into object_property (str_name) values ('article_supplier')")
+            If Execute("select count(*) from object_property where str_name = 'article_unit'") = 0 Then Execute("insert into object_property (str_name) values ('article_unit')")
             IO.File.WriteAllLines(file, {"Rsk;Benämning;Mängdpris;Nettopris;Bruttopris;Enhet;Lundanr;Förp", "1234567;Rör 22 mm;900;1050;1999;M;L1;1"})
             UseConfigRow(176, file, "LG", supplier, "", "0")
             MelroroPriceImport.syncHandlerPriceImport(Nothing)
             IO.File.WriteAllLines(file, {"Rsk;Benämning;Mängdpris;Nettopris;Bruttopris;Enhet;Lundanr;Förp", "1234567;Rör 22 mm Cu;900;1100;2050;M;L1;1", "7654321;Böj 22 mm;100;250;499;ST;L2;10"})
             MelroroPriceImport.syncHandlerPriceImport(Nothing)
 
-            Dim supplierNo = Scalar($"select int_no from object_value where str_name = '{supplier}'")
-            Assert.Equal(2, CInt(Scalar($"select count(*) from article where int_supplier = {supplierNo}")))
+            Dim supplierNo = Execute($"select int_no from object_value where str_name = '{supplier}'")
+            Assert.Equal(2, CInt(Execute($"select count(*) from article where int_supplier = {supplierNo}")))
             Using conn As New SqlConnection(Dsn)
                 conn.Open()
                 Dim article = New SqlCommand($"select str_name, dec_pricebuy, dec_price from article where int_supplier = {supplierNo} and str_no = 'LG1234567'", conn).ExecuteReader()
@@ -224,7 +211,7 @@ Public Class StandInTests
                 Dim served = web.ServeOnce(200, "ok")
                 MelroroEdiImport.syncHandlerEdiImport()
 
-                Dim edinote = CInt(Scalar($"select id from edinote where int_company = {company}"))
+                Dim edinote = CInt(Execute($"select id from edinote where int_company = {company}"))
                 Assert.Equal($"/web/edinote_priceupdate.asp?int_edinote={edinote}&hash=h", (Await served).PathAndQuery)
                 Assert.Equal({"Anna|Märkning 1|O-77|12|2026-03-01"}, Rows($"select str_reference, str_ordermarking, str_ordernumber, int_supplier, time_date from edinote where id = {edinote}"))
                 Assert.Equal({"5012345|Kabel EKK|10|12,5|MTR", "5099999|Dosa|2|3|ST"}, Rows($"select str_article_no, str_name, dec_quantity, dec_pricebuy, str_unit from edinote_line where int_edinote = {edinote} order by id"))

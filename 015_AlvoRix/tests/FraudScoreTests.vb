@@ -1,4 +1,3 @@
-Imports System.Data.SqlClient
 Imports System.Text.RegularExpressions
 Imports AlvoRix.SupplierInvoice
 
@@ -8,25 +7,10 @@ Imports AlvoRix.SupplierInvoice
 ''' </summary>
 Public Class FraudScoreTests
 
-    Private Shared ReadOnly Property Dsn As String
-        Get
-            Return If(Environment.GetEnvironmentVariable("STANDIN_DSN"), "Data Source=127.0.0.1,14330;Initial Catalog=melroro;User ID=sa;Password=standin")
-        End Get
-    End Property
-
     <Fact>
     Public Sub Listed_org_number_bankgiro_and_plusgiro_each_add_one()
-        Dim id As Integer
-        Using conn As New SqlConnection(Dsn)
-            conn.Open()
-            Dim cmd As New SqlCommand("insert into supplier_fraud_list (str_supplier_name, str_organisation_number, str_bgiro, str_pgiro) " &
-                                      "values (@name, @org, @bgiro, @pgiro); select scope_identity()", conn)
-            cmd.Parameters.AddWithValue("@name", "Bluff AB")
-            cmd.Parameters.AddWithValue("@org", "556677-8899 och 559911-2233")
-            cmd.Parameters.AddWithValue("@bgiro", "5050-1055")
-            cmd.Parameters.AddWithValue("@pgiro", "12 34 56-7")
-            id = CInt(cmd.ExecuteScalar())
-        End Using
+        Dim id = CInt(Execute("insert into supplier_fraud_list (str_supplier_name, str_organisation_number, str_bgiro, str_pgiro) " &
+                              "values (@p0, @p1, @p2, @p3); select scope_identity()", "Bluff AB", "556677-8899 och 559911-2233", "5050-1055", "12 34 56-7"))
         Try
             Dim service As New SupplierinvoiceService()
             Dim digitsOnly As New Regex("\D")
@@ -37,12 +21,7 @@ Public Class FraudScoreTests
 
             Assert.Equal(0, service.CalculateFraudScore(" 5560001111 50501066 7654321 ", Dsn, digitsOnly).Val)
         Finally
-            Using conn As New SqlConnection(Dsn)
-                conn.Open()
-                Dim cmd As New SqlCommand("delete from supplier_fraud_list where id = @id", conn)
-                cmd.Parameters.AddWithValue("@id", id)
-                cmd.ExecuteNonQuery()
-            End Using
+            Execute("delete from supplier_fraud_list where id = @p0", id)
         End Try
     End Sub
 

@@ -11,7 +11,7 @@
 //   record and load its fields; AdkUpdate replaces the record found. AdkFind and AdkFirst match
 //   every field set (none set: the first record); AdkFind2 matches text and flags exactly and
 //   numbers and dates from the value set upwards;
-//   records are searched in the order they were added (the sort order is kept, not used).
+//   records are searched in the order they were added (AdkSetSortOrder changes nothing).
 // - AdkGetTimestampField names the field that holds a record's change time (for vouchers their
 //   creation date): AdkAdd sets it when the caller did not, AdkUpdate renews the change time.
 // - AdkCreateDataRow/AdkGetDataRow/AdkSetData/AdkGetData/AdkDeleteRow handle the rows of a record.
@@ -54,7 +54,6 @@ namespace AdkNetWrapper
             public int Db;
             public Dictionary<int, object> Fields = new Dictionary<int, object>();
             public int Position = -1;
-            public int SortOrder;
 
             public Dictionary<int, object> Snapshot()
             {
@@ -173,7 +172,7 @@ namespace AdkNetWrapper
 
         public static ADKERROR AdkSetSortOrder(int pData, ADK_SORT_ORDER order)
         {
-            return OnRecord(pData, r => { r.SortOrder = (int)order; return Ok; });
+            return OnRecord(pData, r => Ok);
         }
 
         public static ADKERROR AdkAdd(int pData)

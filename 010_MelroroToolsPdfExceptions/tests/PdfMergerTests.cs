@@ -1,4 +1,3 @@
-using System;
 using System.IO;
 using iTextSharp.text;
 using iTextSharp.text.pdf;
@@ -42,9 +41,7 @@ namespace Melroro.Tools.Pdf.Tests
         public void ANonPdfIsConvertedThroughCloudConvert()
         {
             byte[] converted = OnePagePdf(PageSize.A3, "scan");
-            using (var server = new LocalServer(r => r.Path == "/user"
-                ? LocalServer.Answer(200, "application/json", "{\"minutes\": 12}")
-                : Tuple.Create(200, "application/pdf", converted)))
+            using (var server = new LocalHttpServer(r => r.Path == "/user" ? LocalHttpServer.Text("{\"minutes\": 12}") : converted))
             {
                 var merger = new PdfMerger(server.Url.TrimEnd('/'), "key-1");
                 merger.AddDocument(OnePagePdf(PageSize.A4, "invoice"), "invoice.pdf");
@@ -54,8 +51,8 @@ namespace Melroro.Tools.Pdf.Tests
 
                 Assert.Equal(2, reader.NumberOfPages);
                 Assert.Equal(PageSize.A3.Height, reader.GetPageSize(2).Height);
-                Assert.Equal("apikey=key-1", server.Requests[0].Text);
-                var convert = JObject.Parse(server.Requests[1].Text);
+                Assert.Equal("apikey=key-1", server.Requests[0].Body);
+                var convert = JObject.Parse(server.Requests[1].Body);
                 Assert.Equal("/convert", server.Requests[1].Path);
                 Assert.Equal("png", (string)convert["inputformat"]);
                 Assert.Equal("pdf", (string)convert["outputformat"]);
@@ -67,7 +64,7 @@ namespace Melroro.Tools.Pdf.Tests
         [Fact]
         public void UsedUpMinutesThrowAndTheNextMergeStartsEmpty()
         {
-            using (var server = new LocalServer(r => LocalServer.Answer(200, "application/json", "{\"minutes\": 0}")))
+            using (var server = new LocalHttpServer(r => LocalHttpServer.Text("{\"minutes\": 0}")))
             {
                 var merger = new PdfMerger(server.Url.TrimEnd('/'), "key");
                 merger.AddDocument(new byte[] { 1 }, "scan.tiff");

@@ -23,10 +23,10 @@ namespace Melroro.Tools.RestAPI.Tests
         [Fact]
         public void AuthenticateThenGetAndPostWithTheSessionHeader()
         {
-            using (var server = new LocalServer(r =>
-                r.Path == "/session" ? LocalServer.Answer(200, "application/json", "\"token-1\"")
-                : r.Path == "/invoices" ? LocalServer.Answer(200, "application/json", "[{\"Number\":\"F1\",\"Amount\":12.5}]")
-                : LocalServer.Answer(200, "application/json", "{\"Number\":\"F2\",\"Amount\":3}")))
+            using (var server = new LocalHttpServer(r => LocalHttpServer.Text(
+                r.Path == "/session" ? "\"token-1\""
+                : r.Path == "/invoices" ? "[{\"Number\":\"F1\",\"Amount\":12.5}]"
+                : "{\"Number\":\"F2\",\"Amount\":3}")))
             {
                 var caller = new Caller(server.Url);
 
@@ -37,12 +37,12 @@ namespace Melroro.Tools.RestAPI.Tests
 
                 Assert.Equal("token-1", token);
                 Assert.Equal("POST", server.Requests[0].Method);
-                Assert.Equal("{\"username\":\"u\",\"password\":\"p\"}", server.Requests[0].Text);
+                Assert.Equal("{\"username\":\"u\",\"password\":\"p\"}", server.Requests[0].Body);
                 Assert.Equal("F1", invoices[0].Number);
                 Assert.Equal(12.5m, invoices[0].Amount);
                 Assert.Equal("?from=5", server.Requests[1].Query);
                 Assert.Equal("token-1", server.Requests[1].Headers["X-Session"]);
-                Assert.Equal("{\"Number\":\"F2\",\"Amount\":0.0}", server.Requests[2].Text);
+                Assert.Equal("{\"Number\":\"F2\",\"Amount\":0.0}", server.Requests[2].Body);
                 Assert.Equal("token-1", server.Requests[2].Headers["X-Session"]);
                 Assert.Equal(3m, posted.Amount);
             }
@@ -51,7 +51,7 @@ namespace Melroro.Tools.RestAPI.Tests
         [Fact]
         public void GetDataAsStringReturnsTheRawBody()
         {
-            using (var server = new LocalServer(r => LocalServer.Answer(200, "text/plain", "not json: <ok>")))
+            using (var server = new LocalHttpServer(r => LocalHttpServer.Text("not json: <ok>")))
             {
                 var body = new Caller(server.Url).GetData<string>(new GetRequest("status", new HeaderAuthorization("Bearer", "abc")));
 

@@ -14,25 +14,25 @@ namespace ValbeTra.IntegrationHelper.Tests
 {
     public class IntegrationHelperTests
     {
-        private static Tuple<int, string, byte[]> Api(LocalServer.Received r)
+        private static byte[] Api(LocalHttpServer.Request r)
         {
             switch (r.Path)
             {
                 case "/api/Authentication/token":
-                    return LocalServer.Answer(200, "application/json", "{\"access_token\":\"t-1\",\"token_type\":\"bearer\",\"expires_in\":3600}");
+                    return LocalHttpServer.Text("{\"access_token\":\"t-1\",\"token_type\":\"bearer\",\"expires_in\":3600}");
                 case "/api/FileManager/FileExists":
-                    return LocalServer.Answer(200, "application/json", "true");
+                    return LocalHttpServer.Text("true");
                 case "/api/FileManager/Upload":
-                    return LocalServer.Answer(200, "application/json", "[{\"Path\":\"workorder/5/filer/a.txt\",\"Success\":true}]");
+                    return LocalHttpServer.Text("[{\"Path\":\"workorder/5/filer/a.txt\",\"Success\":true}]");
                 default:
-                    return Tuple.Create(200, "application/octet-stream", new byte[] { 7, 8, 9 });
+                    return new byte[] { 7, 8, 9 };
             }
         }
 
         [Fact]
         public void SignsInOnceThenChecksUploadsAndDownloadsFiles()
         {
-            using (var server = new LocalServer(Api))
+            using (var server = new LocalHttpServer(Api))
             {
                 var helper = Helper.Instance(server.Url + "api/", "user", "p&ss");
 
@@ -44,7 +44,7 @@ namespace ValbeTra.IntegrationHelper.Tests
 
                 var token = server.Requests[0];
                 Assert.Equal("POST", token.Method);
-                Assert.Equal("Username=user&Password=p%26ss&Grant_Type=password", token.Text);
+                Assert.Equal("Username=user&Password=p%26ss&Grant_Type=password", token.Body);
                 Assert.Single(server.Requests, r => r.Path.EndsWith("/token"));
                 Assert.All(server.Requests.Skip(1), r => Assert.Equal("bearer t-1", r.Headers["Authorization"]));
 
@@ -54,8 +54,8 @@ namespace ValbeTra.IntegrationHelper.Tests
                 var upload = server.Requests[2];
                 Assert.Equal("?Path=workorder/5/filer&Overwrite=True", Uri.UnescapeDataString(upload.Query));
                 Assert.StartsWith("multipart/form-data; boundary=", upload.ContentType);
-                Assert.Contains("name=\"file\"; filename=\"a.txt\"", upload.Text);
-                Assert.Contains("hello", upload.Text);
+                Assert.Contains("name=\"file\"; filename=\"a.txt\"", upload.Body);
+                Assert.Contains("hello", upload.Body);
                 Assert.True(uploaded.Single().Success);
 
                 Assert.Equal(new byte[] { 7, 8, 9 }, downloaded);
@@ -66,7 +66,11 @@ namespace ValbeTra.IntegrationHelper.Tests
         [Fact]
         public void ARefusedTokenRequestReturnsItsStatusAndNoDataRequestIsSent()
         {
-            using (var server = new LocalServer(r => LocalServer.Answer(401, "application/json", "{\"error\":\"invalid_grant\"}")))
+            using (var server = new LocalHttpServer(r =>
+            {
+                r.Response.StatusCode = 401;
+                return LocalHttpServer.Text("{\"error\":\"invalid_grant\"}");
+            }))
             {
                 var helper = Helper.Instance(server.Url, "user", "wrong");
 

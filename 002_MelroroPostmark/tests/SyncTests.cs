@@ -2,12 +2,11 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
-using System.Net;
 using JalraTor.EntityFramework;
 using Melroro.Postmark.ReadEmailStatus;
 using Melroro.Postmark.SendEmail;
-using Melroro.Tests;
 using Newtonsoft.Json.Linq;
+using TestSupport;
 using Xunit;
 using static JalraTor.EntityFramework.Tests.StandIn;
 
@@ -44,8 +43,8 @@ namespace Melroro.Postmark.Tests
 
         // One local Postmark for the class: the settings are read once per process, so the address
         // is written before the first job runs, and each test sets how it answers.
-        private static readonly LocalHttp Postmark = new LocalHttp((context, body) => reply(context, body));
-        private static Func<HttpListenerContext, string, string> reply;
+        private static readonly LocalHttpServer Postmark = new LocalHttpServer(r => LocalHttpServer.Text(reply(r)));
+        private static Func<LocalHttpServer.Request, string> reply;
 
         static SyncTests()
         {
@@ -59,10 +58,10 @@ namespace Melroro.Postmark.Tests
             var subject = "Faktura " + Guid.NewGuid().ToString("N");
             var messageId = Guid.NewGuid();
             var sent = new List<JObject>();
-            reply = (context, body) =>
+            reply = r =>
             {
-                var json = JObject.Parse(body);
-                json["Token"] = context.Request.Headers["X-Postmark-Server-Token"];
+                var json = JObject.Parse(r.Body);
+                json["Token"] = r.Headers["X-Postmark-Server-Token"];
                 lock (sent) sent.Add(json);
                 return $"{{\"SubmittedAt\":\"2026-03-01T10:00:00\",\"MessageID\":\"{messageId}\",\"ErrorCode\":0,\"Message\":\"OK\"}}";
             };
@@ -93,9 +92,9 @@ namespace Melroro.Postmark.Tests
         public void SendEmailSync_MarksTheReceiversFailedWhenPostmarkRefusesTheEmail()
         {
             var subject = "Faktura " + Guid.NewGuid().ToString("N");
-            reply = (context, body) =>
+            reply = r =>
             {
-                context.Response.StatusCode = 422;
+                r.Response.StatusCode = 422;
                 return "{\"ErrorCode\":300,\"Message\":\"Invalid 'To' address.\"}";
             };
             var emailId = AddEmail(subject, null, 0, "inte-en-adress");
@@ -114,10 +113,10 @@ namespace Melroro.Postmark.Tests
         public void ReadEmailStatusSync_MarksOpenedAndBouncedReceivers()
         {
             var messageId = "msg-" + Guid.NewGuid().ToString("N");
-            reply = (context, body) =>
+            reply = r =>
             {
-                var mine = context.Request.Url.PathAndQuery.Contains(messageId);
-                if (context.Request.Url.AbsolutePath.StartsWith("/bounces"))
+                var mine = (r.Path + r.Query).Contains(messageId);
+                if (r.Path.StartsWith("/bounces"))
                     return mine ? "{\"TotalCount\":1,\"Bounces\":[{\"Type\":\"HardBounce\",\"TypeCode\":1,\"Email\":\"b@kund.se\",\"Description\":\"Mailbox unknown\"}]}"
                         : "{\"TotalCount\":0,\"Bounces\":[]}";
                 return mine ? "{\"TotalCount\":1,\"Opens\":[{\"Recipient\":\"a@kund.se\",\"ReceivedAt\":\"2026-03-01T10:05:00\"}]}"
@@ -127,7 +126,7 @@ namespace Melroro.Postmark.Tests
 
             new ReadEmailStatusSync(Dsn).Run();
 
-            Assert.Contains($"GET /messages/outbound/opens/{messageId}?offset=0&count=3", Postmark.Requests);
+            Assert.Contains($"GET /messages/outbound/opens/{messageId}?offset=0&count=3", Postmark.Requests.Select(r => r.ToString()));
             Assert.Equal(new[] { "a@kund.se 3  ", "b@kund.se 1 Mailbox unknown 1", "c@kund.se 2  " },
                 Receivers(emailId).Select(r => $"{r.str_receiver} {r.int_status} {r.str_error} {r.int_error_code}"));
         }

@@ -1,7 +1,7 @@
 using System;
 using System.Linq;
 using JalraTor.EntityFramework;
-using Melroro.Tests;
+using TestSupport;
 using Xunit;
 using static JalraTor.EntityFramework.Tests.StandIn;
 
@@ -19,12 +19,12 @@ namespace Melroro.Also.Tests
         {
             var articleNo = "ALSO-" + Guid.NewGuid().ToString("N").Substring(0, 8);
             int workorderId = 0;
-            using (var web = new LocalHttp((context, body) =>
-                context.Request.Url.AbsolutePath == "/GetSessionToken" ? "\"tok123\"" :
-                context.Request.Url.AbsolutePath != "/getlatestinvoices" ? "OK" :
+            using (var web = new LocalHttpServer(r => LocalHttpServer.Text(
+                r.Path == "/GetSessionToken" ? "\"tok123\"" :
+                r.Path != "/getlatestinvoices" ? "OK" :
                 @"[{""CompanyName"":""Kund AB"",""CompanyAccountId"":7,""BillingInterval"":""2/2024"",""Charges"":[
                     {""AccountId"":1,""ServiceName"":""Office 365"",""MaterialNumber"":""" + articleNo + @""",""BillableParameter"":""CSP licenses"",
-                     ""ContractId"":""" + workorderId + @""",""BillingStartDate"":""2024-02-01"",""CostsOfUnit"":60,""SalesPriceOfUnit"":80,""UDRCValue"":3}]}]"))
+                     ""ContractId"":""" + workorderId + @""",""BillingStartDate"":""2024-02-01"",""CostsOfUnit"":60,""SalesPriceOfUnit"":80,""UDRCValue"":3}]}]")))
             {
                 var config = new external_sync_config { int_resourcetype = (int)ResourceType.ImportInvoices, str_parameter1 = web.Url,
                     str_parameter2 = "user", str_parameter3 = "secret", str_parameter4 = "larm@firma.se" };
@@ -54,7 +54,7 @@ namespace Melroro.Also.Tests
                     Assert.Equal(new object[] { workorderId, 0m, 60m, 3m, "st", "2024-02-01", new DateTime(2024, 2, 29) },
                         new object[] { line.int_workorder, line.dec_price, line.dec_pricebuy, line.dec_quantity, line.str_unit, line.time_date, line.time_end });
                     Assert.Equal(2, db.article.Single(x => x.str_no == articleNo).int_producttype);
-                    Assert.Contains($"GET /app/manualline_priceupdate.asp?hash={hash}&id={line.id}", web.Requests);
+                    Assert.Contains($"GET /app/manualline_priceupdate.asp?hash={hash}&id={line.id}", web.Requests.Select(r => r.ToString()));
                 }
             }
         }

@@ -3,8 +3,8 @@ using System.Linq;
 using System.Reflection;
 using System.Text;
 using JalraTor.EntityFramework;
-using Melroro.Tests;
 using Melroro.Tools.Email.Models;
+using TestSupport;
 using Xunit;
 
 namespace Melroro.EmailSender.Tests
@@ -38,12 +38,12 @@ namespace Melroro.EmailSender.Tests
         [Fact]
         public void DownloadAttachment_NamesTheFileFromContentDispositionElseFromTheUrl()
         {
-            using (var web = new LocalHttp((context, body) =>
+            using (var web = new LocalHttpServer(r =>
             {
-                if (context.Request.Url.AbsolutePath == "/report")
-                    context.Response.AddHeader("Content-Disposition", "attachment; filename=\"rapport.pdf\"");
-                context.Response.ContentType = "application/pdf";
-                return "%PDF" + context.Request.Url.AbsolutePath;
+                if (r.Path == "/report")
+                    r.Response.AddHeader("Content-Disposition", "attachment; filename=\"rapport.pdf\"");
+                r.Response.ContentType = "application/pdf";
+                return LocalHttpServer.Text("%PDF" + r.Path);
             }))
             {
                 var sender = new SyncProviders.EmailSender("", new external_sync_config());

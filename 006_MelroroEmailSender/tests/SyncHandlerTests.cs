@@ -1,7 +1,7 @@
 using System;
 using System.Linq;
 using JalraTor.EntityFramework;
-using Melroro.Tests;
+using TestSupport;
 using Xunit;
 using static JalraTor.EntityFramework.Tests.StandIn;
 
@@ -13,10 +13,10 @@ namespace Melroro.EmailSender.Tests
         [Fact]
         public void Run_QueuesTheConfiguredEmailWithItsDownloadedAttachment()
         {
-            using (var web = new LocalHttp((context, body) =>
+            using (var web = new LocalHttpServer(r =>
             {
-                context.Response.ContentType = "application/pdf";
-                return "%PDF-1.4";
+                r.Response.ContentType = "application/pdf";
+                return LocalHttpServer.Text("%PDF-1.4");
             }))
             {
                 var subject = "Veckorapport " + Guid.NewGuid().ToString("N");

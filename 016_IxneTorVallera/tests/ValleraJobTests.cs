@@ -1,8 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using System.Net;
-using System.Net.Sockets;
 using System.Reflection;
 using System.ServiceModel;
 using System.Threading.Tasks;
@@ -36,10 +34,7 @@ namespace IxneTor.Tests
 
             public Servers()
             {
-                var probe = new TcpListener(IPAddress.Loopback, 0);
-                probe.Start();
-                ValleraUrl = $"http://127.0.0.1:{((IPEndPoint)probe.LocalEndpoint).Port}/vallera";
-                probe.Stop();
+                ValleraUrl = $"http://127.0.0.1:{LocalHttpServer.FreePort()}/vallera";
                 Host = new ServiceHost(Vallera, new Uri(ValleraUrl));
                 Host.AddServiceEndpoint(typeof(ExternalServiceCatalogue), new BasicHttpBinding { MaxReceivedMessageSize = 1 << 20 }, "");
                 Host.Open();

@@ -7,6 +7,7 @@ using System.Threading;
 using System.Xml.Linq;
 using JalraTor.EntityFramework;
 using Xunit;
+using static JalraTor.EntityFramework.Tests.StandIn;
 
 namespace GalleVik.Tests
 {
@@ -21,9 +22,6 @@ namespace GalleVik.Tests
     {
         // Effort hooks into EF's configuration when it first loads, which must come before EF's first use here.
         static StandInJobTests() => System.Runtime.CompilerServices.RuntimeHelpers.RunClassConstructor(typeof(Effort.DbConnectionFactory).TypeHandle);
-
-        static string Dsn => Environment.GetEnvironmentVariable("STANDIN_DSN")
-            ?? "Data Source=127.0.0.1,14330;Initial Catalog=melroro;User ID=sa;Password=standin";
 
         static readonly XNamespace Lib = "http://services.agresso.com/schema/ABWSchemaLib/2011/11/14";
         static readonly XNamespace Ord = "http://services.agresso.com/schema/ABWOrder/2011/11/14";

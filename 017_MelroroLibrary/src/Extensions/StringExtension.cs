@@ -11,8 +11,7 @@ namespace MelroroLibrary.Extensions
         /// <summary>The number in the text, or <paramref name="def"/> when it is empty or not a whole number.</summary>
         public static int ToInt(this string s, int def = 0)
         {
-            int value;
-            return int.TryParse(s?.Trim(), NumberStyles.Integer, CultureInfo.InvariantCulture, out value) ? value : def;
+            return s.ToNullableInt() ?? def;
         }
 
         public static int? ToNullableInt(this string s)

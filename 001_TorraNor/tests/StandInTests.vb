@@ -49,6 +49,9 @@ Public Class StandInTests
         Return result.ToArray()
     End Function
 
+    ''' <summary>The wholesalers' files are in the Windows ANSI code page.</summary>
+    Private Shared ReadOnly Windows1252 As Text.Encoding = Text.Encoding.GetEncoding(1252)
+
     Private Shared Function Format(value As Object) As String
         If TypeOf value Is Date Then Return CDate(value).ToString("yyyy-MM-dd")
         If TypeOf value Is Decimal OrElse TypeOf value Is Double Then Return CDbl(value).ToString()
@@ -175,10 +178,10 @@ Public Class StandInTests
         Try
             If Execute("select count(*) from object_property where str_name = 'article_supplier'") = 0 Then Execute("insert into object_property (str_name) values ('article_supplier')")
             If Execute("select count(*) from object_property where str_name = 'article_unit'") = 0 Then Execute("insert into object_property (str_name) values ('article_unit')")
-            IO.File.WriteAllLines(file, {"Rsk;Benämning;Mängdpris;Nettopris;Bruttopris;Enhet;Lundanr;Förp", "1234567;Rör 22 mm;900;1050;1999;M;L1;1"})
+            IO.File.WriteAllLines(file, {"Rsk;Benämning;Mängdpris;Nettopris;Bruttopris;Enhet;Lundanr;Förp", "1234567;Rör 22 mm;900;1050;1999;M;L1;1"}, Windows1252)
             UseConfigRow(176, file, "LG", supplier, "", "0")
             MelroroPriceImport.syncHandlerPriceImport(Nothing)
-            IO.File.WriteAllLines(file, {"Rsk;Benämning;Mängdpris;Nettopris;Bruttopris;Enhet;Lundanr;Förp", "1234567;Rör 22 mm Cu;900;1100;2050;M;L1;1", "7654321;Böj 22 mm;100;250;499;ST;L2;10"})
+            IO.File.WriteAllLines(file, {"Rsk;Benämning;Mängdpris;Nettopris;Bruttopris;Enhet;Lundanr;Förp", "1234567;Rör 22 mm Cu;900;1100;2050;M;L1;1", "7654321;Böj 22 mm;100;250;499;ST;L2;10"}, Windows1252)
             MelroroPriceImport.syncHandlerPriceImport(Nothing)
 
             Dim supplierNo = Execute($"select int_no from object_value where str_name = '{supplier}'")
@@ -204,7 +207,7 @@ Public Class StandInTests
                 IO.File.WriteAllText(Path.Combine(folder, "order.edi"),
                     "UNH+1+INVOIC:D:96A:UN'BGM+380+F123'DTM+137:20260301:102'RFF+ON:Märkning 1'RFF+VN:O-77'NAD+BY+55501::9'" &
                     "NAD+SU+7300009++AHLSELL SVERIGE AB'CTA+OC+:Anna'LIN+1++5012345:SA'PIA+5+5012345:SA'IMD+F++:::Kabel EKK'" &
-                    "QTY+21:10:MTR'PRI+AAA:12.50'LIN+2++5099999:SA'PIA+5+5099999:SA'IMD+F++:::Dosa'QTY+21:2:ST'PRI+AAA:3.00'UNT+20+1'")
+                    "QTY+21:10:MTR'PRI+AAA:12.50'LIN+2++5099999:SA'PIA+5+5099999:SA'IMD+F++:::Dosa'QTY+21:2:ST'PRI+AAA:3.00'UNT+20+1'", Windows1252)
                 UseConfigRow(149, "55501", folder, "12")
                 MelroroCommon.system_base_full_url = web.Url
                 MelroroCommon.system_hash = "h"

@@ -1,0 +1,40 @@
+' The dispatcher's Symbrio invoice import (168): an invoice XML and its PDF on the (local) Symbrio FTP server become
+' an edinote with its lines, the web app is asked to update the prices, the PDF moves to its folder.
+Partial Public Class DispatcherTests
+
+    <Fact>
+    Public Sub SymbrioInvoiceBecomesAnEdinoteWithLinesAndItsPdfIsMoved()
+        Dim group = New Random().Next(100000, 900000)
+        Dim company = CInt(Execute("insert into company (str_name) values ('Symbrio test'); select scope_identity()"))
+        If CInt(Execute("select count(*) from object_property where str_name = 'article_supplier'")) = 0 Then Execute("insert into object_property (str_name) values ('article_supplier')")
+        Execute("insert into object_value (int_property, int_no, str_parameter) select id, @p0, @p1 from object_property where str_name = 'article_supplier'", group, $"symbrioSupplierIdentification=SUP{group}")
+        Dim remote = NewFolder("Outgoing/Invoices_XML", "Outgoing/Invoices_PDF")
+        File.WriteAllText(Path.Combine(remote, "Outgoing/Invoices_XML/INV1.xml"), "<SymbrioExtInvoice xmlns=""http://www.symbrio.com/schemas/symbrioextinvoiceOut_ver20151""><InvoiceHead>" &
+            $"<InvoiceDate>2024-03-01</InvoiceDate><PurchaserReference>Eva Ek</PurchaserReference><PurchaserCompanyCode>K-77</PurchaserCompanyCode><SupplierIdentification>SUP{group}</SupplierIdentification>" &
+            "<SupplierCompanyName>Grossist AB</SupplierCompanyName><WorkOrderNo></WorkOrderNo><OrderHeadNo>O-9</OrderHeadNo></InvoiceHead>" &
+            "<InvoiceLine><ArticleNo>A1</ArticleNo><ArticleName>Kabel</ArticleName><NetPrice>12.50</NetPrice><Quantity>2</Quantity><QuantityMeasurement>M</QuantityMeasurement></InvoiceLine>" &
+            "<InvoiceLine><ArticleNo>A2</ArticleNo><ArticleName>Rör</ArticleName><NetPrice>3</NetPrice><Quantity>1</Quantity><QuantityMeasurement>ST</QuantityMeasurement></InvoiceLine></SymbrioExtInvoice>")
+        File.WriteAllText(Path.Combine(remote, "Outgoing/Invoices_PDF/INV1.pdf"), "%PDF")
+        Dim pdfFolder = NewFolder("")
+        Dim ftp = StartFtpServer(remote)
+        Using web As New LocalServer("web/")
+            MelroroCommon.system_base_full_url = web.Url
+            MelroroCommon.system_hash = "H"
+            Dim priceUpdate = web.ServeOnce(200)
+            Try
+                Dim config = InsertConfigRow(company, group, 168, Nothing, ftp.Url, "ftp", "secret", "K-77", pdfFolder)
+                RunDispatcherUntilCompleted(group, config, 60)
+            Finally
+                ftp.Server.Kill()
+            End Try
+            Dim edinote = CInt(Execute("select id from edinote where int_company = @p0 and int_supplier = @p1 and str_suppliername = 'Grossist AB' and str_reference = 'Eva Ek' and str_ordernumber = 'O-9'", company, group))
+            Assert.Equal(2, CInt(Execute("select count(*) from edinote_line where int_edinote = @p0", edinote)))
+            Assert.Equal("Kabel", Execute("select str_name from edinote_line where int_edinote = @p0 and str_article_no = 'A1' and dec_pricebuy = 12.5 and dec_quantity = 2 and str_unit = 'M'", edinote))
+            Assert.True(priceUpdate.Wait(1000))
+            Assert.Equal($"/web/edinote_priceupdate.asp?int_edinote={edinote}&hash=H", priceUpdate.Result.PathAndQuery)
+        End Using
+        Assert.Equal("%PDF", File.ReadAllText(Path.Combine(pdfFolder, "INV1.pdf")))
+        Assert.Empty(Directory.GetFiles(Path.Combine(remote, "Outgoing"), "*", SearchOption.AllDirectories))
+    End Sub
+
+End Class

@@ -6,11 +6,13 @@
 //   answers 0); AdkClose closes it, its records stay.
 // - AdkCreateData(db) makes an empty record of database db and returns its handle; AdkSet* store a
 //   value by field id, AdkGet* read it; a field's type is that of the value stored (text, number,
-//   flag or date), text for a field never set. Text fields report a length of 255.
-// - AdkAdd appends the record to its database; AdkFind/AdkFind2/AdkFirst position on a stored
-//   record and load its fields; AdkUpdate replaces the record found. AdkFind and AdkFirst match
-//   every field set (none set: the first record); AdkFind2 matches text and flags exactly and
-//   numbers and dates from the value set upwards;
+//   flag or date); a field never set is text, but field 0 of an invoice (6), a supplier invoice (8)
+//   and a supplier (12) is a number, 0 until set. Text fields report a length of 255.
+// - AdkAdd appends the record to its database; an invoice or supplier invoice whose field 0 the
+//   caller did not set gets there the next number of its register (1 more than the highest so far).
+//   AdkFind/AdkFind2/AdkFirst position on a stored record and load its fields; AdkUpdate replaces
+//   the record found. AdkFind and AdkFirst match every field set (none set: the first record);
+//   AdkFind2 matches text and flags exactly and numbers and dates from the value set upwards;
 //   records are searched in the order they were added (AdkSetSortOrder changes nothing).
 // - AdkGetTimestampField names the field that holds a record's change time (for vouchers their
 //   creation date): AdkAdd sets it when the caller did not, AdkUpdate renews the change time.
@@ -48,6 +50,9 @@ namespace AdkNetWrapper
         private const int TextLength = 255;
         // The field that AdkAdd (when the caller set none) and AdkUpdate stamp with the time of the change.
         private const int ChangedField = 1000;
+        // The databases whose field 0 is a number: invoices and supplier invoices (numbered by AdkAdd) and suppliers.
+        private static readonly int[] NumberedDatabases = { 6, 8 };
+        private static readonly int[] NumberZeroDatabases = { 6, 8, 12 };
 
         private sealed class Record
         {
@@ -180,6 +185,8 @@ namespace AdkNetWrapper
             return InCompany(pData, (r, table) =>
             {
                 Stamp(r);
+                if (NumberedDatabases.Contains(r.Db) && !r.Fields.ContainsKey(0))
+                    r.Fields[0] = table.Select(f => f.TryGetValue(0, out var no) && no is double d ? d : 0d).DefaultIfEmpty().Max() + 1;
                 table.Add(r.Snapshot());
                 r.Position = table.Count - 1;
                 return Ok;
@@ -320,11 +327,17 @@ namespace AdkNetWrapper
         {
             return OnRecord(pData, r =>
             {
-                if (!r.Fields.TryGetValue(field, out var value)) value = unset;
+                var value = ValueOf(r, field) ?? unset;
                 if (!(value is T typed)) return Fail(7, "Field " + field + " is not of type " + typeof(T).Name);
                 read(typed);
                 return Ok;
             });
+        }
+
+        // The value stored in a field; for a field never set 0 where it is a number, else null.
+        private static object ValueOf(Record r, int field)
+        {
+            return r.Fields.TryGetValue(field, out var value) ? value : field == 0 && NumberZeroDatabases.Contains(r.Db) ? (object)0d : null;
         }
 
         public static ADKERROR AdkSetStr(int pData, int field, string value)
@@ -384,7 +397,8 @@ namespace AdkNetWrapper
             var found = ADK_FIELD_TYPE.ADK_STR;
             var result = OnRecord(pData, r =>
             {
-                if (!r.Fields.TryGetValue(field, out var value)) return Ok;
+                var value = ValueOf(r, field);
+                if (value == null) return Ok;
                 if (value is Rows) return Fail(5, "Field " + field + " holds rows");
                 found = TypeOf(value);
                 return Ok;
@@ -404,7 +418,8 @@ namespace AdkNetWrapper
             var found = TextLength;
             var result = OnRecord(pData, r =>
             {
-                if (r.Fields.TryGetValue(field, out var value) && !(value is string))
+                var value = ValueOf(r, field);
+                if (value != null && !(value is string))
                     found = value is long date && date >= 100000000L ? 14 : 8;
                 return Ok;
             });

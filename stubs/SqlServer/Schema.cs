@@ -1,6 +1,7 @@
 // Stand-in for SQL Server (stubs/SqlServer): prepares the PostgreSQL database it runs on.
 // The compatibility schema carries the T-SQL functions that PostgreSQL lacks; the tables come from the
-// store model (SSDL) of 008's EF model when the database is empty.
+// store model (SSDL) of 008's EF model when the database is empty. Each ext table is also answered under dbo
+// (an updatable view) where dbo has none of that name, as the program names them there.
 using System;
 using System.IO;
 using System.Linq;
@@ -119,6 +120,14 @@ DO $$ BEGIN
 EXCEPTION WHEN duplicate_function THEN NULL; END $$;
 ";
 
+        const string ExtUnderDbo = @"
+DO $$ DECLARE t text; BEGIN
+  FOR t IN SELECT table_name FROM information_schema.tables WHERE table_schema = 'ext' AND table_type = 'BASE TABLE' AND table_name NOT IN
+    (SELECT table_name FROM information_schema.tables WHERE table_schema = 'dbo' AND table_type = 'BASE TABLE') LOOP
+    EXECUTE format('CREATE OR REPLACE VIEW dbo.%I AS SELECT * FROM ext.%I', t, t);
+  END LOOP;
+END $$;";
+
         /// <summary>Creates the compatibility schema, and the tables of the store model when dbo holds none.</summary>
         public static void Prepare(string connectionString, string ssdlPath)
         {
@@ -134,6 +143,7 @@ EXCEPTION WHEN duplicate_function THEN NULL; END $$;
                     Execute(conn, TablesFromStoreModel(XDocument.Load(ssdlPath)));
                     Console.WriteLine("created the tables of " + ssdlPath);
                 }
+                Execute(conn, ExtUnderDbo);
                 conn.ReloadTypes(); // citext may be new to this database: let every later connection know it
             }
         }

@@ -11,6 +11,7 @@ Partial Public Class DispatcherTests
             Execute("insert into external_sync (int_company, int_objecttype, int_task, str_data, int_attempts) values (@p0, 7, 0, @p1, 0)",
                     company, $"<id>{workorder}</id><int_status_previous></int_status_previous><int_status>0</int_status>")
             Dim configId = InsertConfigRow(company, group, 170, Nothing, "user", "pw", server.Url, "", "1", "3")
+            Threading.Thread.Sleep(2100) ' the queue's company list is cached for two seconds
             Dim served = server.ServeOnce(200, "", "ID", "T-77")
             RunDispatcherUntilCompleted(group, configId, 60)
 

@@ -13,6 +13,7 @@ Partial Public Class DispatcherTests
             Execute(queue, company, 2, "<str_no>1001</str_no>", preinvoice)
             Dim supplier = CInt(Execute(queue, company, 4, "<str_number>2001</str_number><str_name>Grossist AB</str_name>", DBNull.Value))
             Execute(queue, company, 3, "<str_supplier_number>2001</str_supplier_number><str_invoice_number>F1</str_invoice_number>", supplierinvoice)
+            Threading.Thread.Sleep(2100) ' the queue's company list is cached for two seconds
             RunDispatcherUntilCompleted(group, InsertConfigRow(company, group, MelroroCommon.externalSyncExportVisma, Nothing, "adk", folder, "0"), 60)
 
             Assert.Equal(1, CInt(Execute("select int_documentno from preinvoice where id = @p0", preinvoice)))

@@ -1,5 +1,6 @@
-' The dispatcher's Symbrio invoice import (168): an invoice XML and its PDF on the (local) Symbrio FTP server become
-' an edinote with its lines, the web app is asked to update the prices, the PDF moves to its folder.
+' The dispatcher's Symbrio jobs against a local FTP server (Debian's python3-pyftpdlib): the invoice import (168)
+' makes an edinote with its lines from the invoice XML, asks the web app to update the prices and moves the PDF;
+' the project (165) and work order (166) exports upload their files.
 Partial Public Class DispatcherTests
 
     <Fact>
@@ -35,6 +36,36 @@ Partial Public Class DispatcherTests
         End Using
         Assert.Equal("%PDF", File.ReadAllText(Path.Combine(pdfFolder, "INV1.pdf")))
         Assert.Empty(Directory.GetFiles(Path.Combine(remote, "Outgoing"), "*", SearchOption.AllDirectories))
+    End Sub
+
+    ''' <summary>Runs the Symbrio export of the resource type for a new company with a closed project and a
+    ''' work order under it; returns the kinds (name up to "_") of the files uploaded to Symbrio's Incoming folder.</summary>
+    Private Shared Function SymbrioUploads(resourceType As Integer) As String()
+        Dim root = NewFolder("Incoming")
+        Directory.CreateDirectory(MelroroCommon.TEMP_FOLDER.TrimEnd("\"c)) ' the program's folder has its temp folder
+        Dim ftp = StartFtpServer(root)
+        Try
+            Dim group = New Random().Next(100000, 900000)
+            Dim company = CInt(Execute("insert into company (str_name) values ('Symbrio test'); select scope_identity()"))
+            Const columns = "(int_company, int_project0, int_project1, int_project2, int_status, int_manager, time_created, time_modified, time_end) values (@p0, @p1, 1, 0, 2, 7, getdate(), getdate(), '')"
+            Execute("insert into project " & columns, company, group)
+            Execute("insert into workorder " & columns, company, group)
+            RunDispatcherUntilCompleted(group, InsertConfigRow(company, group, resourceType, Nothing, ftp.Url, "ftp", "secret", "CC", "DEST"), 60)
+            Return Directory.GetFiles(Path.Combine(root, "Incoming")).Select(Function(f) Path.GetFileName(f).Split("_"c)(0)).OrderBy(Function(f) f).ToArray()
+        Finally
+            ftp.Server.Kill()
+            Directory.Delete(root, True)
+        End Try
+    End Function
+
+    <Fact>
+    Public Sub SymbrioProjectExportUploadsTheProjectAndItsWorkorderFiles()
+        Assert.Equal({"AO", "HuvudProjekt", "Projekt"}, SymbrioUploads(165))
+    End Sub
+
+    <Fact>
+    Public Sub SymbrioWorkorderExportUploadsTheMainProjectAndWorkorderFiles()
+        Assert.Equal({"AO", "HuvudProjekt"}, SymbrioUploads(166))
     End Sub
 
 End Class

@@ -20,6 +20,8 @@ Public Class SupplierinvoiceMailClient
     Public Property resourceTypeSupplierinvoice As Boolean
     Public Property resourceTypeContract As Boolean
     Public Property FileDictionary As Dictionary(Of String, String)
+    ' The central mail service: appSetting SupplierinvoiceMailApiUrl of the program's config file, by default the real one.
+    Private ReadOnly apiUrl As String = If(System.Configuration.ConfigurationManager.AppSettings("SupplierinvoiceMailApiUrl"), "https://central.example/api.asp")
 
     ''' <summary>
     ''' logAction may be Nothing, but ExtractValidInvoiceFilesFromArchive and SendRejectionMails
@@ -43,7 +45,7 @@ Public Class SupplierinvoiceMailClient
     ''' </summary>
     Public Function GetAllMails(systemid As String, mailAddresses As String) As String()
         Dim client As New System.Net.WebClient
-        client.BaseAddress = "https://central.example/api.asp"
+        client.BaseAddress = apiUrl
         client.QueryString.Add("action", "getmails")
         client.QueryString.Add("system_id", systemid)
         client.QueryString.Add("emails", mailAddresses)
@@ -65,7 +67,7 @@ Public Class SupplierinvoiceMailClient
     Public Function GetRawMailData(id As Integer, Optional saveFolder As String = Nothing) As Byte()
 
         Dim client As New System.Net.WebClient
-        client.BaseAddress = "https://central.example/api.asp"
+        client.BaseAddress = apiUrl
         client.QueryString.Add("action", "getmailblob")
         client.QueryString.Add("id", id)
         client.QueryString.Add("hash", apiHash)
@@ -100,7 +102,7 @@ Public Class SupplierinvoiceMailClient
     ''' </summary>
     Public Function SetMailAsProcessed(id As Integer)
         Dim client As New System.Net.WebClient
-        client.BaseAddress = "https://central.example/api.asp"
+        client.BaseAddress = apiUrl
         client.QueryString.Add("action", "setprocessed")
         client.QueryString.Add("id", id)
         client.QueryString.Add("hash", apiHash)
@@ -109,7 +111,7 @@ Public Class SupplierinvoiceMailClient
 
     Public Function SetMailAsRejected(id As Integer) As String
         Dim client As New System.Net.WebClient
-        client.BaseAddress = "https://central.example/api.asp"
+        client.BaseAddress = apiUrl
         client.QueryString.Add("action", "setrejected")
         client.QueryString.Add("id", id)
         client.QueryString.Add("hash", apiHash)
@@ -120,7 +122,7 @@ Public Class SupplierinvoiceMailClient
     Private Function SendRequest(queryDictionary As Dictionary(Of String, String))
 
         Using client As New Net.Http.HttpClient
-            client.BaseAddress = New Uri("https://central.example/api.asp")
+            client.BaseAddress = New Uri(apiUrl)
             client.DefaultRequestHeaders.Accept.Clear()
 
             ' content posting doesn't work right in VB so create a url encoded query string to pass

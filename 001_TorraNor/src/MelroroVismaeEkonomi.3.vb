@@ -214,7 +214,8 @@ Partial Module MelroroVismaeEkonomi
     Partial Public Class VismaeEconomyAdapter
         Inherits IntegrationAdapter
 
-        Private _apiBaseUri As String = "https://eaccountingapi-sandbox.test.vismaonline.com/v1/"
+        ' appSetting VismaeEkonomiApiBaseUrl of the program's config file, by default the real service.
+        Private _apiBaseUri As String = If(System.Configuration.ConfigurationManager.AppSettings("VismaeEkonomiApiBaseUrl"), "https://eaccountingapi-sandbox.test.vismaonline.com/v1/")
         Private _params As Dictionary(Of String, Object)
         ''' <summary>
         ''' Every column of the current row is copied by name into _params. The reader must already

@@ -10,8 +10,9 @@ Public NotInheritable Class LocalServer
     Private ReadOnly _listener As New HttpListener()
     Public ReadOnly Property Url As String
 
-    Public Sub New(path As String)
-        Dim probe As New TcpListener(IPAddress.Loopback, 0)
+    ''' <summary>port 0 takes a free one.</summary>
+    Public Sub New(path As String, Optional port As Integer = 0)
+        Dim probe As New TcpListener(IPAddress.Loopback, port)
         probe.Start()
         Url = $"http://127.0.0.1:{CType(probe.LocalEndpoint, IPEndPoint).Port}/{path}"
         probe.Stop()

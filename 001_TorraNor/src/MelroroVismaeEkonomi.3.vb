@@ -12,7 +12,7 @@ Partial Module MelroroVismaeEkonomi
                     asdfs.UpdateDb(updateString, insertString, rs1("int_status"))
                     ' time_sync is stamped after every stored item, not once per run. An
                     ' interrupted run therefore still records when the last item was written.
-                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " + toSQLint(rs1("id")), conn2)
+                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " & toSQLint(rs1("id")), conn2)
                     query.ExecuteNonQuery()
                 Next
             Case 122
@@ -23,7 +23,7 @@ Partial Module MelroroVismaeEkonomi
                     Dim updateString = customer.ImportUpdateString
                     Dim insertString = customer.ImportInsertString
                     asdfs.UpdateDb(updateString, insertString, rs1("int_status"))
-                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " + toSQLint(rs1("id")), conn2)
+                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " & toSQLint(rs1("id")), conn2)
                     query.ExecuteNonQuery()
                 Next
             Case 123
@@ -34,7 +34,7 @@ Partial Module MelroroVismaeEkonomi
                     Dim updateString As String = customer.ImportUpdateString
                     Dim insertString As String = customer.ImportInsertString
                     asdfs.UpdateDb(updateString, insertString, rs1("int_status"))
-                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " + toSQLint(rs1("id")), conn2)
+                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " & toSQLint(rs1("id")), conn2)
                     query.ExecuteNonQuery()
                 Next
             Case 124
@@ -58,7 +58,7 @@ Partial Module MelroroVismaeEkonomi
                     Dim updateString = item.ImportUpdateString
                     Dim insertString = item.ImportInsertString
                     asdfs.UpdateDb(updateString, insertString, rs1("int_status"))
-                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " + toSQLint(rs1("id")), conn2)
+                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " & toSQLint(rs1("id")), conn2)
                     query.ExecuteNonQuery()
                 Next
             Case 127
@@ -80,7 +80,7 @@ Partial Module MelroroVismaeEkonomi
                         ' run, so UpdateDb is actually called.
                         Dim intResult = updateStrings.Zip(insertStrings, Function(updateString, insertString) asdfs.UpdateDb(updateString, insertString, rs1("int_status"))).ToList
                     Next
-                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " + toSQLint(rs1("id")), conn2)
+                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " & toSQLint(rs1("id")), conn2)
                     query.ExecuteNonQuery()
 
                     counter += 1
@@ -147,7 +147,7 @@ Partial Module MelroroVismaeEkonomi
                     Dim updateString = item.ImportUpdateString
                     Dim insertString = item.ImportInsertString
                     asdfs.UpdateDb(updateString, insertString, rs1("int_status"), AddressOf item.CreateLink)
-                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " + toSQLint(rs1("id")), conn2)
+                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " & toSQLint(rs1("id")), conn2)
                     query.ExecuteNonQuery()
                 Next
 
@@ -169,7 +169,7 @@ Partial Module MelroroVismaeEkonomi
                     Dim updateString = supplier.ImportUpdateString(termsOfPayment)
                     Dim insertString = supplier.ImportInsertString(termsOfPayment)
                     asdfs.UpdateDb(updateString, insertString, rs1("int_status"))
-                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " + toSQLint(rs1("id")), conn2)
+                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " & toSQLint(rs1("id")), conn2)
                     query.ExecuteNonQuery()
                 Next
             Case 132
@@ -181,7 +181,7 @@ Partial Module MelroroVismaeEkonomi
                     Dim updateString = item.ImportUpdateString
                     Dim insertString = item.ImportInsertString
                     asdfs.UpdateDb(updateString, insertString, rs1("int_status"))
-                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " + toSQLint(rs1("id")), conn2)
+                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " & toSQLint(rs1("id")), conn2)
                     query.ExecuteNonQuery()
                 Next
             Case 133
@@ -198,7 +198,7 @@ Partial Module MelroroVismaeEkonomi
                     Dim updateString = item.ImportUpdateString
                     Dim insertString = item.ImportInsertString
                     asdfs.UpdateDb(updateString, insertString, rs1("int_status"))
-                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " + toSQLint(rs1("id")), conn2)
+                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " & toSQLint(rs1("id")), conn2)
                     query.ExecuteNonQuery()
                 Next
             Case 134

@@ -262,7 +262,7 @@ Partial Module MelroroVismaeEkonomi
             webClient.Headers.Add(Net.HttpRequestHeader.Authorization, $"Bearer {accessToken}")
             Dim result = webClient.DownloadData(_apiBaseUri + requestItem)
 
-            Dim content As String = System.Text.Encoding.Default.GetString(result)
+            Dim content As String = System.Text.Encoding.UTF8.GetString(result)
             ' Null JSON values are skipped, so the matching properties keep their default values
             ' instead of being set to Nothing.
             Dim jsonSerializerSettings As New Newtonsoft.Json.JsonSerializerSettings With {.NullValueHandling = NullValueHandling.Ignore}

@@ -214,7 +214,7 @@ Partial Module MelroroVismaeEkonomi
     Partial Public Class VismaeEconomyAdapter
         Inherits IntegrationAdapter
 
-        ' appSetting VismaeEkonomiApiBaseUrl of the program's config file, by default the real service.
+        ' appSetting VismaeEkonomiApiBaseUrl of the program's config file, without it the address written here.
         Private _apiBaseUri As String = If(System.Configuration.ConfigurationManager.AppSettings("VismaeEkonomiApiBaseUrl"), "https://eaccountingapi-sandbox.test.vismaonline.com/v1/")
         Private _params As Dictionary(Of String, Object)
         ''' <summary>

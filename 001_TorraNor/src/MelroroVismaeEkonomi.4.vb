@@ -46,7 +46,7 @@ Partial Module MelroroVismaeEkonomi
             Return result
         End Function
         Function Authenticate(params As Dictionary(Of String, String)) As Dictionary(Of String, Object)
-            ' appSetting VismaeEkonomiTokenUrl of the program's config file, by default the real service.
+            ' appSetting VismaeEkonomiTokenUrl of the program's config file, without it the address written here.
             Dim url As String = If(System.Configuration.ConfigurationManager.AppSettings("VismaeEkonomiTokenUrl"), "https://auth-sandbox.test.vismaonline.com" & "/eaccountingapi/oauth/token")
             Dim clt As New System.Net.WebClient()
             Dim reqparm As New Specialized.NameValueCollection()

@@ -12,7 +12,7 @@ Partial Module MelroroVismaeEkonomi
                     asdfs.UpdateDb(updateString, insertString, rs1("int_status"))
                     ' time_sync is stamped after every stored item, not once per run. An
                     ' interrupted run therefore still records when the last item was written.
-                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " + toSQLint(rs1("id")), conn2)
+                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " & toSQLint(rs1("id")), conn2)
                     query.ExecuteNonQuery()
                 Next
             Case 122
@@ -23,7 +23,7 @@ Partial Module MelroroVismaeEkonomi
                     Dim updateString = customer.ImportUpdateString
                     Dim insertString = customer.ImportInsertString
                     asdfs.UpdateDb(updateString, insertString, rs1("int_status"))
-                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " + toSQLint(rs1("id")), conn2)
+                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " & toSQLint(rs1("id")), conn2)
                     query.ExecuteNonQuery()
                 Next
             Case 123
@@ -34,7 +34,7 @@ Partial Module MelroroVismaeEkonomi
                     Dim updateString As String = customer.ImportUpdateString
                     Dim insertString As String = customer.ImportInsertString
                     asdfs.UpdateDb(updateString, insertString, rs1("int_status"))
-                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " + toSQLint(rs1("id")), conn2)
+                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " & toSQLint(rs1("id")), conn2)
                     query.ExecuteNonQuery()
                 Next
             Case 124
@@ -58,7 +58,7 @@ Partial Module MelroroVismaeEkonomi
                     Dim updateString = item.ImportUpdateString
                     Dim insertString = item.ImportInsertString
                     asdfs.UpdateDb(updateString, insertString, rs1("int_status"))
-                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " + toSQLint(rs1("id")), conn2)
+                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " & toSQLint(rs1("id")), conn2)
                     query.ExecuteNonQuery()
                 Next
             Case 127
@@ -80,7 +80,7 @@ Partial Module MelroroVismaeEkonomi
                         ' run, so UpdateDb is actually called.
                         Dim intResult = updateStrings.Zip(insertStrings, Function(updateString, insertString) asdfs.UpdateDb(updateString, insertString, rs1("int_status"))).ToList
                     Next
-                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " + toSQLint(rs1("id")), conn2)
+                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " & toSQLint(rs1("id")), conn2)
                     query.ExecuteNonQuery()
 
                     counter += 1
@@ -147,7 +147,7 @@ Partial Module MelroroVismaeEkonomi
                     Dim updateString = item.ImportUpdateString
                     Dim insertString = item.ImportInsertString
                     asdfs.UpdateDb(updateString, insertString, rs1("int_status"), AddressOf item.CreateLink)
-                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " + toSQLint(rs1("id")), conn2)
+                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " & toSQLint(rs1("id")), conn2)
                     query.ExecuteNonQuery()
                 Next
 
@@ -169,7 +169,7 @@ Partial Module MelroroVismaeEkonomi
                     Dim updateString = supplier.ImportUpdateString(termsOfPayment)
                     Dim insertString = supplier.ImportInsertString(termsOfPayment)
                     asdfs.UpdateDb(updateString, insertString, rs1("int_status"))
-                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " + toSQLint(rs1("id")), conn2)
+                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " & toSQLint(rs1("id")), conn2)
                     query.ExecuteNonQuery()
                 Next
             Case 132
@@ -181,7 +181,7 @@ Partial Module MelroroVismaeEkonomi
                     Dim updateString = item.ImportUpdateString
                     Dim insertString = item.ImportInsertString
                     asdfs.UpdateDb(updateString, insertString, rs1("int_status"))
-                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " + toSQLint(rs1("id")), conn2)
+                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " & toSQLint(rs1("id")), conn2)
                     query.ExecuteNonQuery()
                 Next
             Case 133
@@ -198,7 +198,7 @@ Partial Module MelroroVismaeEkonomi
                     Dim updateString = item.ImportUpdateString
                     Dim insertString = item.ImportInsertString
                     asdfs.UpdateDb(updateString, insertString, rs1("int_status"))
-                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " + toSQLint(rs1("id")), conn2)
+                    query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate() where id = " & toSQLint(rs1("id")), conn2)
                     query.ExecuteNonQuery()
                 Next
             Case 134
@@ -214,7 +214,8 @@ Partial Module MelroroVismaeEkonomi
     Partial Public Class VismaeEconomyAdapter
         Inherits IntegrationAdapter
 
-        Private _apiBaseUri As String = "https://eaccountingapi-sandbox.test.vismaonline.com/v1/"
+        ' appSetting VismaeEkonomiApiBaseUrl of the program's config file, without it the address written here.
+        Private _apiBaseUri As String = If(System.Configuration.ConfigurationManager.AppSettings("VismaeEkonomiApiBaseUrl"), "https://eaccountingapi-sandbox.test.vismaonline.com/v1/")
         Private _params As Dictionary(Of String, Object)
         ''' <summary>
         ''' Every column of the current row is copied by name into _params. The reader must already
@@ -261,7 +262,7 @@ Partial Module MelroroVismaeEkonomi
             webClient.Headers.Add(Net.HttpRequestHeader.Authorization, $"Bearer {accessToken}")
             Dim result = webClient.DownloadData(_apiBaseUri + requestItem)
 
-            Dim content As String = System.Text.Encoding.Default.GetString(result)
+            Dim content As String = System.Text.Encoding.UTF8.GetString(result)
             ' Null JSON values are skipped, so the matching properties keep their default values
             ' instead of being set to Nothing.
             Dim jsonSerializerSettings As New Newtonsoft.Json.JsonSerializerSettings With {.NullValueHandling = NullValueHandling.Ignore}

@@ -1,7 +1,8 @@
 // Stand-in for SQL Server (stubs/SqlServer): prepares the PostgreSQL database it runs on.
 // The compatibility schema carries the T-SQL functions that PostgreSQL lacks; the tables come from the
 // store model (SSDL) of 008's EF model when the database is empty. Each ext table is also answered under dbo
-// (an updatable view) where dbo has none of that name, as the program names them there.
+// (an updatable view) where dbo has none of that name, as the program names them there. The columns that the
+// program's own SQL (001, 015) names and the model lacks are added, typed by their name's prefix.
 using System;
 using System.IO;
 using System.Linq;
@@ -120,6 +121,21 @@ DO $$ BEGIN
 EXCEPTION WHEN duplicate_function THEN NULL; END $$;
 ";
 
+        /// <summary>The columns that the program's SQL names beyond the model: table, column.</summary>
+        static readonly string[][] AddedColumns = { new[] { "dbo.crm", "int_salesman" } };
+
+        static string PrefixType(string column)
+        {
+            switch (column.Split('_')[0])
+            {
+                case "int": return "integer";
+                case "dec": return "numeric(18,2)";
+                case "time": return "timestamp";
+                case "bit": return "boolean";
+                default: return "citext";
+            }
+        }
+
         const string ExtUnderDbo = @"
 DO $$ DECLARE t text; BEGIN
   FOR t IN SELECT table_name FROM information_schema.tables WHERE table_schema = 'ext' AND table_type = 'BASE TABLE' AND table_name NOT IN
@@ -143,6 +159,7 @@ END $$;";
                     Execute(conn, TablesFromStoreModel(XDocument.Load(ssdlPath)));
                     Console.WriteLine("created the tables of " + ssdlPath);
                 }
+                Execute(conn, string.Concat(AddedColumns.Select(c => "ALTER TABLE " + c[0] + " ADD COLUMN IF NOT EXISTS " + c[1] + " " + PrefixType(c[1]) + ";")));
                 Execute(conn, ExtUnderDbo);
                 conn.ReloadTypes(); // citext may be new to this database: let every later connection know it
             }

@@ -97,6 +97,9 @@ BEGIN
   RETURN to_char($1::text::timestamp, fmt);
 EXCEPTION WHEN others THEN RETURN $1::text;
 END $$;
+-- FORMAT(date, '<.NET format>') for the date parts the code sends (e.g. 'yyMMdd')
+CREATE OR REPLACE FUNCTION compat.format(timestamp, text) RETURNS text LANGUAGE sql AS
+  $$SELECT to_char($1, replace(replace(replace(replace(replace($2, 'yy', 'YY'), 'dd', 'DD'), 'HH', 'HH24'), 'mm', 'MI'), 'ss', 'SS'))$$;
 -- text compared with citext compares without regard to case, as on SQL Server
 DO $$ DECLARE op text; fn text; BEGIN
   FOREACH op IN ARRAY ARRAY['=', '<>', '<', '>', '<=', '>='] LOOP

@@ -327,7 +327,7 @@ namespace SqlServerStandIn
                         continue;
                     }
                     if (call && tok.Is("COUNT_BIG")) { o.Add(new Token(TokenKind.Word, "count")); continue; }
-                    if (call && (tok.Is("GETDATE") || tok.Is("LEN") || tok.Is("LEFT") || tok.Is("RIGHT") || tok.Is("CHARINDEX") || tok.Is("ISNUMERIC") || tok.Is("YEAR") || tok.Is("MONTH") || tok.Is("DAY") || tok.Is("POWER") || tok.Is("NEWID") || tok.Is("SCOPE_IDENTITY") || tok.Is("SERVERPROPERTY") || tok.Is("GETUTCDATE") || tok.Is("SYSDATETIME") || tok.Is("IIF") || tok.Is("STR") || tok.Is("SPACE") || tok.Is("DB_NAME")))
+                    if (call && (tok.Is("GETDATE") || tok.Is("LEN") || tok.Is("LEFT") || tok.Is("RIGHT") || tok.Is("CHARINDEX") || tok.Is("ISNUMERIC") || tok.Is("YEAR") || tok.Is("MONTH") || tok.Is("DAY") || tok.Is("POWER") || tok.Is("NEWID") || tok.Is("SCOPE_IDENTITY") || tok.Is("SERVERPROPERTY") || tok.Is("GETUTCDATE") || tok.Is("SYSDATETIME") || tok.Is("IIF") || tok.Is("STR") || tok.Is("SPACE") || tok.Is("DB_NAME") || tok.Is("FORMAT")))
                     {
                         o.Add(new Token(TokenKind.Word, "compat." + tok.Text.ToLowerInvariant()));
                         continue;

@@ -100,10 +100,19 @@ END $$;
 -- FORMAT(date, '<.NET format>') for the date parts the code sends (e.g. 'yyMMdd')
 CREATE OR REPLACE FUNCTION compat.format(timestamp, text) RETURNS text LANGUAGE sql AS
   $$SELECT to_char($1, replace(replace(replace(replace(replace($2, 'yy', 'YY'), 'dd', 'DD'), 'HH', 'HH24'), 'mm', 'MI'), 'ss', 'SS'))$$;
+-- '' for an integer is 0, as on SQL Server: the translator types the empty literal as citext, which is assigned to
+-- and compared with integers as its number
+CREATE OR REPLACE FUNCTION compat.int_of(citext) RETURNS integer IMMUTABLE STRICT LANGUAGE sql AS
+  $$SELECT CASE WHEN btrim($1::text) = '' THEN 0 ELSE int4in($1::text::cstring) END$$;
+DO $$ BEGIN CREATE CAST (citext AS integer) WITH FUNCTION compat.int_of(citext) AS ASSIGNMENT; EXCEPTION WHEN duplicate_object THEN NULL; END $$;
 -- text compared with citext compares without regard to case, as on SQL Server
 DO $$ DECLARE op text; fn text; BEGIN
   FOREACH op IN ARRAY ARRAY['=', '<>', '<', '>', '<=', '>='] LOOP
     fn := 'ci_' || md5(op);
+    EXECUTE format('CREATE OR REPLACE FUNCTION compat.%I(citext, integer) RETURNS boolean IMMUTABLE LANGUAGE sql AS %L', fn || '_ci', 'SELECT compat.int_of($1) ' || op || ' $2');
+    EXECUTE format('CREATE OR REPLACE FUNCTION compat.%I(integer, citext) RETURNS boolean IMMUTABLE LANGUAGE sql AS %L', fn || '_ic', 'SELECT $1 ' || op || ' compat.int_of($2)');
+    BEGIN EXECUTE format('CREATE OPERATOR compat.%s (LEFTARG = citext, RIGHTARG = integer, FUNCTION = compat.%I)', op, fn || '_ci'); EXCEPTION WHEN duplicate_function OR duplicate_object THEN NULL; END;
+    BEGIN EXECUTE format('CREATE OPERATOR compat.%s (LEFTARG = integer, RIGHTARG = citext, FUNCTION = compat.%I)', op, fn || '_ic'); EXCEPTION WHEN duplicate_function OR duplicate_object THEN NULL; END;
     EXECUTE format('CREATE OR REPLACE FUNCTION compat.%I(citext, text) RETURNS boolean IMMUTABLE LANGUAGE sql AS %L', fn || '_ct', 'SELECT $1 ' || op || ' $2::citext');
     EXECUTE format('CREATE OR REPLACE FUNCTION compat.%I(text, citext) RETURNS boolean IMMUTABLE LANGUAGE sql AS %L', fn || '_tc', 'SELECT $1::citext ' || op || ' $2');
     BEGIN EXECUTE format('CREATE OPERATOR compat.%s (LEFTARG = citext, RIGHTARG = text, FUNCTION = compat.%I)', op, fn || '_ct'); EXCEPTION WHEN duplicate_function OR duplicate_object THEN NULL; END;

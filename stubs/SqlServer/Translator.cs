@@ -243,6 +243,11 @@ namespace SqlServerStandIn
                     o.Add(new Token(TokenKind.Ident, "\"" + tok.Text.ToLowerInvariant().Replace("\"", "") + "\""));
                     continue;
                 }
+                if (tok.Kind == TokenKind.String && tok.Text == "''")
+                {
+                    o.Add(new Token(TokenKind.String, "''::citext")); // '' is 0 for an integer (see compat.int_of)
+                    continue;
+                }
                 if (tok.Kind == TokenKind.Variable)
                 {
                     string v = tok.Text.ToLowerInvariant();

@@ -320,7 +320,7 @@ namespace SqlServerStandIn
             switch (value)
             {
                 case null: p.NpgsqlDbType = NpgsqlDbType.Unknown; p.Value = DBNull.Value; break;
-                case string s: p.NpgsqlDbType = NpgsqlDbType.Unknown; break;   // typed by PostgreSQL from where it is used
+                case string s: p.NpgsqlDbType = s.Length == 0 ? NpgsqlDbType.Citext : NpgsqlDbType.Unknown; break;   // typed by PostgreSQL from where it is used; '' as the empty literal (0 for an integer)
                 case int _: p.NpgsqlDbType = NpgsqlDbType.Integer; break;
                 case long _: p.NpgsqlDbType = NpgsqlDbType.Bigint; break;
                 case decimal _: p.NpgsqlDbType = NpgsqlDbType.Numeric; break;

@@ -243,6 +243,11 @@ namespace SqlServerStandIn
                     o.Add(new Token(TokenKind.Ident, "\"" + tok.Text.ToLowerInvariant().Replace("\"", "") + "\""));
                     continue;
                 }
+                if (tok.Kind == TokenKind.String && tok.Text == "''")
+                {
+                    o.Add(new Token(TokenKind.String, "''::citext")); // '' is 0 for an integer (see compat.int_of)
+                    continue;
+                }
                 if (tok.Kind == TokenKind.Variable)
                 {
                     string v = tok.Text.ToLowerInvariant();
@@ -327,7 +332,7 @@ namespace SqlServerStandIn
                         continue;
                     }
                     if (call && tok.Is("COUNT_BIG")) { o.Add(new Token(TokenKind.Word, "count")); continue; }
-                    if (call && (tok.Is("GETDATE") || tok.Is("LEN") || tok.Is("LEFT") || tok.Is("RIGHT") || tok.Is("CHARINDEX") || tok.Is("ISNUMERIC") || tok.Is("YEAR") || tok.Is("MONTH") || tok.Is("DAY") || tok.Is("POWER") || tok.Is("NEWID") || tok.Is("SCOPE_IDENTITY") || tok.Is("SERVERPROPERTY") || tok.Is("GETUTCDATE") || tok.Is("SYSDATETIME") || tok.Is("IIF") || tok.Is("STR") || tok.Is("SPACE") || tok.Is("DB_NAME")))
+                    if (call && (tok.Is("GETDATE") || tok.Is("LEN") || tok.Is("LEFT") || tok.Is("RIGHT") || tok.Is("CHARINDEX") || tok.Is("ISNUMERIC") || tok.Is("YEAR") || tok.Is("MONTH") || tok.Is("DAY") || tok.Is("POWER") || tok.Is("NEWID") || tok.Is("SCOPE_IDENTITY") || tok.Is("SERVERPROPERTY") || tok.Is("GETUTCDATE") || tok.Is("SYSDATETIME") || tok.Is("IIF") || tok.Is("STR") || tok.Is("SPACE") || tok.Is("DB_NAME") || tok.Is("FORMAT")))
                     {
                         o.Add(new Token(TokenKind.Word, "compat." + tok.Text.ToLowerInvariant()));
                         continue;

@@ -23,7 +23,7 @@ Module InvoiceFileIntegration
 
             Dim fileEntries As String() = Directory.GetFiles(strPath)
             For Each fileName As String In fileEntries
-                Dim thefilename As String = Mid(fileName, InStrRev(fileName, "\") + 1)
+                Dim thefilename As String = Path.GetFileName(fileName)
                 Dim int_documentno As Integer
 
                 If LCase(thefilename).EndsWith(".pdf") Then

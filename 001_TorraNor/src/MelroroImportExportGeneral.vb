@@ -26,7 +26,7 @@ Module MelroroImportExportGeneral
 
                 For Each filename As String In IO.Directory.GetFiles(folderparameter, fileparameter)
 
-                    Dim filenamewithoutfolder = Mid(filename, InStrRev(filename, "\") + 1)
+                    Dim filenamewithoutfolder = IO.Path.GetFileName(filename)
                     Dim fileextension = Mid(filenamewithoutfolder, InStrRev(filenamewithoutfolder, "."))
 
                     Dim reader As New IO.StreamReader(filename, System.Text.Encoding.Default)

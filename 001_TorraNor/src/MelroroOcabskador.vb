@@ -114,7 +114,7 @@ Module MelroroOcabskador
     ''' spath is relative to filemanagerbasepath, e.g. "project\P1\sub" gives project, P1, sub.
     ''' </summary>
     Public Sub ocabskadortraversefiles(ByVal syncid, ByVal path, ByVal sync_ocabskador_sysid, ByVal int_company)
-        Dim spath = Split(Mid(path, Len(filemanagerbasepath) + 1), "\")
+        Dim spath = Split(Replace(Mid(path, Len(filemanagerbasepath) + 1), "/", "\"), "\")
 
         Dim export As Boolean = True
         ' The top folder (one segment) exports no files of its own but is still descended into.
@@ -139,7 +139,7 @@ Module MelroroOcabskador
             End If
             If export Then
                 For Each fpath As String In System.IO.Directory.GetFiles(path)
-                    Dim filepath = Mid(fpath, Len(filemanagerbasepath) + 1)
+                    Dim filepath = Replace(Mid(fpath, Len(filemanagerbasepath) + 1), "/", "\")
                     ocabskadorexportfile(syncid, filepath, str_project, 0, sync_ocabskador_sysid)
                 Next
             End If
@@ -387,7 +387,7 @@ Module MelroroOcabskador
     ''' </summary>
     Public Sub FTPOcabskadorUpload(ByVal syncid As Integer, ByVal sync_ocabskador_ftp_hostname As String, ByVal sync_ocabskador_ftp_username As String, ByVal sync_ocabskador_ftp_password As String)
         For Each file As String In System.IO.Directory.GetFiles(UPLOAD_FOLDER & "ocabskador-" & syncid & "\")
-            Dim filename As String = Mid(file, InStrRev(file, "\") + 1)
+            Dim filename As String = IO.Path.GetFileName(file)
             Dim s As String = ""
             ' Retries until the reply starts with 226, the FTP transfer-complete code. There is no
             ' retry limit, so the sync blocks until the server accepts the file.

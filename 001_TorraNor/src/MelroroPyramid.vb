@@ -199,7 +199,7 @@ Module MelroroPyramid
 
             MelroroCommon.log("Path: " & path)
 
-            Dim file As String = Mid(path, InStrRev(path, "\") + 1)
+            Dim file As String = IO.Path.GetFileName(path)
 
             MelroroCommon.log("File: " & file)
 
@@ -400,7 +400,7 @@ Module MelroroPyramid
                     For Each path As String In IO.Directory.GetFiles(DOWNLOAD_FOLDER & "pyramid\")
 
                         ' Define file
-                        Dim file As String = Mid(path, InStrRev(path, "\") + 1)
+                        Dim file As String = IO.Path.GetFileName(path)
 
                         ' Find file
                         If file.StartsWith("impsupplier_") Then
@@ -515,7 +515,7 @@ Module MelroroPyramid
                     For Each path As String In IO.Directory.GetFiles(DOWNLOAD_FOLDER & "pyramid\")
 
                         ' Define file
-                        Dim file As String = Mid(path, InStrRev(path, "\") + 1)
+                        Dim file As String = IO.Path.GetFileName(path)
 
                         ' Find file
                         If file.StartsWith("impaccountrekyl_") Then
@@ -639,7 +639,7 @@ Module MelroroPyramid
                     For Each path As String In IO.Directory.GetFiles(DOWNLOAD_FOLDER & "pyramid\")
 
                         ' Define file
-                        Dim file As String = Mid(path, InStrRev(path, "\") + 1)
+                        Dim file As String = IO.Path.GetFileName(path)
 
                         ' Find file
                         If file.StartsWith("impdepartmentrekyl_") Then
@@ -762,7 +762,7 @@ Module MelroroPyramid
                     For Each path As String In IO.Directory.GetFiles(DOWNLOAD_FOLDER & "pyramid\")
 
                         ' Define file
-                        Dim file As String = Mid(path, InStrRev(path, "\") + 1)
+                        Dim file As String = IO.Path.GetFileName(path)
 
                         ' Find file
                         If file.StartsWith("impobjectrekyl_") Then
@@ -881,7 +881,7 @@ Module MelroroPyramid
                     For Each path As String In IO.Directory.GetFiles(DOWNLOAD_FOLDER & "pyramid\")
 
                         ' Define file
-                        Dim file As String = Mid(path, InStrRev(path, "\") + 1)
+                        Dim file As String = IO.Path.GetFileName(path)
 
                         ' Find file
                         If file.StartsWith("impfinalbookingrekyl_") Then

@@ -27,6 +27,9 @@ Partial Module MelroroSyncHandler
         Do
             Try
                 log("syncHandler started")
+                ' The jobs write into these work folders of the program folder and do not make them.
+                Directory.CreateDirectory(TEMP_FOLDER)
+                Directory.CreateDirectory(UPLOAD_FOLDER)
                 conn1 = New SqlConnection(dsn)
                 conn2 = New SqlConnection(dsn)
                 conn3 = New SqlConnection(dsn)

@@ -87,6 +87,8 @@ namespace Melroro.Also.Tests
         public void MissingWorkorderAlarm_QueuesAFinishedEmailWithTheTableAndTheLogo()
         {
             var db = new Entities(Effort.DbConnectionFactory.CreateTransient());
+            // Loaded in the program by ProjNET and MimeKit; Mono's mscorlib has System.Span too.
+            System.Reflection.Assembly.Load("System.Memory");
 
             new MissingWorkorderAlarm(new[] { "ekonomi@kund.se" }).CreateEmailWithErrors(
                 new List<WorkorderValidationError> { new WorkorderValidationError { Company = "Kund AB", ServiceName = "Teams" } }, db);

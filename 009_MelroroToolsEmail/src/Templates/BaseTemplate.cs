@@ -48,7 +48,7 @@ namespace Melroro.Tools.Email.Templates
         public virtual string GetHtml()
         {
             var resolver = new EmbeddedTemplateResolver(typeof (T));
-            using (var service = new TemplateService(new TemplateServiceConfiguration()))
+            using (var service = new TemplateService(new TemplateServiceConfiguration { CompilerServiceFactory = new TemplateCompilerServiceFactory() }))
             {
                 return service.Parse(resolver.Resolve(_templateKey), _model, null, _templateKey);
             }

@@ -2,13 +2,13 @@ Imports System.Data.SqlClient
 Imports System.Net
 Imports System.Net.Sockets
 
-' The dispatcher's "Rapid" import (resource type 13), with a minimal POP3 server on 127.0.0.1:110,
-' the port the code names.
+' The dispatcher's "Rapid" import (resource type 13) of an ISO-8859-1 attachment, read as the ANSI code page
+' (Windows-1252 under the Latin-1 locale), with a minimal POP3 server on 127.0.0.1:110, the port the code names.
 Partial Public Class DispatcherTests
 
-    Private Const CaseXml As String = "<?xml version=""1.0""?>" & vbCrLf & "<telepasscases>" & vbCrLf &
+    Private Const CaseXml As String = "<?xml version=""1.0"" encoding=""ISO-8859-1""?>" & vbCrLf & "<telepasscases>" & vbCrLf &
         "<telepasscase><huvud><telepassid>7</telepassid><telepasscaseid>TP-4711</telepasscaseid><skapad>2024-03-01 10:15</skapad></huvud>" & vbCrLf &
-        "<rader><rad nr=""1""><ledtext>Felets art i korthet</ledtext><data>Droppande kran</data></rad>" &
+        "<rader><rad nr=""1""><ledtext>Felets art i korthet</ledtext><data>Läcka i kök</data></rad>" &
         "<rad nr=""2""><ledtext>Fastighetsvärd</ledtext><data>Bostäder &amp; Co</data></rad>" &
         "<rad nr=""3""><ledtext>Kund/Hyresgäst</ledtext><data>Eva Ek</data></rad>" &
         "<rad nr=""4""><ledtext>Adress</ledtext><data>Storgatan 1</data></rad>" &
@@ -24,7 +24,7 @@ Partial Public Class DispatcherTests
             "--b1" & vbCrLf & "Content-Type: text/plain" & vbCrLf & vbCrLf & "See the attachment." & vbCrLf &
             "--b1" & vbCrLf & "Content-Type: text/xml; name=""case.xml""" & vbCrLf & "Content-Disposition: attachment; filename=""case.xml""" & vbCrLf &
             "Content-Transfer-Encoding: base64" & vbCrLf & vbCrLf &
-            Convert.ToBase64String(Text.Encoding.Default.GetBytes(CaseXml), Base64FormattingOptions.InsertLineBreaks) & vbCrLf &
+            Convert.ToBase64String(Text.Encoding.GetEncoding("ISO-8859-1").GetBytes(CaseXml), Base64FormattingOptions.InsertLineBreaks) & vbCrLf &
             "--b1--" & vbCrLf
     End Function
 
@@ -104,7 +104,7 @@ Partial Public Class DispatcherTests
                 Assert.Equal(7, CInt(reader("int_category")))
                 Assert.Equal("TP-4711", reader("str_reference"))
                 Assert.Equal(New Date(2024, 3, 1, 10, 15, 0), CDate(reader("time_matter")))
-                Assert.Equal("Droppande kran", reader("str_description"))
+                Assert.Equal("Läcka i kök", reader("str_description"))
                 Assert.Equal("Bostäder & Co", reader("str_invoice_name"))
                 Assert.Equal("Eva Ek", reader("str_contactperson"))
                 Assert.Equal("Storgatan 1", reader("str_workingsite"))
@@ -119,7 +119,7 @@ Partial Public Class DispatcherTests
                 Assert.False(reader.Read())
             End Using
         End Using
-        Assert.Equal(CaseXml, IO.File.ReadAllText(MelroroCommon.LOG_FOLDER & "/rapid/case.xml", Text.Encoding.Default))
+        Assert.Equal(CaseXml, IO.File.ReadAllText(MelroroCommon.LOG_FOLDER & "/rapid/case.xml", Text.Encoding.GetEncoding("ISO-8859-1")))
     End Sub
 
 End Class

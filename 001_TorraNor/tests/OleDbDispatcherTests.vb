@@ -17,7 +17,8 @@ Partial Public Class DispatcherTests
         Next
         Dim settings = Regex.Replace(File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "TorraNor.exe.config")), "(name=""dsn"" connectionString="")[^""]*", "${1}" & Dsn)
         File.WriteAllText(Path.Combine(folder, "TorraNor.exe.config"), Regex.Replace(settings, "(key=""int_group"" value="")[^""]*", "${1}" & group))
-        Dim program = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("mono", "TorraNor.exe") With {.WorkingDirectory = folder, .UseShellExecute = False})
+        ' Run from the tests' folder, where the loops make their folders of the current directory (named with backslashes).
+        Dim program = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("mono", Path.Combine(folder, "TorraNor.exe")) With {.WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory, .UseShellExecute = False})
         Try
             Dim deadline = Now.AddSeconds(60)
             While IsDBNull(Execute("select time_lastruncompleted from external_sync_config where id = @p0", other)) AndAlso Now < deadline
@@ -28,6 +29,8 @@ Partial Public Class DispatcherTests
             Assert.False(program.HasExited)
         Finally
             If Not program.HasExited Then program.Kill()
+            program.WaitForExit()
+            Directory.Delete(folder, True)
         End Try
         Assert.False(IsDBNull(Execute("select time_lastruncompleted from external_sync_config where id = @p0", bl)))
         Assert.False(IsDBNull(Execute("select time_lastruncompleted from external_sync_config where id = @p0", other)))

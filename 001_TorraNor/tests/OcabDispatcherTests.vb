@@ -2,33 +2,12 @@
 ' under an ISO-8859-1 declaration, sent by FTP (Debian's pyftpdlib as the server).
 Partial Public Class DispatcherTests
 
-    ''' <summary>Starts pyftpdlib on a free loopback port, serving root writable to user "user", password "secret";
-    ''' returns the process and its host:port.</summary>
-    Private Shared Function StartFtpServer(root As String) As (Server As Diagnostics.Process, Host As String)
-        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        probe.Start()
-        Dim port = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
-        probe.Stop()
-        Dim server = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("/usr/bin/python3", $"-m pyftpdlib -i 127.0.0.1 -p {port} -w -d {root} -u user -P secret") With {.UseShellExecute = False, .RedirectStandardError = True})
-        server.BeginErrorReadLine()
-        For attempt = 1 To 50
-            Try
-                Using New Net.Sockets.TcpClient("127.0.0.1", port)
-                End Using
-                Exit For
-            Catch ex As Net.Sockets.SocketException
-                Threading.Thread.Sleep(100)
-            End Try
-        Next
-        Return (server, "127.0.0.1:" & port)
-    End Function
-
     ''' <summary>Runs an Ocab row of a new group and company on the dispatcher and returns what the FTP server received.</summary>
     Private Shared Function RunOcab(company As Integer, group As Integer, resourceType As Integer, ParamArray parameters As String()) As String
         Dim root = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "ocab-" & group)).FullName
         Dim ftp = StartFtpServer(root)
         Try
-            Dim config = InsertConfigRow(company, group, resourceType, Nothing, {ftp.Host, "user", "secret"}.Concat(parameters).ToArray())
+            Dim config = InsertConfigRow(company, group, resourceType, Nothing, {New Uri(ftp.Url).Authority, "ftp", "secret"}.Concat(parameters).ToArray())
             Execute("update external_sync_config set int_status = 2 where id = @p0", config)
             RunDispatcherUntilCompleted(group, config, 60)
         Finally

@@ -13,7 +13,7 @@ Partial Public Class DispatcherTests
         IO.File.WriteAllText(Path.Combine(work, file), $"S{group}|Rörläggarna AB||08-1234|||12345-6|5678-9012" & vbCrLf, Text.Encoding.GetEncoding(1252))
         Dim ftp = StartFtpServer(root)
         Try
-            Dim config = InsertConfigRow(company, group, 20, Nothing, ftp.Host, "user", "secret", "", "in", "out")
+            Dim config = InsertConfigRow(company, group, 20, Nothing, New Uri(ftp.Url).Authority, "ftp", "secret", "", "in", "out")
             RunDispatcherUntilCompleted(group, config, 60)
         Finally
             ftp.Server.Kill()

@@ -36,8 +36,6 @@ Partial Public Class DispatcherTests
         Dim company = CInt(Execute("insert into company (str_name) values ('Mail test'); select scope_identity()"))
         Dim folder = Path.Combine(Path.GetTempPath(), "autostore-" & group)
         Directory.CreateDirectory(folder)
-        ' The program's folder has its temp folder, where the mails are saved.
-        Directory.CreateDirectory(MelroroCommon.TEMP_FOLDER)
         Dim zip As New MemoryStream
         Using archive As New Ionic.Zip.ZipFile
             archive.AddEntry("b.pdf", Text.Encoding.ASCII.GetBytes("%PDF-b"))

@@ -42,7 +42,6 @@ Partial Public Class DispatcherTests
     ''' work order under it; returns the kinds (name up to "_") of the files uploaded to Symbrio's Incoming folder.</summary>
     Private Shared Function SymbrioUploads(resourceType As Integer) As String()
         Dim root = NewFolder("Incoming")
-        Directory.CreateDirectory(MelroroCommon.TEMP_FOLDER.TrimEnd("\"c)) ' the program's folder has its temp folder
         Dim ftp = StartFtpServer(root)
         Try
             Dim group = New Random().Next(100000, 900000)

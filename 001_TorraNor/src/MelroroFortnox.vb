@@ -59,6 +59,7 @@ Partial Module MelroroFortnox
         Dim continueStream As Stream = theResp.GetResponseStream()
         Dim continueReader As StreamReader = New StreamReader(continueStream)
         Dim xmlDoc As XDocument = XDocument.Parse(continueReader.ReadToEnd())
+        theResp.Close()
         ' The service signals failure with a response whose root element is "error" rather than
         ' through the HTTP status, so the root name is checked; for sends this is logged and then
         ' raised.
@@ -92,6 +93,7 @@ Partial Module MelroroFortnox
             Dim continueStream As Stream = theResp.GetResponseStream()
             Dim continueReader As StreamReader = New StreamReader(continueStream)
             retStr = continueReader.ReadToEnd()
+            theResp.Close()
         Catch exp As Exception
             log("Error: FNRequestGet - url: " & theQue & " Exception: " & exp.Message)
         End Try

@@ -32,6 +32,7 @@ Public NotInheritable Class LocalServer
         If header IsNot Nothing Then context.Response.AddHeader(header, headerValue)
         Dim bytes = Text.Encoding.UTF8.GetBytes(body)
         context.Response.ContentType = "application/xml; charset=utf-8"
+        context.Response.ContentLength64 = bytes.Length ' as services answer: the connection is kept for the next request
         context.Response.OutputStream.Write(bytes, 0, bytes.Length)
         context.Response.Close()
         Return (Uri.UnescapeDataString(context.Request.Url.PathAndQuery), context.Request.Headers, received)

@@ -32,7 +32,7 @@ Partial Module MelroroFortnox3
                 cmd.ExecuteNonQuery()
             End If
         Else
-            initSync = If(IsDBNull(syncConfig.time_sync), New Date(1970, 1, 1, 0, 0, 0, 0).ToLocalTime, syncConfig.time_lastrun.Value.AddMinutes(-30))
+            initSync = If(syncConfig.time_sync Is Nothing, New Date(1970, 1, 1, 0, 0, 0, 0).ToLocalTime, syncConfig.time_lastrun.Value.AddMinutes(-30))
         End If
     End Function
 

@@ -417,7 +417,7 @@ Partial Module MelroroFortnox3
 
                         ' Whitespace-only markings are sent as empty. The debug line above still
                         ' shows the raw value.
-                        If Regex.IsMatch(remarks, "^\s*$") Then
+                        If Regex.IsMatch(If(remarks, ""), "^\s*$") Then
                             remarks = ""
                         End If
                         newInvoice.YourOrderNumber = remarks

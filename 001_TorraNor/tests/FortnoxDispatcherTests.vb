@@ -54,4 +54,25 @@ Partial Public Class DispatcherTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub Fortnox3ExportSendsACustomerAndAnInvoiceWrittenBack()
+        Dim group = New Random().Next(100000, 900000)
+        Dim company = CInt(Execute("insert into company (str_name) values ('Fortnox 3 test'); select scope_identity()"))
+        Dim preinvoice = CInt(Execute("insert into preinvoice (str_assigner) values (@p0); select scope_identity()", "Kund AB"))
+        Dim customer = CInt(Execute("insert into external_sync (int_company, int_objecttype, int_task, str_data, int_attempts) values (@p0, 0, 0, '<str_assigner>Kund AB</str_assigner>', 0); select scope_identity()", company))
+        ' No marking: the invoice is sent all the same.
+        Dim invoice = CInt(Execute("insert into external_sync (int_company, int_objecttype, int_task, str_data, int_attempts, int_writebackid) values (@p0, 2, 0, @p1, 0, @p2); select scope_identity()", company,
+                                   "<str_no>501</str_no><time_date>2026-03-01</time_date><str_project>12</str_project><row><str_name>Arbete</str_name><dec_quantity>2</dec_quantity><dec_price>450</dec_price></row>", preinvoice))
+        Using server As New LocalServer("3/")
+            UseFortnoxApi(server.Url)
+            Dim configId = InsertConfigRow(company, group, MelroroCommon.externalSyncExportFortnox3, Nothing, "secret", "token")
+            Dim served = ServeInTurn(server, "<Customer><CustomerNumber>501</CustomerNumber></Customer>", "<PriceLists TotalResources=""0"" TotalPages=""1"" />", "<Invoice><DocumentNumber>9001</DocumentNumber></Invoice>")
+            Threading.Thread.Sleep(2100) ' the queue's company list is cached for two seconds
+            RunDispatcherUntilCompleted(group, configId, 30)
+            Assert.Equal({"/3/customers", "/3/pricelists", "/3/invoices"}, served)
+        End Using
+        Assert.False(IsDBNull(Execute("select time_completed from external_sync where id = @p0", customer)))
+        Assert.Equal(9001, CInt(Execute("select int_documentno from preinvoice where id = @p0", preinvoice)))
+    End Sub
+
 End Class

@@ -75,4 +75,19 @@ Partial Public Class DispatcherTests
         Assert.Equal(9001, CInt(Execute("select int_documentno from preinvoice where id = @p0", preinvoice)))
     End Sub
 
+    <Fact>
+    Public Sub Fortnox3CustomerImportStoresTheCustomers()
+        Dim group = New Random().Next(100000, 900000)
+        Dim company = CInt(Execute("insert into company (str_name) values ('Fortnox 3 test'); select scope_identity()"))
+        Using server As New LocalServer("3/")
+            UseFortnoxApi(server.Url)
+            Dim configId = InsertConfigRow(company, group, MelroroCommon.externalSyncImportFortnox3Customer, Nothing, "secret", "token")
+            Dim served = ServeInTurn(server, "<Customers TotalResources=""1"" TotalPages=""1""><CustomerSubset><CustomerNumber>501</CustomerNumber></CustomerSubset></Customers>",
+                                     "<Customer><CustomerNumber>501</CustomerNumber><Name>Bygg AB</Name><City>Stad</City><Active>true</Active><VATType>SEREVERSEDVAT</VATType></Customer>")
+            RunDispatcherUntilCompleted(group, configId, 30)
+            Assert.Equal("/3/customers/501", served.Last())
+        End Using
+        Assert.Equal("Bygg AB|Stad|1|0", Execute("select str_assigner + '|' + str_invoice_city + '|' + cast(int_buildservice as varchar) + '|' + cast(int_inactive as varchar) from imported_customer where int_company = @p0 and str_no = '501'", company))
+    End Sub
+
 End Class

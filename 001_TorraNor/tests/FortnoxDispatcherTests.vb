@@ -12,14 +12,22 @@ Partial Public Class DispatcherTests
         Return requests
     End Function
 
-    ''' <summary>Points the Fortnox v3 connectors (stubs/FortnoxAPILibrary, appSetting FortnoxApiBaseUrl) at url.</summary>
-    Private Shared Sub UseFortnoxApi(url As String)
-        ' Mono builds AppSettings anew on each read from the configuration it loaded once (configSystem.cfg).
-        Dim system = GetType(Configuration.ConfigurationManager).GetField("configSystem", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
-        Dim loaded = CType(system.GetType().GetField("cfg", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(system), Configuration.Configuration)
-        loaded.AppSettings.Settings.Remove("FortnoxApiBaseUrl")
-        loaded.AppSettings.Settings.Add("FortnoxApiBaseUrl", url)
-    End Sub
+    ''' <summary>Runs a Fortnox v3 job of the company through the dispatcher, its connectors (stubs/FortnoxAPILibrary,
+    ''' appSetting FortnoxApiBaseUrl) pointed at a local listener that answers in turn; returns the requests.</summary>
+    Private Shared Function RunFortnox3(company As Integer, resourceType As Integer, ParamArray bodies As String()) As List(Of String)
+        Dim group = New Random().Next(100000, 900000)
+        Using server As New LocalServer("3/")
+            ' Mono builds AppSettings anew on each read from the configuration it loaded once (configSystem.cfg).
+            Dim system = GetType(Configuration.ConfigurationManager).GetField("configSystem", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
+            Dim loaded = CType(system.GetType().GetField("cfg", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(system), Configuration.Configuration)
+            loaded.AppSettings.Settings.Remove("FortnoxApiBaseUrl")
+            loaded.AppSettings.Settings.Add("FortnoxApiBaseUrl", server.Url)
+            Dim configId = InsertConfigRow(company, group, resourceType, Nothing, "secret", "token")
+            Dim served = ServeInTurn(server, bodies)
+            RunDispatcherUntilCompleted(group, configId, 30)
+            Return served
+        End Using
+    End Function
 
     Private Shared Function FortnoxContact(no As String, name As String) As String
         Return $"<contact><custno>{no}</custno><orgno>556000-0000</orgno><name>{name}</name><address>Gatan 1</address><address2 /><zip>111 22</zip><city>Stad</city>" &
@@ -42,51 +50,34 @@ Partial Public Class DispatcherTests
 
     <Fact>
     Public Sub Fortnox3ArticleImportFirstRunAsksForEveryArticle()
-        Dim group = New Random().Next(100000, 900000)
         Dim company = CInt(Execute("insert into company (str_name) values ('Fortnox 3 test'); select scope_identity()"))
-        Using server As New LocalServer("3/")
-            UseFortnoxApi(server.Url)
-            Dim configId = InsertConfigRow(company, group, MelroroCommon.externalSyncImportFortnox3Article, Nothing, "secret", "token")
-            Dim served = ServeInTurn(server, "<Articles TotalResources=""0"" TotalPages=""1"" />")
-            RunDispatcherUntilCompleted(group, configId, 30)
-            ' No time_sync yet: changed since the epoch, not since this run less 30 minutes.
-            Assert.Contains("lastmodified=1970-01-01", served.Single())
-        End Using
+        Dim served = RunFortnox3(company, MelroroCommon.externalSyncImportFortnox3Article, "<Articles TotalResources=""0"" TotalPages=""1"" />")
+        ' No time_sync yet: changed since the epoch, not since this run less 30 minutes.
+        Assert.Contains("lastmodified=1970-01-01", served.Single())
     End Sub
 
     <Fact>
     Public Sub Fortnox3ExportSendsACustomerAndAnInvoiceWrittenBack()
-        Dim group = New Random().Next(100000, 900000)
         Dim company = CInt(Execute("insert into company (str_name) values ('Fortnox 3 test'); select scope_identity()"))
         Dim preinvoice = CInt(Execute("insert into preinvoice (str_assigner) values (@p0); select scope_identity()", "Kund AB"))
         Dim customer = CInt(Execute("insert into external_sync (int_company, int_objecttype, int_task, str_data, int_attempts) values (@p0, 0, 0, '<str_assigner>Kund AB</str_assigner>', 0); select scope_identity()", company))
         ' No marking: the invoice is sent all the same.
-        Dim invoice = CInt(Execute("insert into external_sync (int_company, int_objecttype, int_task, str_data, int_attempts, int_writebackid) values (@p0, 2, 0, @p1, 0, @p2); select scope_identity()", company,
-                                   "<str_no>501</str_no><time_date>2026-03-01</time_date><str_project>12</str_project><row><str_name>Arbete</str_name><dec_quantity>2</dec_quantity><dec_price>450</dec_price></row>", preinvoice))
-        Using server As New LocalServer("3/")
-            UseFortnoxApi(server.Url)
-            Dim configId = InsertConfigRow(company, group, MelroroCommon.externalSyncExportFortnox3, Nothing, "secret", "token")
-            Dim served = ServeInTurn(server, "<Customer><CustomerNumber>501</CustomerNumber></Customer>", "<PriceLists TotalResources=""0"" TotalPages=""1"" />", "<Invoice><DocumentNumber>9001</DocumentNumber></Invoice>")
-            Threading.Thread.Sleep(2100) ' the queue's company list is cached for two seconds
-            RunDispatcherUntilCompleted(group, configId, 30)
-            Assert.Equal({"/3/customers", "/3/pricelists", "/3/invoices"}, served)
-        End Using
+        Execute("insert into external_sync (int_company, int_objecttype, int_task, str_data, int_attempts, int_writebackid) values (@p0, 2, 0, @p1, 0, @p2)", company,
+                "<str_no>501</str_no><time_date>2026-03-01</time_date><str_project>12</str_project><row><str_name>Arbete</str_name><dec_quantity>2</dec_quantity><dec_price>450</dec_price></row>", preinvoice)
+        Threading.Thread.Sleep(2100) ' the queue's company list is cached for two seconds
+        Dim served = RunFortnox3(company, MelroroCommon.externalSyncExportFortnox3, "<Customer><CustomerNumber>501</CustomerNumber></Customer>",
+                                 "<PriceLists TotalResources=""0"" TotalPages=""1"" />", "<Invoice><DocumentNumber>9001</DocumentNumber></Invoice>")
+        Assert.Equal({"/3/customers", "/3/pricelists", "/3/invoices"}, served)
         Assert.False(IsDBNull(Execute("select time_completed from external_sync where id = @p0", customer)))
         Assert.Equal(9001, CInt(Execute("select int_documentno from preinvoice where id = @p0", preinvoice)))
     End Sub
 
     <Fact>
     Public Sub Fortnox3CustomerImportStoresTheCustomers()
-        Dim group = New Random().Next(100000, 900000)
         Dim company = CInt(Execute("insert into company (str_name) values ('Fortnox 3 test'); select scope_identity()"))
-        Using server As New LocalServer("3/")
-            UseFortnoxApi(server.Url)
-            Dim configId = InsertConfigRow(company, group, MelroroCommon.externalSyncImportFortnox3Customer, Nothing, "secret", "token")
-            Dim served = ServeInTurn(server, "<Customers TotalResources=""1"" TotalPages=""1""><CustomerSubset><CustomerNumber>501</CustomerNumber></CustomerSubset></Customers>",
-                                     "<Customer><CustomerNumber>501</CustomerNumber><Name>Bygg AB</Name><City>Stad</City><Active>true</Active><VATType>SEREVERSEDVAT</VATType></Customer>")
-            RunDispatcherUntilCompleted(group, configId, 30)
-            Assert.Equal("/3/customers/501", served.Last())
-        End Using
+        Dim served = RunFortnox3(company, MelroroCommon.externalSyncImportFortnox3Customer, "<Customers TotalResources=""1"" TotalPages=""1""><CustomerSubset><CustomerNumber>501</CustomerNumber></CustomerSubset></Customers>",
+                                 "<Customer><CustomerNumber>501</CustomerNumber><Name>Bygg AB</Name><City>Stad</City><Active>true</Active><VATType>SEREVERSEDVAT</VATType></Customer>")
+        Assert.Equal("/3/customers/501", served.Last())
         Assert.Equal("Bygg AB|Stad|1|0", Execute("select str_assigner + '|' + str_invoice_city + '|' + cast(int_buildservice as varchar) + '|' + cast(int_inactive as varchar) from imported_customer where int_company = @p0 and str_no = '501'", company))
     End Sub
 

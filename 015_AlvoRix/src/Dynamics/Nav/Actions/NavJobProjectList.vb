@@ -30,7 +30,7 @@ Namespace Dynamics.Nav.Actions
                 .str_customer_order_number = properties("External_Project_No"),
                 .str_customer_reference_name = "",
                 .str_telephone = properties("Prescriber_Phone_No"),
-                .int_closed = IIf(properties("Blocked") = " ", 0, 1)
+                .int_closed = IIf(properties("Blocked").Trim = "", 0, 1)
             }
         End Function
 
@@ -48,7 +48,7 @@ Namespace Dynamics.Nav.Actions
             importedProject.str_customer_order_number = properties("External_Project_No")
             importedProject.str_customer_reference_name = ""
             importedProject.str_telephone = properties("Prescriber_Phone_No")
-            importedProject.int_closed = IIf(properties("Blocked") = " ", 0, 1)
+            importedProject.int_closed = IIf(properties("Blocked").Trim = "", 0, 1)
         End Sub
 
     End Class

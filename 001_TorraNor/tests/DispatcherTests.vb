@@ -4,6 +4,17 @@ Imports System.Data.SqlClient
 ' (stubs/SqlServer/standin.sh starts it; STANDIN_DSN overrides where it listens).
 Partial Public Class DispatcherTests
 
+    ''' <summary>Mono's System.Web puts its own configuration system in place when it is first used (HttpUtility),
+    ''' and in the test host's domain that one no longer reads the test assembly's config file, where the jobs'
+    ''' service addresses are set (TorraNor.exe, in the process's own domain, goes on reading its file). The tests
+    ''' let System.Web take over, then put the client configuration system back.</summary>
+    Shared Sub New()
+        Web.HttpUtility.UrlEncode(" ")
+        Dim manager = GetType(Configuration.ConfigurationManager)
+        manager.GetMethod("ChangeConfigurationSystem", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).
+            Invoke(Nothing, {Activator.CreateInstance(manager.Assembly.GetType("System.Configuration.ClientConfigurationSystem"), True)})
+    End Sub
+
     <Fact>
     Public Sub ReadSystemConfigurationLoadsTheSettingsAndResetMarksTheGroupIdle()
         Execute("delete from meta_setting where str_property in ('system_name', 'sync_debug', 'admin_email')")

@@ -99,7 +99,7 @@ Partial Public Module SymbrioIntegration
                             pricelistCmd.Parameters.AddWithValue("@int_company", rs1("int_company"))
                             id = pricelistCmd.ExecuteScalar
                             If id Is Nothing Then
-                                Dim supplCmd As New SqlClient.SqlCommand("select top 1 str_name from object_value, object_property where int_no = @int_no and int_property = object_property.id and object_property.str_name = 'article_supplier'", conn)
+                                Dim supplCmd As New SqlClient.SqlCommand("select top 1 object_value.str_name from object_value, object_property where int_no = @int_no and int_property = object_property.id and object_property.str_name = 'article_supplier'", conn)
                                 supplCmd.Parameters.AddWithValue("@int_no", ArticleSupplierNumber)
                                 Dim supplInt As Object = supplCmd.ExecuteScalar
                                 ' A missing or NULL supplier name gives the price list an empty
@@ -215,8 +215,8 @@ Partial Public Module SymbrioIntegration
                                         .str_description = toSQLstr(StripTags(article.Field("TechnicalDescription"))),
                                         .int_unit = articleUnitNumber,
                                         .int_supplier = ArticleSupplierNumber,
-                                        .int_type = toSQLint(p5),
-                                        .int_category = toSQLint(defaultArticleCategoryHint),
+                                        .int_type = CInt(toSQLint(p5)),
+                                        .int_category = CInt(toSQLint(defaultArticleCategoryHint)),
                                         .int_producttype = 2,
                                         .dec_pricebuy = article.Field("ArticleNetPrice"),
                                         .dec_price = article.Field("ArticlePrice"),
@@ -232,8 +232,8 @@ Partial Public Module SymbrioIntegration
                                     existingArticle.str_name = toSQLstr(article.Field("ArticleName"))
                                     existingArticle.str_description = toSQLstr(StripTags(article.Field("TechnicalDescription")))
                                     existingArticle.int_unit = articleUnitNumber
-                                    existingArticle.int_type = toSQLint(p5)
-                                    existingArticle.int_category = toSQLint(defaultArticleCategoryHint)
+                                    existingArticle.int_type = CInt(toSQLint(p5))
+                                    existingArticle.int_category = CInt(toSQLint(defaultArticleCategoryHint))
                                     existingArticle.dec_pricebuy = article.Field("ArticleNetPrice")
                                     existingArticle.dec_price = article.Field("ArticlePrice")
                                     existingArticle.time_modified = Date.Now()

@@ -151,6 +151,17 @@ namespace GalleVik.Tests
         }
 
         [Fact]
+        public void SupplierImport_stores_a_supplier_without_an_e_mail_and_those_after_it()
+        {
+            Import(ResourceType.SupplierImport,
+                  "<AgressoQE><apar_id>201</apar_id><apar_name>Utan AB</apar_name><address>Box 1</address><last_update>2024-01-01T00:00:00</last_update></AgressoQE>"
+                + "<AgressoQE><apar_id>202</apar_id><apar_name>Med AB</apar_name><address>Box 2</address><e_mail>a@med.se</e_mail><last_update>2024-01-01T00:00:00</last_update></AgressoQE>");
+
+            using (var db = Entities.ConnectToSqlServer(Dsn))
+                Assert.Equal(new[] { ("201", ""), ("202", "a@med.se") }, db.imported_supplier.Where(x => x.int_company == company).OrderBy(x => x.str_number).ToList().Select(x => (x.str_number, x.str_email)));
+        }
+
+        [Fact]
         public void ProjectImport_stores_the_view_projects_for_the_company()
         {
             Import(ResourceType.ProjectImport, "<AgressoQE><dim_value>4711</dim_value><description>Skolan</description><customer>100</customer><period_from>202401</period_from><last_update>2024-01-01T00:00:00</last_update></AgressoQE>");

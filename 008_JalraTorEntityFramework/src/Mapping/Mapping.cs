@@ -14,7 +14,7 @@ namespace JalraTor.EntityFramework.Mapping
         /// Sets every entity property named by a MapTo attribute on the model, treating the value
         /// as Comparer does: decimals rounded half away from zero to the scale, then the regex,
         /// then MaxLength. The result is converted to the entity property's type; empty text gives
-        /// null there.
+        /// null there, and a missing value gives "" to a text property (as Comparer reads it).
         /// </summary>
         public static T MapToDbObject<T>(this T dbObject, object model)
         {
@@ -43,7 +43,7 @@ namespace JalraTor.EntityFramework.Mapping
                     value = Math.Round(dbl, map.DecimalScale, MidpointRounding.AwayFromZero);
                 }
 
-                if (value != null && (dbType == typeof(string) || !string.IsNullOrEmpty(map.RegexPattern) || map.MaxLength > 0))
+                if ((value != null || dbType == typeof(string)) && (dbType == typeof(string) || !string.IsNullOrEmpty(map.RegexPattern) || map.MaxLength > 0))
                 {
                     string text = Convert.ToString(value);
                     if (!string.IsNullOrEmpty(map.RegexPattern))

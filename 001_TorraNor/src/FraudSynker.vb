@@ -21,7 +21,7 @@ Public Class FraudSynker
     ''' rows in place.
     ''' </summary>
     Public Sub Synk()
-        Dim csvUrl As String = "http://www.svenskhandel.se/verksam-i-handeln/sakerhetscenter/varningslistan/getcsv/?sortOrder=latest"
+        Dim csvUrl As String = _url
         Dim webstream2 As IO.Stream = CType(HttpWebRequest.Create(_url2).GetResponse(), HttpWebResponse).GetResponseStream
         Dim Accessreader2 As New IO.StreamReader(webstream2)
         Dim htlmStr2 As String = Accessreader2.ReadToEnd

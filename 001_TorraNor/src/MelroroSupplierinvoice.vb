@@ -1,7 +1,7 @@
 ''' <summary>
 ''' The dispatcher's supplier-invoice handler. The fraud list (externalSyncImportFraudSupplier) is
-''' reloaded by FraudSynker from the page at str_parameter2 (str_parameter1 is handed on as its first
-''' url). The autostore types (externalSyncImportSupplierinvoiceAutostore,
+''' reloaded by FraudSynker from the CSV list at str_parameter1 and the page at str_parameter2. The
+''' autostore types (externalSyncImportSupplierinvoiceAutostore,
 ''' externalSyncImportContractAutostore) take the mails of the central mail service through
 ''' SupplierinvoiceMailClient. The other supplier-invoice resource types have no routine (see README).
 ''' </summary>

@@ -1,0 +1,20 @@
+' The fraud list (60) through the dispatcher, a local listener serving the CSV list and the page.
+Partial Public Class DispatcherTests
+
+    <Fact>
+    Public Sub FraudListImportReadsTheCsvListAtTheRowsFirstUrl()
+        Dim group = New Random().Next(100000, 900000)
+        Dim company = CInt(Execute("insert into company (str_name) values ('Fraud test'); select scope_identity()"))
+        Directory.CreateDirectory(MelroroCommon.TEMP_FOLDER.TrimEnd("\"c)) ' the program's folder has its temp folder
+        Using server As New LocalServer("fraud/")
+            Dim configId = InsertConfigRow(company, group, MelroroCommon.externalSyncImportFraudSupplier, Nothing, server.Url & "list.csv", server.Url & "page")
+            ' The page first (no rows), then the list.
+            Dim served = ServeInTurn(server, "<html><table></table></html>",
+                "Namn;Bolagsnamn;Org.Nr;Bankgiro;Plusgiro;Postadress;Gatuadress;Telefonnummer;Faxnummer" & vbCrLf & $"Falsk;Falsk AB;{group};123-4567;;111 22 Stad;Gatan 1;08-1;" & vbCrLf)
+            RunDispatcherUntilCompleted(group, configId, 30)
+            Assert.Equal({"/fraud/page", "/fraud/list.csv"}, served)
+        End Using
+        Assert.Equal("Falsk AB|123-4567", Execute("select str_supplier_company_name + '|' + str_bgiro from supplier_fraud_list where str_organisation_number = @p0", CStr(group)))
+    End Sub
+
+End Class

@@ -6,7 +6,10 @@ Partial Public Class DispatcherTests
         Using server As New LocalServer("dedu/")
             Dim group = New Random().Next(100000, 900000)
             Dim company = CInt(Execute("insert into company (str_name) values ('DeDu test'); select scope_identity()"))
-            Dim workorder = CInt(Execute("insert into workorder (int_company, str_description) values (@p0, 'Byt lampa'); select scope_identity()", company))
+            ' The stand-in's workorderview is a table of its own: the work order and its view row take an id far above
+            ' the numbers of the rows that other tests insert without one.
+            Dim workorder = New Random().Next(10000000, 90000000)
+            Execute("insert into workorder (id, int_company, str_description) values (@p0, @p1, 'Byt lampa')", workorder, company)
             Execute("insert into workorderview (id, int_hassplitreference) values (@p0, 0)", workorder)
             Execute("insert into external_sync (int_company, int_objecttype, int_task, str_data, int_attempts) values (@p0, 7, 0, @p1, 0)",
                     company, $"<id>{workorder}</id><int_status_previous></int_status_previous><int_status>0</int_status>")

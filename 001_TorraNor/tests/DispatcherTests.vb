@@ -56,6 +56,14 @@ Partial Public Class DispatcherTests
             End While
         Finally
             dispatcher.Abort()
+            dispatcher.Join()
+            ' The program runs one dispatcher for its life; each test's run leaves its connections (and those the jobs
+            ' open and never close) to the pool of the test process, which would run out after some dozen runs.
+            For Each connection In {MelroroCommon.conn1, MelroroCommon.conn2, MelroroCommon.conn3, MelroroCommon.conn4}
+                connection?.Dispose()
+            Next
+            GC.Collect()
+            GC.WaitForPendingFinalizers()
         End Try
     End Sub
 

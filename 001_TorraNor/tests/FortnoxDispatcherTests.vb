@@ -16,13 +16,7 @@ Partial Public Class DispatcherTests
     ''' appSetting FortnoxApiBaseUrl) pointed at a local listener that answers in turn; returns the requests.</summary>
     Private Shared Function RunFortnox3(company As Integer, resourceType As Integer, ParamArray bodies As String()) As List(Of String)
         Dim group = New Random().Next(100000, 900000)
-        Using server As New LocalServer("3/")
-            ' Mono builds AppSettings anew on each read from the configuration it has loaded: the setting goes there.
-            Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static Or Reflection.BindingFlags.Instance
-            Dim system = GetType(Configuration.ConfigurationManager).GetProperty("ConfigurationSystem", flags).GetValue(Nothing)
-            Dim loaded = CType(system.GetType().GetProperty("Configuration", flags).GetValue(system), Configuration.Configuration)
-            loaded.AppSettings.Settings.Remove("FortnoxApiBaseUrl")
-            loaded.AppSettings.Settings.Add("FortnoxApiBaseUrl", server.Url)
+        Using server As New LocalServer("3/", 18017) ' appSetting FortnoxApiBaseUrl of the tests' App.config
             Dim configId = InsertConfigRow(company, group, resourceType, Nothing, "secret", "token")
             Dim served = ServeInTurn(server, bodies)
             RunDispatcherUntilCompleted(group, configId, 30)

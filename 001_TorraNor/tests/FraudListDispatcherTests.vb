@@ -5,7 +5,6 @@ Partial Public Class DispatcherTests
     Public Sub FraudListImportReadsTheCsvListAtTheRowsFirstUrl()
         Dim group = New Random().Next(100000, 900000)
         Dim company = CInt(Execute("insert into company (str_name) values ('Fraud test'); select scope_identity()"))
-        Directory.CreateDirectory(MelroroCommon.TEMP_FOLDER.TrimEnd("\"c)) ' the program's folder has its temp folder
         Using server As New LocalServer("fraud/")
             Dim configId = InsertConfigRow(company, group, MelroroCommon.externalSyncImportFraudSupplier, Nothing, server.Url & "list.csv", server.Url & "page")
             ' The page first (no rows), then the list.

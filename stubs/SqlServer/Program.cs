@@ -14,7 +14,8 @@ namespace SqlServerStandIn
             int port = args.Length > 0 ? int.Parse(args[0]) : 1433;
             string pg = args.Length > 1 ? args[1] : "Host=127.0.0.1;Port=5432;Username=postgres;Database=postgres";
             string ssdl = args.Length > 2 ? args[2] : null;
-            var builder = new Npgsql.NpgsqlConnectionStringBuilder(pg) { SearchPath = "dbo,ext,compat,public" };
+            // Each client session holds its own PostgreSQL connection and closes it when the client goes (no pool).
+            var builder = new Npgsql.NpgsqlConnectionStringBuilder(pg) { SearchPath = "dbo,ext,compat,public", Pooling = false };
             Schema.Prepare(builder.ConnectionString, ssdl);
             var listener = new TcpListener(IPAddress.Loopback, port);
             listener.Start();

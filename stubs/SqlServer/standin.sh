@@ -27,8 +27,9 @@ mkdir -p "$data"
 if ! "$bin/pg_isready" -h 127.0.0.1 -p "$pgport" -q; then
   [ "$(id -u)" = 0 ] && chown postgres "$data"
   [ -f "$data/pg/PG_VERSION" ] || as_pg "$bin/initdb" -D "$data/pg" -U postgres -A trust -E UTF8 --locale=C >/dev/null
+  # SQL Server takes thousands of connections, and the program and the tests keep many open (pooled or never closed).
   as_pg "$bin/pg_ctl" -D "$data/pg" -l "$data/pg.log" -w \
-    -o "-p $pgport -k $data -c listen_addresses=127.0.0.1" start >/dev/null
+    -o "-p $pgport -k $data -c listen_addresses=127.0.0.1 -c max_connections=1000" start >/dev/null
 fi
 psql -h 127.0.0.1 -p "$pgport" -U postgres -tAc "SELECT 1 FROM pg_database WHERE datname = 'melroro'" | grep -q 1 ||
   psql -h 127.0.0.1 -p "$pgport" -U postgres -qc "CREATE DATABASE melroro"

@@ -76,4 +76,13 @@ Partial Public Class DispatcherTests
         Assert.Equal("Bygg AB|Stad|1|0", Execute("select str_assigner + '|' + str_invoice_city + '|' + cast(int_buildservice as varchar) + '|' + cast(int_inactive as varchar) from imported_customer where int_company = @p0 and str_no = '501'", company))
     End Sub
 
+    <Fact>
+    Public Sub Fortnox3SupplierImportStoresTheSuppliers()
+        Dim company = CInt(Execute("insert into company (str_name) values ('Fortnox 3 test'); select scope_identity()"))
+        RunFortnox3(company, MelroroCommon.externalSyncImportFortnox3Suppliers, "<Suppliers TotalResources=""1"" TotalPages=""1""><SupplierSubset><SupplierNumber>L1</SupplierNumber></SupplierSubset></Suppliers>",
+                    "<Supplier><SupplierNumber>L1</SupplierNumber><Name>Grossist AB</Name><BG>123-4567</BG><Active>true</Active></Supplier>")
+        ' It stores '' as the supplier's OCR flag, an integer column, as the old API's import 54 does.
+        Assert.Equal("Grossist AB|123-4567|0", Execute("select str_name + '|' + str_bgiro + '|' + cast(int_ocr_supplier as varchar(10)) from imported_supplier where int_company = @p0 and str_number = 'L1'", company))
+    End Sub
+
 End Class

@@ -1,26 +1,16 @@
 ' Fortnox jobs run through the dispatcher on the SQL Server stand-in, a local listener playing the service.
 Partial Public Class DispatcherTests
 
-    ''' <summary>Answers the requests in turn with the bodies given, one each, and lists them as they come.</summary>
-    Private Shared Function ServeInTurn(server As LocalServer, ParamArray bodies As String()) As List(Of String)
-        Dim requests As New List(Of String)
-        Task.Run(Async Function()
-                     For Each body In bodies
-                         requests.Add((Await server.ServeOnce(200, body)).PathAndQuery)
-                     Next
-                 End Function)
-        Return requests
-    End Function
-
     ''' <summary>Runs a Fortnox v3 job of the company through the dispatcher, its connectors (stubs/FortnoxAPILibrary,
     ''' appSetting FortnoxApiBaseUrl) pointed at a local listener that answers in turn; returns the requests.</summary>
     Private Shared Function RunFortnox3(company As Integer, resourceType As Integer, ParamArray bodies As String()) As List(Of String)
         Dim group = New Random().Next(100000, 900000)
         Using server As New LocalServer("3/", 18017) ' appSetting FortnoxApiBaseUrl of the tests' App.config
             Dim configId = InsertConfigRow(company, group, resourceType, Nothing, "secret", "token")
-            Dim served = ServeInTurn(server, bodies)
+            Dim served = Serve(server, bodies)
             RunDispatcherUntilCompleted(group, configId, 30)
-            Return served
+            Assert.True(served.Wait(5000), "the service got fewer requests than it has answers")
+            Return served.Result.Select(Function(r) r.PathAndQuery).ToList()
         End Using
     End Function
 
@@ -36,8 +26,8 @@ Partial Public Class DispatcherTests
         Using server As New LocalServer("fortnox/")
             Dim configId = InsertConfigRow(company, group, MelroroCommon.externalSyncImportFortnoxCustomer, Nothing, server.Url, "db1", "tok")
             ' The register and then each customer by number, the newest first: more requests than the host's connections.
-            ServeInTurn(server, "<contacts>" & String.Concat({1, 2, 3}.Select(Function(i) $"<contact><id>{i}</id><custno>10{i}</custno></contact>")) & "</contacts>",
-                        FortnoxContact("103", "3"), FortnoxContact("102", "2"), FortnoxContact("101", "1"))
+            Serve(server, "<contacts>" & String.Concat({1, 2, 3}.Select(Function(i) $"<contact><id>{i}</id><custno>10{i}</custno></contact>")) & "</contacts>",
+                  FortnoxContact("103", "3"), FortnoxContact("102", "2"), FortnoxContact("101", "1"))
             RunDispatcherUntilCompleted(group, configId, 30)
         End Using
         Assert.Equal(3, CInt(Execute($"select count(*) from imported_customer where int_company = {company} and str_assigner = right(str_no, 1)")))

@@ -8,10 +8,11 @@ Partial Public Class DispatcherTests
         Using server As New LocalServer("fraud/")
             Dim configId = InsertConfigRow(company, group, MelroroCommon.externalSyncImportFraudSupplier, Nothing, server.Url & "list.csv", server.Url & "page")
             ' The page first (no rows), then the list.
-            Dim served = ServeInTurn(server, "<html><table></table></html>",
+            Dim served = Serve(server, "<html><table></table></html>",
                 "Namn;Bolagsnamn;Org.Nr;Bankgiro;Plusgiro;Postadress;Gatuadress;Telefonnummer;Faxnummer" & vbCrLf & $"Falsk;Falsk AB;{group};8{group};;111 22 Stad;Gatan 1;08-1;" & vbCrLf)
             RunDispatcherUntilCompleted(group, configId, 30)
-            Assert.Equal({"/fraud/page", "/fraud/list.csv"}, served)
+            Assert.True(served.Wait(5000))
+            Assert.Equal({"/fraud/page", "/fraud/list.csv"}, served.Result.Select(Function(r) r.PathAndQuery))
         End Using
         Assert.Equal($"Falsk AB|8{group}", Execute("select str_supplier_company_name + '|' + str_bgiro from supplier_fraud_list where str_organisation_number = @p0", CStr(group)))
     End Sub

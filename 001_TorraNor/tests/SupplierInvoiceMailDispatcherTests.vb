@@ -9,7 +9,7 @@ Partial Public Class DispatcherTests
         Return New LocalServer("", New Uri(ConfigurationManager.AppSettings(setting)).Port)
     End Function
 
-    ''' <summary>Answers one request per reply, in order, with status 200; returns the requests.</summary>
+    ''' <summary>Answers one request per reply, in order, with status 200; returns the requests once all are answered.</summary>
     Private Shared Function Serve(server As LocalServer, ParamArray replies As String()) As Task(Of List(Of (PathAndQuery As String, Headers As Specialized.NameValueCollection, Body As String)))
         Return Task.Run(Async Function()
                             Dim requests As New List(Of (PathAndQuery As String, Headers As Specialized.NameValueCollection, Body As String))

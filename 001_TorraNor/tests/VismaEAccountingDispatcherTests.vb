@@ -34,6 +34,7 @@ Partial Public Class DispatcherTests
         Dim entry = CInt(Execute("insert into external_sync (int_company, int_objecttype, int_attempts, str_data) values (@p0, 0, 0, @p1); select scope_identity()", company,
                                  "<str_assigner>Bygg AB</str_assigner><str_invoice_city>Kiruna</str_invoice_city><str_corporateno>556000-0002</str_corporateno>"))
         Dim config = InsertConfigRow(company, group, 128, Nothing, "refresh-2")
+        Threading.Thread.Sleep(2100) ' the queue's company list is cached for two seconds
         Dim terms30 = Guid.NewGuid()
         Using server = ServerOf("VismaeEkonomiApiBaseUrl")
             Dim requests = Serve(server, VismaToken, $"[{{""Id"":""{Guid.NewGuid()}"",""NumberOfDays"":10}},{{""Id"":""{terms30}"",""NumberOfDays"":30}}]",

@@ -97,19 +97,17 @@ Partial Module MelroroVismaeEkonomi
 
                 For Each row As VoucherRow In Rows
 
-                    ' dec_sum is always DebetAmount. CreditAmount is never written to the
-                    ' statement.
+                    ' dec_sum is DebetAmount, or a credit row's CreditAmount as its negative. toSQLdec
+                    ' writes it with a decimal point whatever the current culture.
                     Dim damount As Double = row.DebetAmount
                     If row.CreditAmount > 0 And row.DebetAmount.Equals(0.0) Then
-                        damount = row.DebetAmount
+                        damount = -row.CreditAmount
                     End If
 
-                    ' The Double is converted to String implicitly with the current culture. For
-                    ' example, 12.5 can become "12,5" under a culture that uses a comma separator.
                     Dim dvoucherrowvalues As New Dictionary(Of String, String) From {
         {"time_date", VoucherDate},
         {"str_info", VoucherText},
-        {"dec_sum", damount},
+        {"dec_sum", toSQLdec(damount)},
         {"int_project0", ""},
         {"int_project1", ""},
         {"int_project2", ""},
@@ -150,7 +148,7 @@ Partial Module MelroroVismaeEkonomi
 
                     Dim damount As Double = row.DebetAmount
                     If row.CreditAmount > 0 And row.DebetAmount.Equals(0.0) Then
-                        damount = row.DebetAmount
+                        damount = -row.CreditAmount
                     End If
 
                     Dim dvoucherrowvalues As New Dictionary(Of String, String) From {
@@ -160,7 +158,7 @@ Partial Module MelroroVismaeEkonomi
         {"int_company", rs1("int_company")},
         {"time_date", VoucherDate},
         {"str_info", VoucherText},
-        {"dec_sum", damount},
+        {"dec_sum", toSQLdec(damount)},
         {"int_row", multioutvoucherrowline},
         {"int_project0", ""},
         {"int_project1", ""},

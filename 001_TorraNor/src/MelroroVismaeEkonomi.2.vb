@@ -81,7 +81,11 @@ Partial Module MelroroVismaeEkonomi
                     customerInvoiceDraft.OurReference = MelroroCommon.toSQLstr(MelroroCommon.nodeContent(MelroroCommon.rs2("str_data"), "str_manager", ""))
                     customerInvoiceDraft.InvoiceAddress1 = MelroroCommon.toSQLstr(MelroroCommon.nodeContent(MelroroCommon.rs2("str_data"), "str_invoice_address1", ""))
                     customerInvoiceDraft.InvoiceAddress2 = MelroroCommon.toSQLstr(MelroroCommon.nodeContent(MelroroCommon.rs2("str_data"), "str_invoice_address2", ""))
-                    customerInvoiceDraft.CustomerId = MelroroCommon.toSQLstr(MelroroCommon.nodeContent(MelroroCommon.rs2("str_data"), "str_no", ""))
+                    ' The service's own Id of the customer, which the customer import (122) stores.
+                    MelroroCommon.query = New SqlCommand("select guid_id from imported_customer where str_no = @str_no and int_company = @int_company", MelroroCommon.conn3)
+                    MelroroCommon.query.Parameters.AddWithValue("@str_no", MelroroCommon.nodeContent(MelroroCommon.rs2("str_data"), "str_no", ""))
+                    MelroroCommon.query.Parameters.AddWithValue("@int_company", MelroroCommon.rs1("int_company"))
+                    customerInvoiceDraft.CustomerId = MelroroCommon.query.ExecuteScalar()
                     customerInvoiceDraft.InvoiceCustomerName = MelroroCommon.toSQLstr(MelroroCommon.nodeContent(MelroroCommon.rs2("str_data"), "str_assigner", ""))
                     customerInvoiceDraft.InvoiceCity = MelroroCommon.toSQLstr(MelroroCommon.nodeContent(MelroroCommon.rs2("str_data"), "str_invoice_city", ""))
                     customerInvoiceDraft.YourReference = MelroroCommon.toSQLstr(MelroroCommon.nodeContent(MelroroCommon.rs2("str_data"), "str_invoice_name", ""))
@@ -127,15 +131,12 @@ Partial Module MelroroVismaeEkonomi
                         Dim supplierInvoiceDraft As New SupplierInvoiceDraft()
 
                         supplierInvoiceDraft.InvoiceNumber = MelroroCommon.nodeContent(MelroroCommon.rs2("str_data"), "str_invoice_number", "")
-                        ' The Double is turned into a string using the current culture, and any
-                        ' decimal comma is replaced by a point. For example, 1250.5 formatted as
-                        ' "1250,5" is sent as "1250.5".
-                        supplierInvoiceDraft.TotalAmount = Replace(totalAmount, ",", ".")
+                        supplierInvoiceDraft.TotalAmount = totalAmount
 
                         If MelroroCommon.nodeContent(MelroroCommon.rs2("str_data"), "dec_vat_amount", "") = "" Then
                             supplierInvoiceDraft.Vat = 0
                         Else
-                            supplierInvoiceDraft.Vat = Replace(totalVat, ",", ".")
+                            supplierInvoiceDraft.Vat = totalVat
                         End If
 
                         supplierInvoiceDraft.InvoiceDate = MelroroCommon.nodeContent(MelroroCommon.rs2("str_data"), "str_invoice_date", "")
@@ -161,15 +162,15 @@ Partial Module MelroroVismaeEkonomi
                                 End If
 
                                 ' The sign of the row amount decides the column and only the
-                                ' magnitude is sent. For example, -200 sets CreditAmount "200" and
-                                ' 350 sets DebetAmount "350". An empty amount sets neither.
+                                ' magnitude is sent. For example, -200 sets CreditAmount 200 and
+                                ' 350 sets DebetAmount 350. An empty amount sets neither.
                                 If MelroroCommon.nodeContent(MelroroCommon.rs2("str_data"), "row[" & i & "]/dec_amount", "") <> "" Then
                                     Dim decimalAmount As Double = CDec(MelroroCommon.nodeContent(MelroroCommon.rs2("str_data"), "row[" & i & "]/dec_amount", ""))
 
                                     If decimalAmount < 0 Then
-                                        supplierInvoiceDraftRow.CreditAmount = Replace(Math.Abs(decimalAmount), ",", ".")
+                                        supplierInvoiceDraftRow.CreditAmount = Math.Abs(decimalAmount)
                                     Else
-                                        supplierInvoiceDraftRow.DebetAmount = Replace(Math.Abs(decimalAmount), ",", ".")
+                                        supplierInvoiceDraftRow.DebetAmount = Math.Abs(decimalAmount)
                                     End If
                                 End If
 
@@ -217,7 +218,7 @@ Partial Module MelroroVismaeEkonomi
                     Dim json As String
                     json = JsonConvert.SerializeObject(suppliers, settings)
 
-                    Dim supplierResponse = ea.ExportSupplier(json, "insert")
+                    Dim supplierResponse = ea.ExportSupplier(json, "Insert")
 
                     Dim CentralSupplierId = CInt(supplierResponse.SupplierNumber)
 

@@ -26,14 +26,14 @@ Partial Module MelroroVismaeEkonomi
                 If TotalAmount < 0 Then
                     type = "K"
                 End If
-                ' Values are turned into strings as they are added, so InvoiceDate and TotalAmount
-                ' reach the statement in their default string form. Each column may appear only
-                ' once; a repeated key makes the initializer throw.
+                ' Values are turned into strings as they are added; TotalAmount goes through
+                ' toSQLdec, so its decimals reach the statement with a point whatever the culture.
+                ' Each column may appear only once; a repeated key makes the initializer throw.
                 Dim updateData = New Dictionary(Of String, String) From {
                     {"time_invoicedate", InvoiceDate},
                     {"str_customername", InvoiceCustomerName},
                     {"str_invoicetype", type},
-                    {"dec_sum", TotalAmount},
+                    {"dec_sum", toSQLdec(TotalAmount)},
                     {"int_canceled", 0},
                     {"time_paid", ""}
                 }
@@ -44,9 +44,8 @@ Partial Module MelroroVismaeEkonomi
                     {"int_documentno", InvoiceNumber},
                     {"int_company", toSQLint(rs1("int_company"))}
                 }
-                ' Passing arguments picks the member of this name that takes a table, values and a
-                ' where-set. This property itself takes no arguments.
-                Return Me.ImportUpdateString("imported_invoice", updateData, whereData)
+                ' The base's builder: this property shadows it, and Me. would call this property again.
+                Return MyBase.ImportUpdateString("imported_invoice", updateData, whereData)
             End Get
         End Property
 
@@ -67,11 +66,11 @@ Partial Module MelroroVismaeEkonomi
                     {"time_invoicedate", InvoiceDate},
                     {"str_customername", InvoiceCustomerName},
                     {"str_invoicetype", type},
-                    {"dec_sum", TotalAmount},
+                    {"dec_sum", toSQLdec(TotalAmount)},
                     {"int_canceled", 0},
                     {"time_paid", ""}
                 }
-                Return Me.ImportInsertString("imported_invoice", insertData)
+                Return MyBase.ImportInsertString("imported_invoice", insertData)
             End Get
         End Property
 
@@ -375,25 +374,27 @@ Partial Module MelroroVismaeEkonomi
         <JsonIgnore>
         Public ReadOnly Property ImportUpdateString As String
             Get
-                ' Update-only columns. Company and customer number stay out because they form the
-                ' where-set. str_invoice_phone takes ContactPersonPhone, not Telephone.
+                ' Update-only columns, quoted by toSQLstr; guid_id is the service's own Id, which the
+                ' invoice draft export (128) sends. Company and customer number stay out because they
+                ' form the where-set. str_invoice_phone takes ContactPersonPhone, not Telephone.
                 Dim updateData = New Dictionary(Of String, String) From {
-                    {"str_corporateno", CorporateIdentityNumber},
-                    {"str_assigner", Name},
-                    {"str_invoice_address1", InvoiceAddress1},
-                    {"str_invoice_address2", InvoiceAddress2},
-                    {"str_invoice_postcode", InvoicePostalCode},
-                    {"str_invoice_city", InvoiceCity},
-                    {"str_invoice_phone", ContactPersonPhone},
-                    {"str_invoice_mobile", MobilePhone},
-                    {"str_invoice_email", EmailAddress}
+                    {"str_corporateno", toSQLstr(CorporateIdentityNumber)},
+                    {"str_assigner", toSQLstr(Name)},
+                    {"str_invoice_address1", toSQLstr(InvoiceAddress1)},
+                    {"str_invoice_address2", toSQLstr(InvoiceAddress2)},
+                    {"str_invoice_postcode", toSQLstr(InvoicePostalCode)},
+                    {"str_invoice_city", toSQLstr(InvoiceCity)},
+                    {"str_invoice_phone", toSQLstr(ContactPersonPhone)},
+                    {"str_invoice_mobile", toSQLstr(MobilePhone)},
+                    {"str_invoice_email", toSQLstr(EmailAddress)},
+                    {"guid_id", Id.ToString}
                 }
 
                 ' A customer is matched on company plus CustomerNumber. If CustomerNumber is
                 ' changed at the service, the update no longer finds the old row.
                 Dim whereData = New Dictionary(Of String, String) From {
                     {"int_company", toSQLint(rs1("int_company"))},
-                    {"str_no", CustomerNumber}
+                    {"str_no", toSQLstr(CustomerNumber)}
                 }
                 Return MyBase.ImportUpdateString("imported_customer", updateData, whereData)
             End Get
@@ -405,16 +406,17 @@ Partial Module MelroroVismaeEkonomi
                 ' Same columns as the update, with the two key columns put in front.
                 Dim insertData = New Dictionary(Of String, String) From {
                      {"int_company", toSQLint(rs1("int_company"))},
-                     {"str_no", CustomerNumber},
-                     {"str_corporateno", CorporateIdentityNumber},
-                     {"str_assigner", Name},
-                     {"str_invoice_address1", InvoiceAddress1},
-                     {"str_invoice_address2", InvoiceAddress2},
-                     {"str_invoice_postcode", InvoicePostalCode},
-                     {"str_invoice_city", InvoiceCity},
-                     {"str_invoice_phone", ContactPersonPhone},
-                     {"str_invoice_mobile", MobilePhone},
-                     {"str_invoice_email", EmailAddress}
+                     {"str_no", toSQLstr(CustomerNumber)},
+                     {"str_corporateno", toSQLstr(CorporateIdentityNumber)},
+                     {"str_assigner", toSQLstr(Name)},
+                     {"str_invoice_address1", toSQLstr(InvoiceAddress1)},
+                     {"str_invoice_address2", toSQLstr(InvoiceAddress2)},
+                     {"str_invoice_postcode", toSQLstr(InvoicePostalCode)},
+                     {"str_invoice_city", toSQLstr(InvoiceCity)},
+                     {"str_invoice_phone", toSQLstr(ContactPersonPhone)},
+                     {"str_invoice_mobile", toSQLstr(MobilePhone)},
+                     {"str_invoice_email", toSQLstr(EmailAddress)},
+                     {"guid_id", Id.ToString}
                  }
                 Return MyBase.ImportInsertString("imported_customer", insertData)
             End Get

@@ -43,23 +43,23 @@ Partial Module MelroroVismaeEkonomi
                     _InvoiceType = "K"
                 End If
 
-                ' The dictionary holds strings, so TotalAmount is converted to text implicitly and
-                ' its format follows the current culture.
+                ' The dictionary holds strings; toSQLdec gives TotalAmount's decimals a point
+                ' whatever the current culture.
                 Dim sValuePairs As New Dictionary(Of String, String) From {
                     {"time_supplierinvoicedate", InvoiceDate},
                     {"str_suppliername", SupplierName},
                     {"str_supplierinvoicetype", _InvoiceType},
-                    {"dec_sum", TotalAmount},
+                    {"dec_sum", MelroroCommon.toSQLdec(TotalAmount)},
                     {"str_supplierinvoiceno", InvoiceNumber}
                 }
 
-                ' Both conditions take their value from the same int_company field of rs1.
+                ' The row is found by its invoice number and company.
                 Dim wValuePairs As New Dictionary(Of String, String) From {
-                    {"int_documentno", MelroroCommon.toSQLint(MelroroCommon.rs1("int_company"))},
+                    {"str_supplierinvoiceno", InvoiceNumber},
                     {"int_company", MelroroCommon.toSQLint(MelroroCommon.rs1("int_company"))}
                 }
 
-                Return MyBase.ImportUpdateString("imported_customer", sValuePairs, wValuePairs)
+                Return MyBase.ImportUpdateString("imported_supplierinvoice", sValuePairs, wValuePairs)
             End Get
         End Property
 
@@ -79,13 +79,13 @@ Partial Module MelroroVismaeEkonomi
                     {"time_supplierinvoicedate", InvoiceDate},
                     {"str_suppliername", SupplierName},
                     {"str_supplierinvoicetype", _InvoiceType},
-                    {"dec_sum", TotalAmount},
+                    {"dec_sum", MelroroCommon.toSQLdec(TotalAmount)},
                     {"str_supplierinvoiceno", InvoiceNumber},
                     {"int_company", MelroroCommon.toSQLint(MelroroCommon.rs1("int_company"))}
                 }
                 ' This calls the base class overload that takes a table name and value pairs, not
                 ' this property.
-                Return Me.ImportInsertString("imported_customer", sValuePairs)
+                Return Me.ImportInsertString("imported_supplierinvoice", sValuePairs)
             End Get
         End Property
 

@@ -14,7 +14,7 @@ Partial Public Class DispatcherTests
         Using server = ServerOf("VismaeEkonomiApiBaseUrl")
             Dim requests = Serve(server, VismaToken, $"[{{""Id"":""{first}"",""CustomerNumber"":""101""}},{{""Id"":""{second}"",""CustomerNumber"":""102""}}]",
                                  VismaToken, $"{{""Id"":""{first}"",""CustomerNumber"":""101"",""Name"":""Kund Ett AB"",""InvoiceCity"":""Umeå"",""CorporateIdentityNumber"":""556000-0001""}}",
-                                 VismaToken, $"{{""Id"":""{second}"",""CustomerNumber"":""102"",""Name"":""Kund Två AB"",""InvoiceCity"":""Luleå""}}")
+                                 VismaToken, $"{{""Id"":""{second}"",""CustomerNumber"":""102"",""Name"":""My O'Bygg"",""InvoiceCity"":""Luleå""}}")
             RunDispatcherUntilCompleted(group, config, 60)
             Assert.True(requests.Wait(5000))
             Assert.Equal({"/visma/token", "/visma/v1/customerlistitems?changedFromDate=1970-01-01&includeInactive=false", "/visma/token", "/visma/v1/customers/" & first.ToString(),
@@ -24,31 +24,93 @@ Partial Public Class DispatcherTests
         End Using
         Assert.Equal(2, CInt(Execute("select count(*) from imported_customer where int_company = @p0", company)))
         Assert.Equal("Kund Ett AB|Umeå|556000-0001", Execute("select str_assigner + '|' + str_invoice_city + '|' + str_corporateno from imported_customer where int_company = @p0 and str_no = '101'", company))
-        Assert.Equal("Kund Två AB|Luleå", Execute("select str_assigner + '|' + str_invoice_city from imported_customer where int_company = @p0 and str_no = '102'", company))
+        Assert.Equal("My O'Bygg|Luleå", Execute("select str_assigner + '|' + str_invoice_city from imported_customer where int_company = @p0 and str_no = '102'", company))
+        ' The service's Id, which the invoice draft export (128) sends as the customer's.
+        Assert.Equal(second, Execute("select guid_id from imported_customer where int_company = @p0 and str_no = '102'", company))
     End Sub
 
     <Fact>
-    Public Sub VismaEAccountingCustomerExportPostsTheCustomerAndCompletesTheEntry()
+    Public Sub VismaEAccountingExportPostsACustomerAnInvoiceDraftASupplierInvoiceDraftAndASupplier()
         Dim group = New Random().Next(100000, 900000)
         Dim company = CInt(Execute("insert into company (str_name) values ('Visma export test'); select scope_identity()"))
-        Dim entry = CInt(Execute("insert into external_sync (int_company, int_objecttype, int_attempts, str_data) values (@p0, 0, 0, @p1); select scope_identity()", company,
-                                 "<str_assigner>Bygg AB</str_assigner><str_invoice_city>Kiruna</str_invoice_city><str_corporateno>556000-0002</str_corporateno>"))
+        Dim customerId = Guid.NewGuid()
+        Execute("insert into imported_customer (int_company, str_no, guid_id) values (@p0, '2001', @p1)", company, customerId)
+        For Each entry In {(0, "<str_assigner>Bygg AB</str_assigner><str_invoice_city>Kiruna</str_invoice_city><str_corporateno>556000-0002</str_corporateno>"),
+                           (2, "<str_no>2001</str_no><str_assigner>Bygg AB</str_assigner>"),
+                           (3, "<int_status>3</int_status><str_invoice_number>F-1</str_invoice_number><dec_total>1250,50</dec_total><dec_vat_amount>250,10</dec_vat_amount>" &
+                               "<row><str_account_number>4010</str_account_number><dec_amount>1000,40</dec_amount><int_insertspcs>1</int_insertspcs></row>"),
+                           (4, "<str_name>Grossist Åb</str_name><str_number>556000-0003</str_number>")}
+            Execute("insert into external_sync (int_company, int_objecttype, int_attempts, str_data) values (@p0, @p1, 0, @p2)", company, entry.Item1, entry.Item2)
+        Next
         Dim config = InsertConfigRow(company, group, 128, Nothing, "refresh-2")
         Threading.Thread.Sleep(2100) ' the queue's company list is cached for two seconds
         Dim terms30 = Guid.NewGuid()
         Using server = ServerOf("VismaeEkonomiApiBaseUrl")
             Dim requests = Serve(server, VismaToken, $"[{{""Id"":""{Guid.NewGuid()}"",""NumberOfDays"":10}},{{""Id"":""{terms30}"",""NumberOfDays"":30}}]",
-                                 VismaToken, "{""Id"":""" & Guid.NewGuid().ToString() & """,""CustomerNumber"":""2001""}")
+                                 VismaToken, "{""Id"":""" & Guid.NewGuid().ToString() & """,""CustomerNumber"":""2001""}",
+                                 VismaToken, "{""Id"":""" & Guid.NewGuid().ToString() & """}", VismaToken, "{""Id"":""" & Guid.NewGuid().ToString() & """}",
+                                 VismaToken, "{""Id"":""" & Guid.NewGuid().ToString() & """,""SupplierNumber"":""3001""}")
             RunDispatcherUntilCompleted(group, config, 60)
             Assert.True(requests.Wait(5000))
-            Assert.Equal({"/visma/token", "/visma/v1/termsofpayment/", "/visma/token", "/visma/v1/customers"}, requests.Result.Select(Function(r) r.PathAndQuery))
-            Dim posted = Newtonsoft.Json.Linq.JObject.Parse(requests.Result(3).Body)
+            Assert.Equal({"/visma/token", "/visma/v1/termsofpayment/", "/visma/token", "/visma/v1/customers", "/visma/token", "/visma/v1/customerinvoicedrafts",
+                          "/visma/token", "/visma/v1/supplierinvoicedrafts", "/visma/token", "/visma/v1/suppliers"}, requests.Result.Select(Function(r) r.PathAndQuery))
+            Dim posted = requests.Result.Where(Function(r, i) i > 1 AndAlso i Mod 2 = 1).Select(Function(r) Newtonsoft.Json.Linq.JObject.Parse(r.Body)).ToArray()
             Assert.Equal({"Bygg AB", "Kiruna", "556000-0002", "SE", terms30.ToString()},
-                         {"Name", "InvoiceCity", "CorporateIdentityNumber", "InvoiceCountryCode", "TermsOfPaymentId"}.Select(Function(k) posted.Value(Of String)(k)))
+                         {"Name", "InvoiceCity", "CorporateIdentityNumber", "InvoiceCountryCode", "TermsOfPaymentId"}.Select(Function(k) posted(0).Value(Of String)(k)))
             Assert.Equal("Bearer tok-1", requests.Result(3).Headers("Authorization"))
+            Assert.Equal(customerId.ToString(), posted(1).Value(Of String)("CustomerId"))
+            Assert.Equal({1250.5, 250.1, 1000.4}, {posted(2)("TotalAmount"), posted(2)("Vat"), posted(2)("Rows")(0)("DebetAmount")}.Select(Function(v) v.ToObject(Of Double)))
+            Assert.Equal("Grossist Åb", posted(3).Value(Of String)("Name"))
         End Using
-        Assert.False(IsDBNull(Execute("select time_completed from external_sync where id = @p0", entry)))
-        Assert.Equal(CStr(entry), Execute("select str_synckey from external_sync_config where id = @p0", config))
+        Assert.Equal(0, CInt(Execute("select count(*) from external_sync where int_company = @p0 and time_completed is null", company)))
+        Assert.Equal(CStr(Execute("select max(id) from external_sync where int_company = @p0", company)), Execute("select str_synckey from external_sync_config where id = @p0", config))
+    End Sub
+
+    ''' <summary>Runs a Visma eAccounting import of the company through the dispatcher, the listener answering
+    ''' each REST call (and the token request before it) in turn; returns the REST calls' paths.</summary>
+    Private Shared Function RunVismaeEkonomi(company As Integer, resourceType As Integer, ParamArray replies As String()) As List(Of String)
+        Dim group = New Random().Next(100000, 900000)
+        Dim config = InsertConfigRow(company, group, resourceType, Nothing, "refresh-3")
+        Using server = ServerOf("VismaeEkonomiApiBaseUrl")
+            Dim requests = Serve(server, replies.SelectMany(Function(r) {VismaToken, r}).ToArray())
+            RunDispatcherUntilCompleted(group, config, 60)
+            Assert.True(requests.Wait(5000), "the service got fewer requests than it has answers")
+            Assert.False(IsDBNull(Execute("select time_sync from external_sync_config where id = @p0", config)))
+            Return requests.Result.Where(Function(r, i) i Mod 2 = 1).Select(Function(r) r.PathAndQuery).ToList()
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub VismaEAccountingInvoiceImportStoresTheInvoicesWithTheirSignsAndDecimals()
+        Dim company = CInt(Execute("insert into company (str_name) values ('Visma invoices'); select scope_identity()"))
+        Dim first = Guid.NewGuid(), second = Guid.NewGuid()
+        RunVismaeEkonomi(company, 123, $"[{{""Id"":""{first}"",""InvoiceNumber"":5001}},{{""Id"":""{second}"",""InvoiceNumber"":5002}}]",
+                         $"{{""Id"":""{first}"",""InvoiceNumber"":5001,""InvoiceDate"":""2026-03-01"",""InvoiceCustomerName"":""Kund Ett AB"",""TotalAmount"":1250.5}}",
+                         $"{{""Id"":""{second}"",""InvoiceNumber"":5002,""InvoiceDate"":""2026-03-02"",""InvoiceCustomerName"":""Kund Två AB"",""TotalAmount"":-250}}")
+        Assert.Equal(2, CInt(Execute("select count(*) from imported_invoice where int_company = @p0 and (int_documentno = 5001 and str_customername = 'Kund Ett AB' and " &
+                                     "str_invoicetype = 'F' and dec_sum = 1250.5 or int_documentno = 5002 and str_customername = 'Kund Två AB' and str_invoicetype = 'K' and dec_sum = -250)", company)))
+    End Sub
+
+    <Fact>
+    Public Sub VismaEAccountingSupplierInvoiceImportStoresAndUpdatesByInvoiceNumber()
+        Dim company = CInt(Execute("insert into company (str_name) values ('Visma supplier invoices'); select scope_identity()"))
+        Execute("insert into imported_supplierinvoice (int_company, str_supplierinvoiceno, dec_sum) values (@p0, 'F-77', 1)", company)
+        RunVismaeEkonomi(company, 126, "[{""InvoiceNumber"":""F-77"",""InvoiceDate"":""2026-03-01"",""SupplierName"":""Grossist Åb"",""TotalAmount"":1250.5}," &
+                         "{""InvoiceNumber"":""F-78"",""InvoiceDate"":""2026-03-02"",""SupplierName"":""Leverantör AB"",""TotalAmount"":-250}]")
+        Assert.Equal(2, CInt(Execute("select count(*) from imported_supplierinvoice where int_company = @p0 and (str_supplierinvoiceno = 'F-77' and str_suppliername = 'Grossist Åb' and " &
+                                     "str_supplierinvoicetype = 'F' and dec_sum = 1250.5 or str_supplierinvoiceno = 'F-78' and str_suppliername = 'Leverantör AB' and str_supplierinvoicetype = 'K' and dec_sum = -250)", company)))
+        Assert.Equal(2, CInt(Execute("select count(*) from imported_supplierinvoice where int_company = @p0", company)))
+    End Sub
+
+    <Fact>
+    Public Sub VismaEAccountingVoucherImportStoresDebitsAndCreditsWithTheirDecimals()
+        Dim company = CInt(Execute("insert into company (str_name) values ('Visma vouchers'); select scope_identity()"))
+        Dim year = Guid.NewGuid(), voucher = Guid.NewGuid()
+        Dim paths = RunVismaeEkonomi(company, 127, $"[{{""Id"":""{year}""}}]", $"[{{""Id"":""{voucher}"",""VoucherDate"":""2026-03-01"",""VoucherText"":""Kundfaktura 5001"",""Rows"":[" &
+                                     "{""AccountNumber"":1510,""DebetAmount"":1250.5,""CreditAmount"":0},{""AccountNumber"":3001,""DebetAmount"":0,""CreditAmount"":1250.5}]}]")
+        Assert.Equal({"/visma/v1/fiscalyears", "/visma/v1/vouchers/" & year.ToString()}, paths)
+        Assert.Equal(2, CInt(Execute("select count(*) from imported_voucher where int_company = @p0 and guid_id = @p1 and str_type = 'F' and " &
+                                     "(int_row = 1 and str_account_number = '1510' and dec_sum = 1250.5 or int_row = 2 and str_account_number = '3001' and dec_sum = -1250.5)", company, voucher)))
     End Sub
 
 End Class

@@ -106,7 +106,7 @@ Partial Module MelroroVismaeEkonomi
 
                     Dim dvoucherrowvalues As New Dictionary(Of String, String) From {
         {"time_date", VoucherDate},
-        {"str_info", VoucherText},
+        {"str_info", toSQLstr(VoucherText)},
         {"dec_sum", toSQLdec(damount)},
         {"int_project0", ""},
         {"int_project1", ""},
@@ -157,7 +157,7 @@ Partial Module MelroroVismaeEkonomi
         {"str_type", Type},
         {"int_company", rs1("int_company")},
         {"time_date", VoucherDate},
-        {"str_info", VoucherText},
+        {"str_info", toSQLstr(VoucherText)},
         {"dec_sum", toSQLdec(damount)},
         {"int_row", multioutvoucherrowline},
         {"int_project0", ""},

@@ -31,7 +31,7 @@ Partial Module MelroroVismaeEkonomi
                 ' Each column may appear only once; a repeated key makes the initializer throw.
                 Dim updateData = New Dictionary(Of String, String) From {
                     {"time_invoicedate", InvoiceDate},
-                    {"str_customername", InvoiceCustomerName},
+                    {"str_customername", toSQLstr(InvoiceCustomerName)},
                     {"str_invoicetype", type},
                     {"dec_sum", toSQLdec(TotalAmount)},
                     {"int_canceled", 0},
@@ -64,7 +64,7 @@ Partial Module MelroroVismaeEkonomi
                     {"int_documentno", InvoiceNumber},
                     {"int_company", toSQLint(rs1("int_company"))},
                     {"time_invoicedate", InvoiceDate},
-                    {"str_customername", InvoiceCustomerName},
+                    {"str_customername", toSQLstr(InvoiceCustomerName)},
                     {"str_invoicetype", type},
                     {"dec_sum", toSQLdec(TotalAmount)},
                     {"int_canceled", 0},

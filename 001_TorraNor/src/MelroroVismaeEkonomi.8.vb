@@ -47,15 +47,15 @@ Partial Module MelroroVismaeEkonomi
                 ' whatever the current culture.
                 Dim sValuePairs As New Dictionary(Of String, String) From {
                     {"time_supplierinvoicedate", InvoiceDate},
-                    {"str_suppliername", SupplierName},
+                    {"str_suppliername", MelroroCommon.toSQLstr(SupplierName)},
                     {"str_supplierinvoicetype", _InvoiceType},
                     {"dec_sum", MelroroCommon.toSQLdec(TotalAmount)},
-                    {"str_supplierinvoiceno", InvoiceNumber}
+                    {"str_supplierinvoiceno", MelroroCommon.toSQLstr(InvoiceNumber)}
                 }
 
                 ' The row is found by its invoice number and company.
                 Dim wValuePairs As New Dictionary(Of String, String) From {
-                    {"str_supplierinvoiceno", InvoiceNumber},
+                    {"str_supplierinvoiceno", MelroroCommon.toSQLstr(InvoiceNumber)},
                     {"int_company", MelroroCommon.toSQLint(MelroroCommon.rs1("int_company"))}
                 }
 
@@ -77,10 +77,10 @@ Partial Module MelroroVismaeEkonomi
                 Dim sValuePairs As New Dictionary(Of String, String) From {
                     {"int_documentno", ""},
                     {"time_supplierinvoicedate", InvoiceDate},
-                    {"str_suppliername", SupplierName},
+                    {"str_suppliername", MelroroCommon.toSQLstr(SupplierName)},
                     {"str_supplierinvoicetype", _InvoiceType},
                     {"dec_sum", MelroroCommon.toSQLdec(TotalAmount)},
-                    {"str_supplierinvoiceno", InvoiceNumber},
+                    {"str_supplierinvoiceno", MelroroCommon.toSQLstr(InvoiceNumber)},
                     {"int_company", MelroroCommon.toSQLint(MelroroCommon.rs1("int_company"))}
                 }
                 ' This calls the base class overload that takes a table name and value pairs, not

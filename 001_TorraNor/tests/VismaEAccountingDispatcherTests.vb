@@ -86,9 +86,9 @@ Partial Public Class DispatcherTests
         Dim first = Guid.NewGuid(), second = Guid.NewGuid()
         RunVismaeEkonomi(company, 123, $"[{{""Id"":""{first}"",""InvoiceNumber"":5001}},{{""Id"":""{second}"",""InvoiceNumber"":5002}}]",
                          $"{{""Id"":""{first}"",""InvoiceNumber"":5001,""InvoiceDate"":""2026-03-01"",""InvoiceCustomerName"":""Kund Ett AB"",""TotalAmount"":1250.5}}",
-                         $"{{""Id"":""{second}"",""InvoiceNumber"":5002,""InvoiceDate"":""2026-03-02"",""InvoiceCustomerName"":""Kund Två AB"",""TotalAmount"":-250}}")
+                         $"{{""Id"":""{second}"",""InvoiceNumber"":5002,""InvoiceDate"":""2026-03-02"",""InvoiceCustomerName"":""Kund O'Två AB"",""TotalAmount"":-250}}")
         Assert.Equal(2, CInt(Execute("select count(*) from imported_invoice where int_company = @p0 and (int_documentno = 5001 and str_customername = 'Kund Ett AB' and " &
-                                     "str_invoicetype = 'F' and dec_sum = 1250.5 or int_documentno = 5002 and str_customername = 'Kund Två AB' and str_invoicetype = 'K' and dec_sum = -250)", company)))
+                                     "str_invoicetype = 'F' and dec_sum = 1250.5 or int_documentno = 5002 and str_customername = 'Kund O''Två AB' and str_invoicetype = 'K' and dec_sum = -250)", company)))
     End Sub
 
     <Fact>
@@ -96,9 +96,9 @@ Partial Public Class DispatcherTests
         Dim company = CInt(Execute("insert into company (str_name) values ('Visma supplier invoices'); select scope_identity()"))
         Execute("insert into imported_supplierinvoice (int_company, str_supplierinvoiceno, dec_sum) values (@p0, 'F-77', 1)", company)
         RunVismaeEkonomi(company, 126, "[{""InvoiceNumber"":""F-77"",""InvoiceDate"":""2026-03-01"",""SupplierName"":""Grossist Åb"",""TotalAmount"":1250.5}," &
-                         "{""InvoiceNumber"":""F-78"",""InvoiceDate"":""2026-03-02"",""SupplierName"":""Leverantör AB"",""TotalAmount"":-250}]")
+                         "{""InvoiceNumber"":""F-78"",""InvoiceDate"":""2026-03-02"",""SupplierName"":""Leverantör O'Hara"",""TotalAmount"":-250}]")
         Assert.Equal(2, CInt(Execute("select count(*) from imported_supplierinvoice where int_company = @p0 and (str_supplierinvoiceno = 'F-77' and str_suppliername = 'Grossist Åb' and " &
-                                     "str_supplierinvoicetype = 'F' and dec_sum = 1250.5 or str_supplierinvoiceno = 'F-78' and str_suppliername = 'Leverantör AB' and str_supplierinvoicetype = 'K' and dec_sum = -250)", company)))
+                                     "str_supplierinvoicetype = 'F' and dec_sum = 1250.5 or str_supplierinvoiceno = 'F-78' and str_suppliername = 'Leverantör O''Hara' and str_supplierinvoicetype = 'K' and dec_sum = -250)", company)))
         Assert.Equal(2, CInt(Execute("select count(*) from imported_supplierinvoice where int_company = @p0", company)))
     End Sub
 
@@ -106,10 +106,10 @@ Partial Public Class DispatcherTests
     Public Sub VismaEAccountingVoucherImportStoresDebitsAndCreditsWithTheirDecimals()
         Dim company = CInt(Execute("insert into company (str_name) values ('Visma vouchers'); select scope_identity()"))
         Dim year = Guid.NewGuid(), voucher = Guid.NewGuid()
-        Dim paths = RunVismaeEkonomi(company, 127, $"[{{""Id"":""{year}""}}]", $"[{{""Id"":""{voucher}"",""VoucherDate"":""2026-03-01"",""VoucherText"":""Kundfaktura 5001"",""Rows"":[" &
+        Dim paths = RunVismaeEkonomi(company, 127, $"[{{""Id"":""{year}""}}]", $"[{{""Id"":""{voucher}"",""VoucherDate"":""2026-03-01"",""VoucherText"":""Kundfaktura 5001 O'Bygg"",""Rows"":[" &
                                      "{""AccountNumber"":1510,""DebetAmount"":1250.5,""CreditAmount"":0},{""AccountNumber"":3001,""DebetAmount"":0,""CreditAmount"":1250.5}]}]")
         Assert.Equal({"/visma/v1/fiscalyears", "/visma/v1/vouchers/" & year.ToString()}, paths)
-        Assert.Equal(2, CInt(Execute("select count(*) from imported_voucher where int_company = @p0 and guid_id = @p1 and str_type = 'F' and " &
+        Assert.Equal(2, CInt(Execute("select count(*) from imported_voucher where int_company = @p0 and guid_id = @p1 and str_type = 'F' and str_info = 'Kundfaktura 5001 O''Bygg' and " &
                                      "(int_row = 1 and str_account_number = '1510' and dec_sum = 1250.5 or int_row = 2 and str_account_number = '3001' and dec_sum = -1250.5)", company, voucher)))
     End Sub
 

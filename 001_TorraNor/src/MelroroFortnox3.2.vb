@@ -1023,7 +1023,7 @@ Partial Module MelroroFortnox3
                     supplierConnector.RequestXml = True
                     supplierConnector.ResponseXml = True
 
-                    ' str_number fills both SupplierNumber and OrganisationNumber.
+                    ' str_number is the SupplierNumber; str_organisation_number the OrganisationNumber.
                     Dim supplierNumber As String = nodeContent(rs2("str_data"), "str_number", "")
 
 
@@ -1035,7 +1035,7 @@ Partial Module MelroroFortnox3
                     newSupplier.PG = nodeContent(rs2("str_data"), "str_pgiro", "")
                     newSupplier.Phone1 = nodeContent(rs2("str_data"), "str_telephone", "")
                     newSupplier.Phone2 = nodeContent(rs2("str_data"), "str_telephone2", "")
-                    newSupplier.OrganisationNumber = nodeContent(rs2("str_data"), "str_number", "")
+                    newSupplier.OrganisationNumber = nodeContent(rs2("str_data"), "str_organisation_number", "")
                     newSupplier.VisitingAddress = nodeContent(rs2("str_data"), "str_mailing_address", "")
                     newSupplier.ZipCode = nodeContent(rs2("str_data"), "str_zipcode", "")
                     newSupplier.City = nodeContent(rs2("str_data"), "str_city", "")

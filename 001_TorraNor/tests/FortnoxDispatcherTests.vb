@@ -3,14 +3,14 @@ Partial Public Class DispatcherTests
 
     ''' <summary>Runs a Fortnox v3 job of the company through the dispatcher, its connectors (stubs/FortnoxAPILibrary,
     ''' appSetting FortnoxApiBaseUrl) pointed at a local listener that answers in turn; returns the requests.</summary>
-    Private Shared Function RunFortnox3(company As Integer, resourceType As Integer, ParamArray bodies As String()) As List(Of String)
+    Private Shared Function RunFortnox3(company As Integer, resourceType As Integer, ParamArray bodies As String()) As List(Of (PathAndQuery As String, Headers As Specialized.NameValueCollection, Body As String))
         Dim group = New Random().Next(100000, 900000)
         Using server As New LocalServer("3/", 18017) ' appSetting FortnoxApiBaseUrl of the tests' App.config
             Dim configId = InsertConfigRow(company, group, resourceType, Nothing, "secret", "token")
             Dim served = Serve(server, bodies)
             RunDispatcherUntilCompleted(group, configId, 30)
             Assert.True(served.Wait(5000), "the service got fewer requests than it has answers")
-            Return served.Result.Select(Function(r) r.PathAndQuery).ToList()
+            Return served.Result
         End Using
     End Function
 
@@ -38,7 +38,7 @@ Partial Public Class DispatcherTests
         Dim company = CInt(Execute("insert into company (str_name) values ('Fortnox 3 test'); select scope_identity()"))
         Dim served = RunFortnox3(company, MelroroCommon.externalSyncImportFortnox3Article, "<Articles TotalResources=""0"" TotalPages=""1"" />")
         ' No time_sync yet: changed since the epoch, not since this run less 30 minutes.
-        Assert.Contains("lastmodified=1970-01-01", served.Single())
+        Assert.Contains("lastmodified=1970-01-01", served.Single().PathAndQuery)
     End Sub
 
     <Fact>
@@ -49,10 +49,15 @@ Partial Public Class DispatcherTests
         ' No marking: the invoice is sent all the same.
         Execute("insert into external_sync (int_company, int_objecttype, int_task, str_data, int_attempts, int_writebackid) values (@p0, 2, 0, @p1, 0, @p2)", company,
                 "<str_no>501</str_no><time_date>2026-03-01</time_date><str_project>12</str_project><row><str_name>Arbete</str_name><dec_quantity>2</dec_quantity><dec_price>450</dec_price></row>", preinvoice)
+        Execute("insert into external_sync (int_company, int_objecttype, int_task, str_data, int_attempts) values (@p0, 4, 0, @p1, 0)", company,
+                "<str_number>2001</str_number><str_name>Grossist AB</str_name><str_organisation_number>556677-8899</str_organisation_number>")
         Threading.Thread.Sleep(2100) ' the queue's company list is cached for two seconds
         Dim served = RunFortnox3(company, MelroroCommon.externalSyncExportFortnox3, "<Customer><CustomerNumber>501</CustomerNumber></Customer>",
-                                 "<PriceLists TotalResources=""0"" TotalPages=""1"" />", "<Invoice><DocumentNumber>9001</DocumentNumber></Invoice>")
-        Assert.Equal({"/3/customers", "/3/pricelists", "/3/invoices"}, served)
+                                 "<PriceLists TotalResources=""0"" TotalPages=""1"" />", "<Invoice><DocumentNumber>9001</DocumentNumber></Invoice>", "<Supplier><SupplierNumber>2001</SupplierNumber></Supplier>")
+        Assert.Equal({"/3/customers", "/3/pricelists", "/3/invoices", "/3/suppliers"}, served.Select(Function(r) r.PathAndQuery))
+        ' The supplier's number is its SupplierNumber, its organisation number the OrganisationNumber.
+        Dim supplier = XElement.Parse(served(3).Body)
+        Assert.Equal({"2001", "556677-8899"}, {supplier.Element("SupplierNumber").Value, supplier.Element("OrganisationNumber").Value})
         Assert.False(IsDBNull(Execute("select time_completed from external_sync where id = @p0", customer)))
         Assert.Equal(9001, CInt(Execute("select int_documentno from preinvoice where id = @p0", preinvoice)))
     End Sub
@@ -62,7 +67,7 @@ Partial Public Class DispatcherTests
         Dim company = CInt(Execute("insert into company (str_name) values ('Fortnox 3 test'); select scope_identity()"))
         Dim served = RunFortnox3(company, MelroroCommon.externalSyncImportFortnox3Customer, "<Customers TotalResources=""1"" TotalPages=""1""><CustomerSubset><CustomerNumber>501</CustomerNumber></CustomerSubset></Customers>",
                                  "<Customer><CustomerNumber>501</CustomerNumber><Name>Bygg AB</Name><City>Stad</City><Active>true</Active><VATType>SEREVERSEDVAT</VATType></Customer>")
-        Assert.Equal("/3/customers/501", served.Last())
+        Assert.Equal("/3/customers/501", served.Last().PathAndQuery)
         Assert.Equal("Bygg AB|Stad|1|0", Execute("select str_assigner + '|' + str_invoice_city + '|' + cast(int_buildservice as varchar) + '|' + cast(int_inactive as varchar) from imported_customer where int_company = @p0 and str_no = '501'", company))
     End Sub
 

@@ -671,8 +671,7 @@ Partial Module MelroroFortnox
                     ' insert
                     Dim suppno As String = nodeContent(rs2("str_data"), "str_number", vbNullChar)
                     ' As with customers, int_task 1 exits without completing the entry. Any task
-                    ' other than 0 or 1 sends nothing and still completes the entry. Missing
-                    ' supplier nodes default to vbNullChar and are not filtered out.
+                    ' other than 0 or 1 sends nothing and still completes the entry.
                     If rs2("int_task") = 1 Then
                         If sync_debug Then log("Customers are only inserted")
                         Exit Sub
@@ -705,6 +704,7 @@ Partial Module MelroroFortnox
                                                     <pricelist>A</pricelist>
                                                     <supplierno><%= suppno %></supplierno>
                                                     <%= From pair In fields
+                                                        Where Not pair.Value = vbNullChar
                                                         Select <<%= pair.Key %>><%= pair.Value %></> %>
                                                 </contact>
 

@@ -57,9 +57,11 @@ Partial Module MelroroVismaeEkonomi
         End Property
 
         Public Sub CreateLink()
-            ' Hämta primärnyckel och sätt länk
+            ' Hämta primärnyckel för artikeln som nyss lades in under numret (på adapterns egen anslutning) och sätt länk
             Dim articleId As Integer = 0
-            MelroroCommon.rs2 = New SqlClient.SqlCommand("select scope_identity()", MelroroCommon.conn2).ExecuteReader
+            Dim selectArticle As New SqlClient.SqlCommand("select max(id) from article where str_no = @str_no", MelroroCommon.conn2)
+            selectArticle.Parameters.AddWithValue("@str_no", Me.Number)
+            MelroroCommon.rs2 = selectArticle.ExecuteReader
             If MelroroCommon.rs2.Read Then
                 articleId = MelroroCommon.rs2(0)
             End If

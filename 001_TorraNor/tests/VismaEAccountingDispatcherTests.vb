@@ -51,4 +51,20 @@ Partial Public Class DispatcherTests
         Assert.Equal(CStr(entry), Execute("select str_synckey from external_sync_config where id = @p0", config))
     End Sub
 
+    <Fact>
+    Public Sub VismaEAccountingMelroroArticleImportLinksEachNewArticleToItself()
+        Dim group = New Random().Next(100000, 900000)
+        Dim company = CInt(Execute("insert into company (str_name) values ('Visma article test'); select scope_identity()"))
+        Dim config = InsertConfigRow(company, group, 129, Nothing, "refresh-3")
+        Dim unit = Guid.NewGuid()
+        Using server = ServerOf("VismaeEkonomiApiBaseUrl")
+            Dim requests = Serve(server, VismaToken, $"[{{""Number"":""A{group}1"",""Name"":""Rör"",""NameEnglish"":""melroro"",""UnitId"":""{unit}""}},{{""Number"":""A{group}2"",""Name"":""Böj"",""NameEnglish"":""melroro"",""UnitId"":""{unit}""}}]",
+                                 VismaToken, $"{{""Abbreviation"":""u{group}""}}", VismaToken, $"{{""Abbreviation"":""u{group}""}}") ' a unit of its own: others' units may lack int_no
+            RunDispatcherUntilCompleted(group, config, 60)
+            Assert.True(requests.Wait(5000))
+        End Using
+        ' Each link names the article stored under its own number.
+        Assert.Equal(2, CInt(Execute("select count(*) from article_imported_link l join article a on a.id = l.int_article and a.str_no = l.str_imported_articleno where l.int_company = @p0", company)))
+    End Sub
+
 End Class

@@ -101,30 +101,30 @@ Partial Module MelroroVismaeEkonomi
                 ' Columns an update may overwrite. guid_id and str_number are left out because
                 ' they pick the row in where_part rather than being changed.
                 Dim partial_update_part As New Dictionary(Of String, String) From {
-                {"str_organisation_number", ""},
-                {"str_bgiro", ""},
-                {"str_pgiro", ""},
-                {"str_telephone", ""},
-                {"str_telephone2", ""},
-                {"str_name", ""},
+                {"str_organisation_number", CorporateIdentityNumber},
+                {"str_bgiro", SupplierBankgiroNumber},
+                {"str_pgiro", SupplierPlusgiroNumber},
+                {"str_telephone", ContactPersonPhone},
+                {"str_telephone2", MobilePhone},
+                {"str_name", Name},
                 {"str_our_customer_number", ""},
-                {"str_mailing_address", ""},
-                {"str_mailing_address2", ""},
-                {"str_zipcode", ""},
-                {"str_city", ""},
+                {"str_mailing_address", Address1},
+                {"str_mailing_address2", Address2},
+                {"str_zipcode", PostalCode},
+                {"str_city", City},
                 {"str_code_of_terms_of_payment", ""},
                 {"int_ocr_supplier", ""},
                 {"str_document", ""},
                 {"str_www", ""},
-                {"str_email", ""},
+                {"str_email", EmailAddress},
                 {"str_preacct", ""}
             }
                 ' These keys also appear in the insert row, so an update can locate a row that an
                 ' earlier insert wrote.
                 Dim where_part As New Dictionary(Of String, String) From {
-                {"guid_id", ""},
-                {"str_number", ""},
-                {"int_company", ""}
+                {"guid_id", Id.ToString},
+                {"str_number", SupplierNumber},
+                {"int_company", rs1("int_company")}
             }
 
                 ' The table name must match the one used in ImportInsertString, or updates will
@@ -147,16 +147,16 @@ Partial Module MelroroVismaeEkonomi
                 {"str_telephone2", MobilePhone},
                 {"str_name", Name},
                 {"str_our_customer_number", ""},
-                {"str_mailing_address", EmailAddress},
-                {"str_mailing_address2", ContactPersonEmail},
+                {"str_mailing_address", Address1},
+                {"str_mailing_address2", Address2},
                 {"str_zipcode", PostalCode},
                 {"str_city", City},
                 {"str_code_of_terms_of_payment", ""},
                 {"int_ocr_supplier", ""},
                 {"str_document", ""},
                 {"str_www", ""},
-                {"str_email", ""},
-                {"int_company", ""},
+                {"str_email", EmailAddress},
+                {"int_company", rs1("int_company")},
                 {"str_preacct", ""}
             }
 

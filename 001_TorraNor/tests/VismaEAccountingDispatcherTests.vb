@@ -67,4 +67,32 @@ Partial Public Class DispatcherTests
         Assert.Equal(2, CInt(Execute("select count(*) from article_imported_link l join article a on a.id = l.int_article and a.str_no = l.str_imported_articleno where l.int_company = @p0", company)))
     End Sub
 
+    <Fact>
+    Public Sub VismaEAccountingSupplierImportStoresTheSuppliersAndUpdatesThemIncrementally()
+        Dim group = New Random().Next(100000, 900000)
+        Dim company = CInt(Execute("insert into company (str_name) values ('Visma supplier test'); select scope_identity()"))
+        Dim config = InsertConfigRow(company, group, 131, Nothing, "refresh-4")
+        Execute("update external_sync_config set int_status = 2 where id = @p0", config) ' a full run: inserts only
+        Dim first = Guid.NewGuid(), second = Guid.NewGuid()
+        Using server = ServerOf("VismaeEkonomiApiBaseUrl")
+            Dim requests = Serve(server, VismaToken, $"[{{""Id"":""{first}""}},{{""Id"":""{second}""}}]", VismaToken, "[]",
+                                 VismaToken, $"{{""Id"":""{first}"",""SupplierNumber"":""L1"",""Name"":""Rörläggarna AB"",""Address1"":""Storgatan 1"",""Address2"":""Box 12"",""EmailAddress"":""order@ror.se"",""ContactPersonEmail"":""kontakt@ror.se""}}",
+                                 VismaToken, $"{{""Id"":""{second}"",""SupplierNumber"":""L2"",""Name"":""Värme AB"",""EmailAddress"":""info@varme.se""}}")
+            RunDispatcherUntilCompleted(group, config, 60)
+            Assert.True(requests.Wait(5000))
+        End Using
+        ' An incremental run (time_sync set by the first run) updates the changed supplier.
+        Execute("update external_sync_config set time_lastrun = null, time_lastruncompleted = null where id = @p0", config)
+        Using server = ServerOf("VismaeEkonomiApiBaseUrl")
+            Dim requests = Serve(server, VismaToken, $"[{{""Id"":""{second}""}}]", VismaToken, "[]",
+                                 VismaToken, $"{{""Id"":""{second}"",""SupplierNumber"":""L2"",""Name"":""Värme och Kyla Öst AB"",""EmailAddress"":""order@varme.se""}}")
+            RunDispatcherUntilCompleted(group, config, 60)
+            Assert.True(requests.Wait(5000))
+            Assert.Equal("/visma/v1/supplierlistitems?changedFromDate=" & Today.ToString("yyyy-MM-dd") & "&includeInactive=false", requests.Result(1).PathAndQuery)
+        End Using
+        Assert.Equal(2, CInt(Execute("select count(*) from imported_supplier where int_company = @p0", company)))
+        Assert.Equal("Rörläggarna AB|Storgatan 1|Box 12|order@ror.se", Execute("select str_name + '|' + str_mailing_address + '|' + str_mailing_address2 + '|' + str_email from imported_supplier where int_company = @p0 and str_number = 'L1'", company))
+        Assert.Equal("Värme och Kyla Öst AB|order@varme.se", Execute("select str_name + '|' + str_email from imported_supplier where int_company = @p0 and guid_id = @p1", company, second))
+    End Sub
+
 End Class

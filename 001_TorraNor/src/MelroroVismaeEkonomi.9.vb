@@ -98,32 +98,32 @@ Partial Module MelroroVismaeEkonomi
         <JsonIgnore>
         Public ReadOnly Property ImportUpdateString(TermsOfPayments As List(Of TermsOfPayment)) As Object
             Get
-                ' Columns an update may overwrite. guid_id and str_number are left out because
-                ' they pick the row in where_part rather than being changed.
+                ' Columns an update may overwrite, quoted by toSQLstr. guid_id and str_number are left
+                ' out because they pick the row in where_part rather than being changed.
                 Dim partial_update_part As New Dictionary(Of String, String) From {
-                {"str_organisation_number", CorporateIdentityNumber},
-                {"str_bgiro", SupplierBankgiroNumber},
-                {"str_pgiro", SupplierPlusgiroNumber},
-                {"str_telephone", ContactPersonPhone},
-                {"str_telephone2", MobilePhone},
-                {"str_name", Name},
+                {"str_organisation_number", toSQLstr(CorporateIdentityNumber)},
+                {"str_bgiro", toSQLstr(SupplierBankgiroNumber)},
+                {"str_pgiro", toSQLstr(SupplierPlusgiroNumber)},
+                {"str_telephone", toSQLstr(ContactPersonPhone)},
+                {"str_telephone2", toSQLstr(MobilePhone)},
+                {"str_name", toSQLstr(Name)},
                 {"str_our_customer_number", ""},
-                {"str_mailing_address", Address1},
-                {"str_mailing_address2", Address2},
-                {"str_zipcode", PostalCode},
-                {"str_city", City},
+                {"str_mailing_address", toSQLstr(Address1)},
+                {"str_mailing_address2", toSQLstr(Address2)},
+                {"str_zipcode", toSQLstr(PostalCode)},
+                {"str_city", toSQLstr(City)},
                 {"str_code_of_terms_of_payment", ""},
                 {"int_ocr_supplier", ""},
                 {"str_document", ""},
                 {"str_www", ""},
-                {"str_email", EmailAddress},
+                {"str_email", toSQLstr(EmailAddress)},
                 {"str_preacct", ""}
             }
                 ' These keys also appear in the insert row, so an update can locate a row that an
                 ' earlier insert wrote.
                 Dim where_part As New Dictionary(Of String, String) From {
                 {"guid_id", Id.ToString},
-                {"str_number", SupplierNumber},
+                {"str_number", toSQLstr(SupplierNumber)},
                 {"int_company", rs1("int_company")}
             }
 
@@ -139,23 +139,23 @@ Partial Module MelroroVismaeEkonomi
                 ' rows carry the keys that later updates match on.
                 Dim insert_part As New Dictionary(Of String, String) From {
                 {"guid_id", Id.ToString},
-                {"str_number", SupplierNumber},
-                {"str_organisation_number", CorporateIdentityNumber},
-                {"str_bgiro", SupplierBankgiroNumber},
-                {"str_pgiro", SupplierPlusgiroNumber},
-                {"str_telephone", ContactPersonPhone},
-                {"str_telephone2", MobilePhone},
-                {"str_name", Name},
+                {"str_number", toSQLstr(SupplierNumber)},
+                {"str_organisation_number", toSQLstr(CorporateIdentityNumber)},
+                {"str_bgiro", toSQLstr(SupplierBankgiroNumber)},
+                {"str_pgiro", toSQLstr(SupplierPlusgiroNumber)},
+                {"str_telephone", toSQLstr(ContactPersonPhone)},
+                {"str_telephone2", toSQLstr(MobilePhone)},
+                {"str_name", toSQLstr(Name)},
                 {"str_our_customer_number", ""},
-                {"str_mailing_address", Address1},
-                {"str_mailing_address2", Address2},
-                {"str_zipcode", PostalCode},
-                {"str_city", City},
+                {"str_mailing_address", toSQLstr(Address1)},
+                {"str_mailing_address2", toSQLstr(Address2)},
+                {"str_zipcode", toSQLstr(PostalCode)},
+                {"str_city", toSQLstr(City)},
                 {"str_code_of_terms_of_payment", ""},
                 {"int_ocr_supplier", ""},
                 {"str_document", ""},
                 {"str_www", ""},
-                {"str_email", EmailAddress},
+                {"str_email", toSQLstr(EmailAddress)},
                 {"int_company", rs1("int_company")},
                 {"str_preacct", ""}
             }

@@ -1,4 +1,4 @@
-' Visma eAccounting: the customer import (122) and the customer export (128) against a LocalServer that
+' Visma eAccounting's jobs (122, 123, 126-129, 131) through the dispatcher against a LocalServer that
 ' answers the token and REST calls at appSettings VismaeEkonomiTokenUrl and VismaeEkonomiApiBaseUrl
 ' (this project's App.config). Every REST call first fetches a token with the row's refresh token.
 Partial Public Class DispatcherTests
@@ -115,16 +115,10 @@ Partial Public Class DispatcherTests
 
     <Fact>
     Public Sub VismaEAccountingMelroroArticleImportLinksEachNewArticleToItself()
-        Dim group = New Random().Next(100000, 900000)
         Dim company = CInt(Execute("insert into company (str_name) values ('Visma article test'); select scope_identity()"))
-        Dim config = InsertConfigRow(company, group, 129, Nothing, "refresh-3")
-        Dim unit = Guid.NewGuid()
-        Using server = ServerOf("VismaeEkonomiApiBaseUrl")
-            Dim requests = Serve(server, VismaToken, $"[{{""Number"":""A{group}1"",""Name"":""Rör"",""NameEnglish"":""melroro"",""UnitId"":""{unit}""}},{{""Number"":""A{group}2"",""Name"":""Böj"",""NameEnglish"":""melroro"",""UnitId"":""{unit}""}}]",
-                                 VismaToken, $"{{""Abbreviation"":""u{group}""}}", VismaToken, $"{{""Abbreviation"":""u{group}""}}") ' a unit of its own: others' units may lack int_no
-            RunDispatcherUntilCompleted(group, config, 60)
-            Assert.True(requests.Wait(5000))
-        End Using
+        Dim unit = Guid.NewGuid(), number = New Random().Next(100000, 900000)
+        RunVismaeEkonomi(company, 129, $"[{{""Number"":""A{number}1"",""Name"":""Rör"",""NameEnglish"":""melroro"",""UnitId"":""{unit}""}},{{""Number"":""A{number}2"",""Name"":""Böj"",""NameEnglish"":""melroro"",""UnitId"":""{unit}""}}]",
+                         $"{{""Abbreviation"":""u{number}""}}", $"{{""Abbreviation"":""u{number}""}}") ' a unit of its own: others' units may lack int_no
         ' Each link names the article stored under its own number.
         Assert.Equal(2, CInt(Execute("select count(*) from article_imported_link l join article a on a.id = l.int_article and a.str_no = l.str_imported_articleno where l.int_company = @p0", company)))
     End Sub
@@ -138,7 +132,7 @@ Partial Public Class DispatcherTests
         Dim first = Guid.NewGuid(), second = Guid.NewGuid()
         Using server = ServerOf("VismaeEkonomiApiBaseUrl")
             Dim requests = Serve(server, VismaToken, $"[{{""Id"":""{first}""}},{{""Id"":""{second}""}}]", VismaToken, "[]",
-                                 VismaToken, $"{{""Id"":""{first}"",""SupplierNumber"":""L1"",""Name"":""Rörläggarna AB"",""Address1"":""Storgatan 1"",""Address2"":""Box 12"",""EmailAddress"":""order@ror.se"",""ContactPersonEmail"":""kontakt@ror.se""}}",
+                                 VismaToken, $"{{""Id"":""{first}"",""SupplierNumber"":""L1"",""Name"":""Rörläggarna O'Brien AB"",""Address1"":""Storgatan 1"",""Address2"":""Box 12"",""EmailAddress"":""order@ror.se"",""ContactPersonEmail"":""kontakt@ror.se""}}",
                                  VismaToken, $"{{""Id"":""{second}"",""SupplierNumber"":""L2"",""Name"":""Värme AB"",""EmailAddress"":""info@varme.se""}}")
             RunDispatcherUntilCompleted(group, config, 60)
             Assert.True(requests.Wait(5000))
@@ -153,7 +147,7 @@ Partial Public Class DispatcherTests
             Assert.Equal("/visma/v1/supplierlistitems?changedFromDate=" & Today.ToString("yyyy-MM-dd") & "&includeInactive=false", requests.Result(1).PathAndQuery)
         End Using
         Assert.Equal(2, CInt(Execute("select count(*) from imported_supplier where int_company = @p0", company)))
-        Assert.Equal("Rörläggarna AB|Storgatan 1|Box 12|order@ror.se", Execute("select str_name + '|' + str_mailing_address + '|' + str_mailing_address2 + '|' + str_email from imported_supplier where int_company = @p0 and str_number = 'L1'", company))
+        Assert.Equal("Rörläggarna O'Brien AB|Storgatan 1|Box 12|order@ror.se", Execute("select str_name + '|' + str_mailing_address + '|' + str_mailing_address2 + '|' + str_email from imported_supplier where int_company = @p0 and str_number = 'L1'", company))
         Assert.Equal("Värme och Kyla Öst AB|order@varme.se", Execute("select str_name + '|' + str_email from imported_supplier where int_company = @p0 and guid_id = @p1", company, second))
     End Sub
 

@@ -6,7 +6,8 @@ Partial Public Class DispatcherTests
         Dim root = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
         Dim supplier = "SYM" & Guid.NewGuid().ToString("N").Substring(0, 8)
         Dim fields = Enumerable.Repeat("", 60).ToArray()
-        fields(1) = supplier : fields(3) = supplier & "-1" : fields(6) = "Kabel EKK" : fields(8) = "200" : fields(10) = "150" : fields(20) = "ST"
+        fields(1) = supplier : fields(3) = supplier & "-1" : fields(6) = "Kabel EKK" : fields(8) = "200" : fields(10) = "150"
+        fields(20) = "U" & supplier.Substring(3) ' a unit of its own: a first unit gets no int_no (max(int_no) + 1 of none), which others' lookups of it would trip on
         Directory.CreateDirectory(Path.Combine(root, "Outgoing", "Articles"))
         File.WriteAllText(Path.Combine(root, "Outgoing", "Articles", "articles.txt"), String.Join(vbTab, fields) & vbCrLf)
         For Each name In {"article_supplier", "article_unit"}

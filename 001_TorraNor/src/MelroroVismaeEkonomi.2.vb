@@ -205,7 +205,7 @@ Partial Module MelroroVismaeEkonomi
                     suppliers.SupplierPlusgiroNumber = MelroroCommon.nodeContent(MelroroCommon.rs2("str_data"), "str_pgiro", "")
                     suppliers.ContactPersonPhone = MelroroCommon.nodeContent(MelroroCommon.rs2("str_data"), "str_telephone", "")
                     suppliers.MobilePhone = MelroroCommon.nodeContent(MelroroCommon.rs2("str_data"), "str_telephone2", "")
-                    suppliers.CorporateIdentityNumber = MelroroCommon.nodeContent(MelroroCommon.rs2("str_data"), "str_number", "")
+                    suppliers.CorporateIdentityNumber = MelroroCommon.nodeContent(MelroroCommon.rs2("str_data"), "str_organisation_number", "")
                     suppliers.Address1 = MelroroCommon.nodeContent(MelroroCommon.rs2("str_data"), "str_mailing_address", "")
                     suppliers.PostalCode = MelroroCommon.nodeContent(MelroroCommon.rs2("str_data"), "str_zipcode", "")
                     suppliers.City = MelroroCommon.nodeContent(MelroroCommon.rs2("str_data"), "str_city", "")

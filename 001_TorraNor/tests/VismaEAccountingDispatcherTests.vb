@@ -39,7 +39,7 @@ Partial Public Class DispatcherTests
                            (2, "<str_no>2001</str_no><str_assigner>Bygg AB</str_assigner>"),
                            (3, "<int_status>3</int_status><str_invoice_number>F-1</str_invoice_number><dec_total>1250,50</dec_total><dec_vat_amount>250,10</dec_vat_amount>" &
                                "<row><str_account_number>4010</str_account_number><dec_amount>1000,40</dec_amount><int_insertspcs>1</int_insertspcs></row>"),
-                           (4, "<str_name>Grossist Åb</str_name><str_number>556000-0003</str_number>")}
+                           (4, "<str_number>701</str_number><str_organisation_number>556000-0003</str_organisation_number><str_name>Grossist Åb</str_name>")}
             Execute("insert into external_sync (int_company, int_objecttype, int_attempts, str_data) values (@p0, @p1, 0, @p2)", company, entry.Item1, entry.Item2)
         Next
         Dim config = InsertConfigRow(company, group, 128, Nothing, "refresh-2")
@@ -60,7 +60,7 @@ Partial Public Class DispatcherTests
             Assert.Equal("Bearer tok-1", requests.Result(3).Headers("Authorization"))
             Assert.Equal(customerId.ToString(), posted(1).Value(Of String)("CustomerId"))
             Assert.Equal({1250.5, 250.1, 1000.4}, {posted(2)("TotalAmount"), posted(2)("Vat"), posted(2)("Rows")(0)("DebetAmount")}.Select(Function(v) v.ToObject(Of Double)))
-            Assert.Equal("Grossist Åb", posted(3).Value(Of String)("Name"))
+            Assert.Equal({"Grossist Åb", "556000-0003"}, {posted(3).Value(Of String)("Name"), posted(3).Value(Of String)("CorporateIdentityNumber")})
         End Using
         Assert.Equal(0, CInt(Execute("select count(*) from external_sync where int_company = @p0 and time_completed is null", company)))
         Assert.Equal(CStr(Execute("select max(id) from external_sync where int_company = @p0", company)), Execute("select str_synckey from external_sync_config where id = @p0", config))

@@ -22,6 +22,7 @@ namespace IxneTor.Export {
 
         private DateTime dtmFetchFrom;
         private bool anyUpdates = false;
+        private bool anyFailures = false;
 
         private IntegrationHelper ValleRaAPI;
         private ValbeTra.IntegrationHelper.v1.IntegrationHelper ValbeTra;
@@ -63,9 +64,9 @@ namespace IxneTor.Export {
                 ExportWorkorder();
                 ExportFiles();
 
-                // The sync time is only moved forward when something was sent; a run with no
-                // updates fetches from the same point next time.
-                if (anyUpdates) {
+                // The sync time is only moved forward when something was sent and no status
+                // update failed; otherwise the next run fetches from the same point.
+                if (anyUpdates && !anyFailures) {
                     db.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id).time_sync = dtmSyncDone;
                     db.SaveChanges();
                 }
@@ -164,10 +165,6 @@ namespace IxneTor.Export {
                                 continue;
                         }
 
-                        // Set before the update call and regardless of its result, so the sync
-                        // time advances even when Vallera reports failure.
-                        anyUpdates = true;
-
                         int workorderCustom7PropId = db.object_property
                             .FirstOrDefault(x => x.str_name == "workorder_custom7")?.id ?? 0;
 
@@ -223,6 +220,14 @@ namespace IxneTor.Export {
                             null, null, null, Config.MESSAGE_CULTURE, null, null, null, null, null, null, null, workorder.str_customtext2, null,
                             null, resourceId, null, null, null, null, workorderCustom7Value, out success
                         );
+
+                        // Only a reported success lets the sync time advance, so a failed status
+                        // is sent again on the next run.
+                        if (success) {
+                            anyUpdates = true;
+                        } else {
+                            anyFailures = true;
+                        }
 
                         Log.Write("Update workorderstatus vallera", "rekylservice", true, true);
                         Log.Write("result: " + result, "rekylservice", true, true);

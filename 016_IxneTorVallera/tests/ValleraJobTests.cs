@@ -186,6 +186,36 @@ namespace IxneTor.Tests
             Assert.Equal(("18-1", "18-12"), (vallera.Connections.Single().AssignmentCode, vallera.Connections.Single().DocumentCode));
             Assert.True(config.time_sync > DateTime.Now.AddMinutes(-1));
         }
+
+        [Fact]
+        public void ExportKeepsTheSyncTimeWhileAStatusUpdateFailsAndSendsItAgain()
+        {
+            DateTime yesterday = DateTime.Now.AddDays(-1);
+            var config = new external_sync_config
+            {
+                id = 3, int_company = 3, int_resourcetype = 218, str_parameter1 = valleraUrl, str_parameter2 = "u", str_parameter3 = "p",
+                str_parameter4 = files.Url, str_parameter5 = "fu", str_parameter6 = "fp", str_parameter9 = "C1", str_parameter10 = "1053",
+                time_sync = yesterday,
+            };
+            db.external_sync_config.Add(config);
+            db.workorder.Add(new workorder { str_external_reference = "18-1", str_external_system = "Vallera", int_status = 0, time_modified = DateTime.Now });
+            db.workorder.Add(new workorder { str_external_reference = "18-2", str_external_system = "Vallera", int_status = 2, time_modified = DateTime.Now });
+            db.SaveChanges();
+            vallera.Details = code => new Assignment { Code = code, AssignmentType = AssignmentType.ErrorReport };
+            vallera.UpdateSucceeds = code => code != "18-2";
+
+            Job<IxneTor.Export.Workorder>(config, db).Run();
+
+            Assert.Equal(new[] { "18-1", "18-2" }, vallera.Updates.Select(u => u.AssignmentCode));
+            Assert.Equal(yesterday, config.time_sync);
+
+            vallera.Reset();
+            vallera.Details = code => new Assignment { Code = code, AssignmentType = AssignmentType.ErrorReport };
+            Job<IxneTor.Export.Workorder>(config, db).Run();
+
+            Assert.Equal(new[] { "18-1", "18-2" }, vallera.Updates.Select(u => u.AssignmentCode));
+            Assert.True(config.time_sync > DateTime.Now.AddMinutes(-1));
+        }
     }
 
     [ServiceBehavior(InstanceContextMode = InstanceContextMode.Single, ConcurrencyMode = ConcurrencyMode.Multiple)]
@@ -194,6 +224,7 @@ namespace IxneTor.Tests
         public AssignmentListAssignment07491[] Assignments;
         public Func<string, Assignment> Details;
         public Document[] Documents;
+        public Func<string, bool> UpdateSucceeds;
         public GetAssignmentListRequest07491 ListRequest;
         public List<DocumentFileRequest> DocumentRequests;
         public List<UpdateAssignmentRequest07491> Updates;
@@ -205,6 +236,7 @@ namespace IxneTor.Tests
             Assignments = new AssignmentListAssignment07491[0];
             Details = code => null;
             Documents = new Document[0];
+            UpdateSucceeds = code => true;
             ListRequest = null;
             DocumentRequests = new List<DocumentFileRequest>();
             Updates = new List<UpdateAssignmentRequest07491>();
@@ -233,7 +265,7 @@ namespace IxneTor.Tests
         public ExecutionResult UpdateAssignment07401(UpdateAssignmentRequest07491 request)
         {
             Updates.Add(request);
-            return new ExecutionResult { Message = "updated", Success = true };
+            return new ExecutionResult { Message = "updated", Success = UpdateSucceeds(request.AssignmentCode) };
         }
 
         public CreateNewEntityResult CreateDocument(CreateDocumentRequest request)

@@ -24,7 +24,7 @@ namespace IxneTor.Export {
         private bool anyUpdates = false;
         private bool anyFailures = false;
 
-        private IntegrationHelper ValleRaAPI;
+        private IntegrationHelper ValleraAPI;
         private ValbeTra.IntegrationHelper.v1.IntegrationHelper ValbeTra;
 
         /// <summary>
@@ -87,7 +87,7 @@ namespace IxneTor.Export {
 
 
         private void InitAPIInstance() {
-            ValleRaAPI = IntegrationHelper.Instance(
+            ValleraAPI = IntegrationHelper.Instance(
                 Config.VALLERA_ENPOINT,
                 Config.VALLERA_USERNAME,
                 Config.VALLERA_PASSWORD
@@ -131,21 +131,21 @@ namespace IxneTor.Export {
                     } else if (string.IsNullOrEmpty(workorder.str_external_system) || workorder.str_external_system == "Vallera") {
                         Log.Write($"Export workorder: {workorder.id} ({workorder.str_external_system})", "rekylservice", true, true);
 
-                        var valleRaWorkorderInfo = ValleRaAPI.Client.GetAssignment(
+                        var valleraWorkorderInfo = ValleraAPI.Client.GetAssignment(
                             workorder.str_external_reference, Config.COMPANY_CODE, Config.MESSAGE_CULTURE,
                             out message, out success
                         );
 
                         // A missing assignment is logged and skipped so one unknown reference does
                         // not stop the remaining workorders.
-                        if (valleRaWorkorderInfo == null) {
+                        if (valleraWorkorderInfo == null) {
                             Log.Write($"Assigment code {workorder.str_external_reference} not found in Vallera", "rekylservice", true, true);
                             continue;
                         }
 
                         // The assignment is written to a separate log before and after the update
                         // so both states can be compared per assignment code.
-                        Log.Write(Newtonsoft.Json.JsonConvert.SerializeObject(valleRaWorkorderInfo), $"ValleraExport\\vallera-export-{valleRaWorkorderInfo.Code}-before", false, false);
+                        Log.Write(Newtonsoft.Json.JsonConvert.SerializeObject(valleraWorkorderInfo), $"ValleraExport\\vallera-export-{valleraWorkorderInfo.Code}-before", false, false);
 
                         AssignmentStatus newStatus = AssignmentStatus.Void;
 
@@ -214,7 +214,7 @@ namespace IxneTor.Export {
                         // Only the reference, status, company code, culture, custom text 2,
                         // resource id and the custom7 value are sent; every other argument is
                         // null.
-                        string result = ValleRaAPI.Client.UpdateAssignment07401(
+                        string result = ValleraAPI.Client.UpdateAssignment07401(
                             null, null, workorder.str_external_reference, null, null, newStatus, null, null, null, null,
                             Config.COMPANY_CODE, null, null, null, null, null, null, null, null, null, null, null, null, null,
                             null, null, null, Config.MESSAGE_CULTURE, null, null, null, null, null, null, null, workorder.str_customtext2, null,
@@ -233,9 +233,9 @@ namespace IxneTor.Export {
                         Log.Write("result: " + result, "rekylservice", true, true);
                         Log.Write("success: " + success.ToString(), "rekylservice", true, true);
 
-                        Log.Write(Newtonsoft.Json.JsonConvert.SerializeObject(ValleRaAPI.Client.GetAssignment(
+                        Log.Write(Newtonsoft.Json.JsonConvert.SerializeObject(ValleraAPI.Client.GetAssignment(
                             workorder.str_external_reference, null, Config.MESSAGE_CULTURE, out message, out success
-                        )), $"ValleraExport\\vallera-export-{valleRaWorkorderInfo.Code}-after", false, false);
+                        )), $"ValleraExport\\vallera-export-{valleraWorkorderInfo.Code}-after", false, false);
                     }
                 }
             }
@@ -273,7 +273,7 @@ namespace IxneTor.Export {
                             Log.Write($"Only allow str_external_reference:18-18606, REJECTED: {workorder.str_external_reference}", "rekylservice", true, true);
                         } else {
                             var valleraAssignment = workorder.str_external_reference ?? string.Empty;
-                            IxneTor.Vallera.Assignment assignment = ValleRaAPI.Client.GetAssignment(
+                            IxneTor.Vallera.Assignment assignment = ValleraAPI.Client.GetAssignment(
                                 valleraAssignment, null, Config.MESSAGE_CULTURE, out string msg, out bool success
                             );
 
@@ -283,7 +283,7 @@ namespace IxneTor.Export {
                             // reports success.
                             if (success) {
                                 bool alreadyUploaded = false;
-                                ValleRaAPI.Client.GetDocumentsConnectedToObject(
+                                ValleraAPI.Client.GetDocumentsConnectedToObject(
                                     Config.COMPANY_CODE, assignment.Code, DocumentConnectionType.Document, null, null,
                                     Config.MESSAGE_CULTURE, true, false, out Uri[] documentUrls, out msg, out IxneTor.Vallera.Document[] documents, out success
                                 );
@@ -312,7 +312,7 @@ namespace IxneTor.Export {
                                     string documentCode = assignment.Code + (documents.Count() + 1);
                                     string documentDocType = "1";
 
-                                    EntityErrorInfo error = ValleRaAPI.Client.CreateDocument(
+                                    EntityErrorInfo error = ValleraAPI.Client.CreateDocument(
                                         fileName, documentCode, Config.COMPANY_CODE, null, documentBytes,
                                         Config.MESSAGE_CULTURE, null, documentDocType, out msg, out string objectDescription,
                                         out CreateEntityResultKind createEntityResultKind, out success
@@ -326,7 +326,7 @@ namespace IxneTor.Export {
                                     Log.Write("success: " + success.ToString(), "rekylservice", true, true);
 
                                     if (success) {
-                                        ValleRaAPI.Client.CreateAssingmentDocumentConnection(
+                                        ValleraAPI.Client.CreateAssingmentDocumentConnection(
                                             assignment.Code, Config.COMPANY_CODE, documentCode, documentDocType,
                                             Config.MESSAGE_CULTURE, out success
                                         );

@@ -107,7 +107,7 @@ namespace IxneTor.Import
                 InitAPIInstance();
                 InitJalraTor();
                 Log.Write($"Fetch from init: {dtmFetchFrom} - Current time: {DateTime.Now}", "rekylservice");
-                InitValleRaData();
+                InitValleraData();
 
                 ImportWorkorder();
                 ImportAttachments();
@@ -176,7 +176,7 @@ namespace IxneTor.Import
             CustomValueMap.ValueList = ObjectValueList;
         }
 
-        private void InitValleRaData()
+        private void InitValleraData()
         {
             ValleraWorkorderList = new List<AssignmentListAssignment07491>();
             DocumentDictionary = new Dictionary<string, List<Document>>();

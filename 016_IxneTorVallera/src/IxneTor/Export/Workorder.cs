@@ -9,7 +9,6 @@ using System.Collections.Generic;
 using System.Data;
 using System.Linq;
 using System.Xml.Linq;
-using EntityList = System.Collections.Generic.List<JalraTor.EntityFramework.comment>;
 using Log = MelroroLibrary.Logging.Log;
 
 namespace IxneTor.Export {
@@ -35,7 +34,7 @@ namespace IxneTor.Export {
         internal ConfigClass Config { get; }
 
         List<workorder> WorkorderList { get; set; }
-        EntityList CommentList { get; set; }
+        List<comment> CommentList { get; set; }
 
         public Workorder(string dsn, external_sync_config syncConfig) {
             this.syncConfig = syncConfig;

@@ -9,6 +9,7 @@ using MelroroLibrary;
 using MelroroLibrary.Logging;
 using JalraTor.EntityFramework.Comparing;
 using MelroroLibrary.Serialization;
+using Status = Melroro.Enums.ExternalSync.Status;
 
 namespace GalleVik.Import
 {
@@ -26,7 +27,7 @@ namespace GalleVik.Import
                 {
                     // Status 2 wipes the company's imported suppliers and clears the sync time so
                     // the whole view is fetched again as a full import.
-                    if (syncConfig.int_status == 2)
+                    if (syncConfig.int_status == (int)Status.Recreate)
                     {
                         //Remove supplier
                         db.imported_supplier.RemoveRange(db.imported_supplier.Where((x) => x.int_company == syncConfig.int_company));

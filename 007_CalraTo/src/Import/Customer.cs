@@ -11,6 +11,7 @@ using CalraTo.Enums;
 using CalraTo.Models;
 using CalraTo.Models.Response.Account;
 using Account = CalraTo.Models.Account;
+using Status = Melroro.Enums.ExternalSync.Status;
 
 namespace CalraTo.Import
 {
@@ -77,7 +78,7 @@ namespace CalraTo.Import
             try
             {
                 // If it's a full sync we should delete everything first and import everything
-                if (this.syncConfig.int_status == 2)
+                if (this.syncConfig.int_status == (int)Status.Recreate)
                 {
                     // Remove current data
                     this.db.imported_customer.RemoveRange(this.db.imported_customer.Where(x => x.int_company == this.syncConfig.int_company));

@@ -47,7 +47,7 @@ namespace IxneTor.Export {
             try {
                 // Status 2 clears the stored sync time, so this run fetches from DateTime.MinValue
                 // and exports every matching workorder and file again.
-                if (syncConfig.int_status == 2) {
+                if (syncConfig.int_status == (int)SyncConfigStatus.Sending) {
                     db.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id).time_sync = null;
                     db.SaveChanges();
                     syncConfig.time_sync = null;

@@ -50,25 +50,33 @@ namespace Melroro.Postmark.ReadEmailStatus
                     {
                         try
                         {
-                            // Asks for as many opens as there are receivers; several opens by the
-                            // same recipient can crowd out others within that count.
-                            var opens = client.GetOpensListExtended(email.MessageId, 0, email.Receivers.Count);
-
-                            foreach (var open in opens.Opens)
+                            // Opens are read in pages as large as the receiver count until a
+                            // short page shows that all opens have been read.
+                            var offset = 0;
+                            while (true)
                             {
-                                // Recipients are matched by exact string comparison with the
-                                // stored receiver address.
-                                var email_log_receiver = email.Receivers.FirstOrDefault(x => x.str_receiver == open.Recipient);
-                                if (email_log_receiver != null)
+                                var opens = client.GetOpensListExtended(email.MessageId, offset, email.Receivers.Count);
+                                var page = opens.Opens.ToList();
+
+                                foreach (var open in page)
                                 {
-                                    // Status 3 means opened.
-                                    email_log_receiver.int_status = 3;
-                                    email_log_receiver.time_modified = DateTime.Now;
-                                    db.Entry(email_log_receiver).State = System.Data.Entity.EntityState.Modified;
-                                    // Saved once per match, so updates already made stay in place
-                                    // if a later step throws.
-                                    db.SaveChanges();
+                                    // Recipients are matched by exact string comparison with the
+                                    // stored receiver address.
+                                    var email_log_receiver = email.Receivers.FirstOrDefault(x => x.str_receiver == open.Recipient);
+                                    if (email_log_receiver != null)
+                                    {
+                                        // Status 3 means opened.
+                                        email_log_receiver.int_status = 3;
+                                        email_log_receiver.time_modified = DateTime.Now;
+                                        db.Entry(email_log_receiver).State = System.Data.Entity.EntityState.Modified;
+                                        // Saved once per match, so updates already made stay in place
+                                        // if a later step throws.
+                                        db.SaveChanges();
+                                    }
                                 }
+
+                                if (page.Count < email.Receivers.Count) break;
+                                offset += page.Count;
                             }
                         }
                         catch (Exception)

@@ -108,9 +108,10 @@ namespace Melroro.Postmark.SendEmail
                             db.Entry(receiver).State = System.Data.Entity.EntityState.Modified;
                         }
                         db.Entry(email).State = System.Data.Entity.EntityState.Modified;
+                        db.SaveChanges();
                     }
-                    // A single save for the whole batch: if anything throws before this point,
-                    // nothing from this run is stored, including sends that already succeeded.
+                    // Each e-mail's changes are saved right after its send, so a later error
+                    // does not discard the status of sends that already succeeded.
                     db.SaveChanges();
                 }
             }

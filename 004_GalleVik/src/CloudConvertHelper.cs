@@ -103,9 +103,9 @@ namespace GalleVik
             }
             catch (Exception ex)
             {
-                // On failure the whole request, including the base64 payload and the key, is
-                // written to a log file named by the current second.
-                Log.Write(JsonConvert.SerializeObject(conversionRequest), $"failed_conversation_{DateTime.Now.ToString("yyyyMMddHHmmss")}.log", false, false);
+                // On failure the file name, formats and error are written to a log file named by
+                // the current second.
+                Log.Write(JsonConvert.SerializeObject(new { conversionRequest.filename, conversionRequest.inputformat, conversionRequest.outputformat, error = ex.Message }), $"failed_conversation_{DateTime.Now.ToString("yyyyMMddHHmmss")}.log", false, false);
                 throw ex;
             }
         }

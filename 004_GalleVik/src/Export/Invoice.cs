@@ -104,7 +104,7 @@ namespace GalleVik.Export
                         fileNames = "'K58'yyMMdd'##'";
 
                     var workorders = new List<workorder>();
-                    workorders.Add(workorder);
+                    if (workorder != null) workorders.Add(workorder);
 
                     var orderExport = new ABWOrder();
 

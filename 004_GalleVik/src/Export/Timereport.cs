@@ -32,11 +32,13 @@ namespace GalleVik.Export
             public string Project { get; set; }
             public string Account { get; set; }
             public string Mapping { get; set; }
-            public Task(short DcFlag, string Project, string Account, string Mapping) {
+            public bool UseCounteraccount { get; set; }
+            public Task(short DcFlag, string Project, string Account, string Mapping, bool UseCounteraccount = false) {
                 this.DcFlag = DcFlag;
                 this.Project = Project;
                 this.Account = Account;
                 this.Mapping = Mapping;
+                this.UseCounteraccount = UseCounteraccount;
             }
         }
         /// <summary>
@@ -79,22 +81,22 @@ namespace GalleVik.Export
 
                     //Skulle kunna användas för att låta olika statusar definera olika konton i agresso, samt om de ska reverseras
                     if (statusprevious == TimereportStatus.Approved && status != TimereportStatus.Approved) {
-                        tasks.Add(new Task(ReverseDcFlag, timereport.Str_project, TaskAccount, BalanceMapping));
-                        tasks.Add(new Task(DefaultDcFlag, timereport.Str_project, TaskMapping, ResultMapping));
+                        tasks.Add(new Task(ReverseDcFlag, timereport.Str_project, TaskAccount, ResultMapping));
+                        tasks.Add(new Task(DefaultDcFlag, timereport.Str_project, TaskMapping, BalanceMapping, true));
                     } else if(statusprevious == TimereportStatus.Approved && status == TimereportStatus.Approved) {
                         if(timereport.Str_project == timereport.Str_project_previous) {
                             //Skip this task, project are the same
                             return;
                         }
                         //Projektet har bytts, använd tidigare projektet för reversering
-                        tasks.Add(new Task(ReverseDcFlag, timereport.Str_project_previous, TaskAccount, BalanceMapping));
-                        tasks.Add(new Task(DefaultDcFlag, timereport.Str_project_previous, TaskMapping, ResultMapping));
+                        tasks.Add(new Task(ReverseDcFlag, timereport.Str_project_previous, TaskAccount, ResultMapping));
+                        tasks.Add(new Task(DefaultDcFlag, timereport.Str_project_previous, TaskMapping, BalanceMapping, true));
                     }
 
                     //specialfall: godkänd tidrapport, skapa motsvarande verifikation med omvänt tecken
                     if (status == TimereportStatus.Approved) {
                         tasks.Add(new Task(DefaultDcFlag, timereport.Str_project, TaskAccount, ResultMapping));
-                        tasks.Add(new Task(ReverseDcFlag, timereport.Str_project, TaskMapping, BalanceMapping));
+                        tasks.Add(new Task(ReverseDcFlag, timereport.Str_project, TaskMapping, BalanceMapping, true));
                     }
 
                     //Förbered export om tasksen innehåller någon post
@@ -161,10 +163,10 @@ namespace GalleVik.Export
                                     transaction.GLAnalysis.Dim5 = byData.ContainsKey("Dim5") ? byData["Dim5"] : string.Empty;
                                     transaction.GLAnalysis.Dim6 = byData.ContainsKey("Dim6") ? byData["Dim6"] : string.Empty;
                                     transaction.GLAnalysis.Dim7 = byData.ContainsKey("Dim7") ? byData["Dim7"] : string.Empty;
-                                    // Positive lines take the row's account and negative lines its
-                                    // counteraccount; either falls back to the task account when
-                                    // empty.
-                                    if (task.DcFlag == DefaultDcFlag) {
+                                    // The result task takes the row's account and the balance task its
+                                    // counteraccount, whatever the sign; either falls back to the task
+                                    // account when empty.
+                                    if (!task.UseCounteraccount) {
                                         transaction.GLAnalysis.Account = string.IsNullOrEmpty(row.Str_voucher_account) ? task.Account : row.Str_voucher_account;
                                     } else {
                                         transaction.GLAnalysis.Account = string.IsNullOrEmpty(row.Str_voucher_counteraccount) ? task.Account : row.Str_voucher_counteraccount;

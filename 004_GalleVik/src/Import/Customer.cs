@@ -107,8 +107,11 @@ namespace GalleVik.Import
                 {
                     // The error is stored on the sync setting so it can be seen without reading
                     // logs.
-                    db.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id).str_syncerror = ex.Message;
-                    db.SaveChanges();
+                    using (Entities errorDb = Entities.ConnectToSqlServer(dsn))
+                    {
+                        errorDb.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id).str_syncerror = ex.Message;
+                        errorDb.SaveChanges();
+                    }
                     return;
                 }
             }

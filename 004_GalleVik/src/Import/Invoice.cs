@@ -36,6 +36,8 @@ namespace GalleVik.Import
 
 		private bool anyUpdates;
 
+		private bool anySkipped;
+
 		/// <summary>
 		/// Maps the generic numbered string parameters of the sync configuration to named settings.
 		/// The parameter numbers are not in field order; for example, the password comes from
@@ -133,6 +135,7 @@ namespace GalleVik.Import
 				Log.Write("Start invoice import from Agresso", LOGGER_FILENAME, true, true);
 				// With no earlier sync time, every row in the view counts as new.
 				FetchFrom = (syncConfig.time_sync ?? DateTime.MinValue);
+				var runStarted = DateTime.Now;
 				InitAPIInstance();
 				InitData();
 				ImportInvoice();
@@ -141,18 +144,22 @@ namespace GalleVik.Import
 
 				// time_sync is written only when a repair pass stored something. Importing new
 				// invoices alone does not set anyUpdates, so it does not move FetchFrom forward.
-				if (anyUpdates)
+				// It is not written when a voucher was skipped, and it is set to the start of the run.
+				if (anyUpdates && !anySkipped)
 				{
-					db.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id).time_sync = DateTime.Now;
+					db.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id).time_sync = runStarted;
 					db.SaveChanges();
 				}
 			}
 			catch (Exception e)
 			{
 				// Any exception from the pass ends here. Its message is stored on the sync
-				// configuration, using the same context.
-				db.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id).str_syncerror = e.Message;
-				db.SaveChanges();
+				// configuration through a separate context, so changes not yet saved are dropped.
+				using (var errorDb = Entities.ConnectToSqlServer(Config.DSN))
+				{
+					errorDb.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id).str_syncerror = e.Message;
+					errorDb.SaveChanges();
+				}
 				Log.Write(e.Message, LOGGER_FILENAME, true, true);
 				Log.Write(e.StackTrace, LOGGER_FILENAME, true, true);
 			}
@@ -441,6 +448,7 @@ namespace GalleVik.Import
 			// conversion failed.
 			if (noInvoiceCount > 0)
 			{
+				anySkipped = true;
 				var value = db.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id);
 				if (noInvoiceCount > 1)
 				{
@@ -651,9 +659,9 @@ namespace GalleVik.Import
 				return;
 
 			Log.Write("Start import missing document function", LOGGER_FILENAME, true, true);
-			// Picks every stored invoice without a document, including ones this same run just
-			// stored with null.
-			var supplierInvoicesMissingDocArchiveDocs = db.supplierinvoice.Where(x => x.bin_invoice == null).ToList();
+			// Picks every stored invoice of this company without a document, including ones this
+			// same run just stored with null.
+			var supplierInvoicesMissingDocArchiveDocs = db.supplierinvoice.Where(x => x.bin_invoice == null && x.int_company == syncConfig.int_company).ToList();
 
 			if (!supplierInvoicesMissingDocArchiveDocs.Any())
 			{

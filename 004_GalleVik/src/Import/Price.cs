@@ -37,6 +37,7 @@ namespace GalleVik.Import
                     }
 
                     DateTime dtmFetchFrom = (syncConfig.time_sync == null) ? DateTime.MinValue : syncConfig.time_sync.Value;
+                    DateTime dtmRunStart = DateTime.Now;
 
                     bool done = false;
                     bool addedOk = false;
@@ -78,9 +79,9 @@ namespace GalleVik.Import
                     // Update the sync time if we are 100% OK..
                     if (addedOk && done)
                     {
-                        // The time is taken after the fetch, so a record updated in the ERP during
-                        // the run is not fetched again.
-                        db.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id).time_sync = DateTime.Now;
+                        // The time is taken before the fetch, so a record updated in the ERP during
+                        // the run is fetched again next time.
+                        db.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id).time_sync = dtmRunStart;
                         db.SaveChanges();
                     }
 
@@ -90,10 +91,13 @@ namespace GalleVik.Import
                 }
                 catch (Exception ex)
                 {
-                    // Only the message is stored. Changes not yet saved are saved along with it,
-                    // because the same context is used.
-                    db.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id).str_syncerror = ex.Message;
-                    db.SaveChanges();
+                    // Only the message is stored. A separate context is used, so changes not yet
+                    // saved are dropped.
+                    using (Entities errorDb = Entities.ConnectToSqlServer(dsn))
+                    {
+                        errorDb.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id).str_syncerror = ex.Message;
+                        errorDb.SaveChanges();
+                    }
                     return;
                 }
             }

@@ -36,6 +36,7 @@ namespace GalleVik.Import
 
                     bool done = false;
                     bool addedOk = false;
+                    DateTime dtmRunStart = DateTime.Now;
 
                     // Last_update values are compared with the local clock time from the previous
                     // run, so both sides need the same time zone.
@@ -75,7 +76,7 @@ namespace GalleVik.Import
                     {
                         // Not reached when the view held nothing new, so an empty run never moves
                         // the sync time.
-                        db.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id).time_sync = DateTime.Now;
+                        db.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id).time_sync = dtmRunStart;
                         db.SaveChanges();
                     }
 
@@ -85,8 +86,11 @@ namespace GalleVik.Import
                 }
                 catch (Exception ex)
                 {
-                    db.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id).str_syncerror = ex.Message;
-                    db.SaveChanges();
+                    using (Entities errorDb = Entities.ConnectToSqlServer(dsn))
+                    {
+                        errorDb.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id).str_syncerror = ex.Message;
+                        errorDb.SaveChanges();
+                    }
                     return;
                 }
             }

@@ -113,6 +113,10 @@ namespace CalraTo.Import
             {
                 // The error text goes on the config row. The db getter reconnects here if the
                 // failure happened before a connection was opened.
+                foreach (var entry in this.db.ChangeTracker.Entries().ToList())
+                {
+                    entry.State = System.Data.Entity.EntityState.Detached;
+                }
                 this.db.external_sync_config.FirstOrDefault(x => x.id == this.syncConfig.id).str_syncerror = e.Message;
                 this.db.SaveChanges();
 

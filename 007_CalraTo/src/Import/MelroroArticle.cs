@@ -126,6 +126,10 @@ namespace CalraTo.Import
                 }
                 catch (Exception e)
                 {
+                    foreach (var entry in db.ChangeTracker.Entries().Where(x => x.State != System.Data.Entity.EntityState.Unchanged).ToList())
+                    {
+                        entry.State = System.Data.Entity.EntityState.Detached;
+                    }
                     var sync = db.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id);
                     sync.str_syncerror = e.Message;
                     db.SaveChanges();

@@ -107,6 +107,7 @@ namespace CalraTo.Import
                     List<imported_article> importedArticleList =  new List<imported_article>();
                     List<meta_setting> metaList = new List<meta_setting>();
                     object_value articleUnit = new object_value();
+                    List<object_value> articleUnitList = new List<object_value>();
                     Dictionary<string, List<string>> officeAliasDictionary = new Dictionary<string, List<string>>();
 
                     List<meta_setting> settings = db.meta_setting.ToList();
@@ -123,10 +124,10 @@ namespace CalraTo.Import
                         urlParameterList.Add("stage.id", syncConfig.str_parameter3);
 
                     // Only the date part of the last sync time is sent, so the filter asks for
-                    // orders modified after that whole day.
+                    // orders modified after the day before it, which keeps that whole day in.
                     if (maxModDate.HasValue)
                     {
-                        urlParameterList.Add("modDate", $"gt:{maxModDate.Value.ToString("yyyy-MM-dd")}");
+                        urlParameterList.Add("modDate", $"gt:{maxModDate.Value.AddDays(-1).ToString("yyyy-MM-dd")}");
                     }
                     var orderList = IntegrationHelper.Instance(syncConfig).GetJson<CalraTo.Models.Response.Order.OrderList>("orders/", urlParameterList).data;
 
@@ -150,7 +151,8 @@ namespace CalraTo.Import
                         // Fallback unit for order lines whose product has no linked article. It is
                         // the "st" value of the article_unit property, matched case-insensitively.
                         // It is null if none exists.
-                        articleUnit = db.object_value.Where(x => x.int_property == articleUnitPropertyId).ToList().FirstOrDefault(x => x.str_name.Equals("st", StringComparison.OrdinalIgnoreCase));
+                        articleUnitList = db.object_value.Where(x => x.int_property == articleUnitPropertyId).ToList();
+                        articleUnit = articleUnitList.FirstOrDefault(x => x.str_name.Equals("st", StringComparison.OrdinalIgnoreCase));
 
                         customValueMap.PropertyList = db.object_property.Where(x => customfields.Contains(x.str_name)).ToList();
                         customValueMap.ValueList = db.object_value.Where(x => customValueMap.PropertyIdList.Contains(x.int_property.Value)).ToList();
@@ -355,7 +357,7 @@ namespace CalraTo.Import
                                 str_name = orderRow.product.name,
                                 dec_quantity = (decimal)orderRow.quantity,
                                 int_unit = article?.int_unit ?? articleUnit?.int_no,
-                                str_unit = articleUnit?.str_name,
+                                str_unit = article?.int_unit != null ? articleUnitList.FirstOrDefault(x => x.int_no == article.int_unit)?.str_name : articleUnit?.str_name,
                                 dec_pricebuy = article?.dec_pricebuy ?? decimal.Zero,
                                 dec_price = (decimal)orderRow.price,
                                 time_created = DateTime.Now,
@@ -485,6 +487,8 @@ namespace CalraTo.Import
                 {
                     // On failure the message is stored on the config and time_sync is left
                     // unchanged. Records saved before the exception stay in the database.
+                    foreach (var entry in db.ChangeTracker.Entries().Where(x => x.State != System.Data.Entity.EntityState.Unchanged).ToList())
+                        entry.State = System.Data.Entity.EntityState.Detached;
                     var configNotModified = db.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id);
                     configNotModified.str_syncerror = ex.Message;
 

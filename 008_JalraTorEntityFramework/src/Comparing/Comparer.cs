@@ -94,11 +94,11 @@ namespace JalraTor.EntityFramework.Comparing
                 foreach (PropertyMap map in mapping)
                 {
                     string value = GetValue(dbObject, map.DbObjectProperty, map);
-                    compareObject.Hash += value;
+                    compareObject.Hash += Encode(value);
 
                     if (map.IsIdentity)
                     {
-                        compareObject.Identity += value;
+                        compareObject.Identity += Encode(value);
                     }
                 }
                 dbCompareObjectList.Add(compareObject);
@@ -119,20 +119,22 @@ namespace JalraTor.EntityFramework.Comparing
             foreach (M modelObject in modelList)
             {
                 CompareObject compareObject = new CompareObject();
+                bool hasIdentity = false;
 
                 foreach (PropertyMap map in mapping)
                 {
                     string value = GetValue(modelObject, map.ExternalObjectPropery, map);
-                    compareObject.Hash += value;
+                    compareObject.Hash += Encode(value);
 
                     if (map.IsIdentity)
                     {
-                        compareObject.Identity += value;
+                        compareObject.Identity += Encode(value);
+                        hasIdentity |= value.Length > 0;
                     }
                 }
 
                 //do not compair rows with no identity, they will always fail
-                if (!string.IsNullOrEmpty(compareObject.Identity))
+                if (hasIdentity)
                 {
                     // Imported rows with an empty identity are dropped, so they are never added or
                     // changed, and any stored row with an empty identity is then always reported
@@ -300,6 +302,12 @@ namespace JalraTor.EntityFramework.Comparing
         private static string RegexOperations(string value, string pattern, string replaceWith)
         {
             return Regex.Replace(value, pattern, replaceWith);
+        }
+
+        private static string Encode(string value)
+        {
+            value = value ?? string.Empty;
+            return value.Length + ":" + value;
         }
 
 

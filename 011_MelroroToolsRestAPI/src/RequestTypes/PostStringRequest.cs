@@ -24,8 +24,9 @@ namespace Melroro.Tools.RestAPI.RequestTypes
                 client.Headers.Add(HttpRequestHeader.Accept, "application/json");
                 _authorization?.SetAuthorizationToRequest(client);
 
-                // _data is sent as given, so it must already be serialized JSON. No Encoding is
-                // set, so WebClient's default encoding applies.
+                // _data is sent as given, so it must already be serialized JSON. It is encoded
+                // and the response decoded as UTF-8.
+                client.Encoding = System.Text.Encoding.UTF8;
                 string response = client.UploadString(new Uri(baseUrl + _url), "POST", _data);
 
                 return response;

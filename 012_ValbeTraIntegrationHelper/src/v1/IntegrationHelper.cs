@@ -94,7 +94,7 @@ namespace ValbeTra.IntegrationHelper.v1
             {
                 using (var client = new WebClient())
                 {
-                    client.Headers.Add(HttpRequestHeader.ContentType, "x-www-form-urlencoded");
+                    client.Headers.Add(HttpRequestHeader.ContentType, "application/x-www-form-urlencoded");
                     client.Headers.Add(HttpRequestHeader.Accept, "application/json");
                     json = client.UploadString(BASE_URL + "Authentication/token", "POST", body);
                     m_token = JsonConvert.DeserializeObject<Token>(json);
@@ -198,6 +198,7 @@ namespace ValbeTra.IntegrationHelper.v1
                 // Windows credentials go out alongside the bearer header, for hosts that also
                 // require integrated authentication.
                 client.UseDefaultCredentials = true;
+                client.Encoding = Encoding.UTF8;
                 client.Headers.Add(HttpRequestHeader.ContentType, "application/json");
                 client.Headers.Add(HttpRequestHeader.Accept, "application/json");
                 client.Headers.Add(HttpRequestHeader.Authorization, Token.token_type + " " + Token.access_token);

@@ -93,6 +93,7 @@ namespace NorbeMex.Export
                 dtmFetchFrom = syncConfig.time_sync ?? DateTime.MinValue;
 
                 InitAPIInstance();
+                var dtmRunStart = DateTime.Now;
                 InitData();
                 ExportWorkorder();
                 ExportComments();
@@ -102,9 +103,9 @@ namespace NorbeMex.Export
                 // unchanged, so the next run retries the same window.
                 if (anyUpdates)
                 {
-                    // Uses local DateTime.Now, the same clock as the comparisons against
-                    // time_modified and time_date.
-                    db.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id).time_sync = DateTime.Now;
+                    // Uses local DateTime.Now taken before the data was loaded, the same clock as
+                    // the comparisons against time_modified and time_date.
+                    db.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id).time_sync = dtmRunStart;
                     db.SaveChanges();
                 }
             }

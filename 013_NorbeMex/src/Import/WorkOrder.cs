@@ -160,6 +160,10 @@ namespace NorbeMex.Import
                 // Any failure in a step stores the message on the config row and stops the
                 // remaining steps. Orders and comments saved before the failure stay committed,
                 // because each one is saved on its own.
+                foreach (var entry in db.ChangeTracker.Entries().Where(x => x.State == System.Data.Entity.EntityState.Added).ToList())
+                {
+                    entry.State = System.Data.Entity.EntityState.Detached;
+                }
                 db.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id).str_syncerror = exc.Message;
                 db.SaveChanges();
                 Log.Write(exc.Message, "rekylservice", true, true);

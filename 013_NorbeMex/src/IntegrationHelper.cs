@@ -126,13 +126,13 @@ namespace NorbeMex
         public const string API_AMS_WORKORDER_WORKORDERSERVICEREQUESTS = "/Ams/WorkOrder/WorkOrderServiceRequests";
 
         /// <summary>
-        /// These template paths point at the same WorkOrder endpoints as the work order constants
-        /// with the same names, so both sets reach identical urls.
+        /// These template paths point at the WorkOrderTemplate endpoints, separate from the work
+        /// order constants with the same names.
         /// </summary>
-        public const string API_AMS_WORKORDERTEMPLATE_BYIDS = "/Ams/WorkOrder/ByIds";
-        public const string API_AMS_WORKORDERTEMPLATE_CUSTOMFIELDS = "/Ams/WorkOrder/CustomFields";
-        public const string API_AMS_WORKORDERTEMPLATE_SEARCH = "/Ams/WorkOrder/Search";
-        public const string API_AMS_WORKORDERTEMPLATE_TEMPLATENAMES = "/Ams/WorkOrder/TemplateNames";
+        public const string API_AMS_WORKORDERTEMPLATE_BYIDS = "/Ams/WorkOrderTemplate/ByIds";
+        public const string API_AMS_WORKORDERTEMPLATE_CUSTOMFIELDS = "/Ams/WorkOrderTemplate/CustomFields";
+        public const string API_AMS_WORKORDERTEMPLATE_SEARCH = "/Ams/WorkOrderTemplate/Search";
+        public const string API_AMS_WORKORDERTEMPLATE_TEMPLATENAMES = "/Ams/WorkOrderTemplate/TemplateNames";
         #endregion
 
         /// <summary>

@@ -14,7 +14,7 @@ Public Class BevegoSyncHandler
 
     Public Sub Run() Implements IEdiSyncHandler.Run
 
-        Dim cnn As New SqlConnection(dsn)
+        Using cnn As New SqlConnection(dsn)
         cnn.Open()
 
         Dim identityParameter = rs1("str_parameter1")
@@ -57,6 +57,7 @@ Public Class BevegoSyncHandler
         Next
 
         cnn.Close()
+        End Using
 
 
     End Sub

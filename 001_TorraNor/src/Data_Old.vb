@@ -182,7 +182,7 @@ Public Class Data_Old
                         Case "o"
                             diPart = "[0|O|o]"
                         Case Else
-                            diPart = diPattern(i)
+                            diPart = Regex.Escape(diPattern(i).ToString())
                     End Select
 
                     diPartArray(i) = diPart
@@ -216,6 +216,7 @@ Public Class Data_Old
 
         ' Process data, tokenize and store in DB
         conn.Open()
+        Try
         Dim resultsOcrData As Object
 
         '   Get supplier info
@@ -262,9 +263,10 @@ Public Class Data_Old
 
         '   Remove the gramdata
         If reprocess Then
-            ' Empties the gram table for every supplier, not only this one, before rows are
-            ' written again.
-            Call New SqlClient.SqlCommand("TRUNCATE TABLE supplierinvoice_gram", conn).ExecuteNonQuery()
+            ' Removes this supplier's gram rows before they are written again.
+            Dim cmdDeleteGrams = New SqlClient.SqlCommand("DELETE FROM supplierinvoice_gram WHERE str_supplier_number = @supplierNumber", conn)
+            cmdDeleteGrams.Parameters.AddWithValue("@supplierNumber", If(strsupplierNumbr, String.Empty))
+            cmdDeleteGrams.ExecuteNonQuery()
         End If
 
         Dim tokenization As New Dictionary(Of Integer, List(Of String))
@@ -505,7 +507,9 @@ Public Class Data_Old
 
         Next
 
-        conn.Close()
+        Finally
+            conn.Close()
+        End Try
 
     End Sub
 
@@ -613,7 +617,7 @@ Public Class Data_Old
 
                     End If
 
-                    Dim matchText = Regex.Matches(text, "\s" + target_part + "\s")
+                    Dim matchText = Regex.Matches(text, "\s" + Regex.Escape(target_part) + "\s")
 
                 Next
 
@@ -664,10 +668,12 @@ Public Class Data_Old
 
         Do
             pos_start = haystack.IndexOf(needle(counter), start)
+            ' Stays at the end of the text when the scan below reaches it, which ends the search.
+            start = haystack.Length
 
             ' Only non-space characters are compared; a space moves the scan on without resetting
             ' the partial match.
-            For i As Integer = pos_start + 1 To haystack.Length
+            For i As Integer = pos_start + 1 To haystack.Length - 1
 
                 If haystack(i) <> " " Then
 
@@ -686,9 +692,9 @@ Public Class Data_Old
 
                     Else
                         ' On the first non-space mismatch the partial match is dropped and the
-                        ' search resumes after that character.
+                        ' search resumes one character after where the partial match began.
                         counter = 0
-                        start = i + 1
+                        start = pos_start + 1
                     End If
 
                     Exit For
@@ -910,10 +916,10 @@ Public Class Data_Old
                                                currentMatch.Groups(1).Value + " " + currentMatch.Groups(3).Value, currentMatch.Groups(1).Value})
                 End If
 
-            ElseIf hpValType = "date" Then
+            ElseIf hpValType = "date" AndAlso Regex.IsMatch(targetText, "(\d{2})(\d{2})-(\d{2})-(\d{2})") Then
                 ' Expects yyyy-mm-dd. The groups hold the century, the two-digit year, the month
-                ' and the day. When the value does not match, month is empty and the integer
-                ' conversion below throws.
+                ' and the day. A value that does not match is kept as its only variant by the
+                ' general branch below.
                 currentMatch = Regex.Match(targetText, "(\d{2})(\d{2})-(\d{2})-(\d{2})")
                 Dim month As String = currentMatch.Groups(3).Value
                 ' MonthName returns names in the current culture, so the spelled-out variants only

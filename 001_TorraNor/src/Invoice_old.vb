@@ -103,7 +103,7 @@ Public Class Invoice_old
     ' Every constructor sets InvoiceId to 1, so tokens are written only after a caller assigns
     ' another id and the invoice is not in memory.
     If Not Me.InvoiceId = 1 And Not Me.InMemory Then
-      Dim con As New SqlConnection(dsn)
+      Using con As New SqlConnection(dsn)
       con.Open()
 
       Dim xmlSerializer As XmlSerializer
@@ -122,14 +122,15 @@ Public Class Invoice_old
       command.ExecuteNonQuery()
 
       con.Close()
+      End Using
     End If
   End Sub
   Private Sub CreateTokenGramMap()
     tokenTrigramMap = New Dictionary(Of String, List(Of String()))
 
-    ' A token occurring k times is visited k times, so each of its grams is added k times; these
-    ' repeats carry into filteredTokens and the scores. Cost grows with tokens times grams.
-    For Each token As String In tokens
+    ' Each distinct token is visited once, so each of its grams is added once. Cost grows with
+    ' tokens times grams.
+    For Each token As String In tokens.Distinct()
       For Each trigram As String() In trigrams
         If trigram.Contains(token) Then
           If Not tokenTrigramMap.ContainsKey(token) Then
@@ -143,7 +144,7 @@ Public Class Invoice_old
 
     tokenPentagramMap = New Dictionary(Of String, List(Of String()))
 
-    For Each token As String In tokens
+    For Each token As String In tokens.Distinct()
       For Each pentagram As String() In pentagrams
         If pentagram.Contains(token) Then
           If Not tokenPentagramMap.ContainsKey(token) Then
@@ -158,7 +159,7 @@ Public Class Invoice_old
 
   Private Sub PreProcess()
     ' Unescape
-    text = Regex.Replace(ocr_data.ToUpper(), "\\n", "")
+    text = Regex.Replace(ocr_data, "\\n", "").ToUpper()
 
     'Normalise dates to format YYYY-MM-DD
 
@@ -207,8 +208,8 @@ Public Class Invoice_old
 
       Dim day As Integer = Integer.Parse(groups(1).Value)
       Dim month As Integer = Integer.Parse(monthDic(groups(2).Value))
-      ' A two-digit year stays two digits. Example: "5 maj 2021" becomes "2021-05-05".
-      Dim year As String = Integer.Parse(groups(3).Value)
+      ' A two-digit year is expanded to four digits. Example: "5 maj 2021" becomes "2021-05-05".
+      Dim year As String = System.Globalization.CultureInfo.InvariantCulture.Calendar.ToFourDigitYear(Integer.Parse(groups(3).Value)).ToString()
 
       If month < 10 Then
         year &= "-0" & month
@@ -825,17 +826,20 @@ Public Class Invoice_old
       log("Supplier invoice(invoice id = " & InvoiceId & "), Post process: " & ex.ToString)
     End Try
 
-    ' This write does not check InMemory or the default id the way Tokenize does, and it runs even
+    ' Like Tokenize, this write skips in-memory invoices and the default id, and it runs even
     ' when processing above failed.
     Try
       ' Save this to database
-      Dim con As New SqlConnection(dsn)
-      con.Open()
-      Dim command As New SqlCommand("UPDATE supplierinvoice SET str_debug_data = @debugData WHERE id = @id", con)
-      command.Parameters.AddWithValue("@debugData", debugData)
-      command.Parameters.AddWithValue("@id", InvoiceId)
-      command.ExecuteNonQuery()
-      con.Close()
+      If Not Me.InvoiceId = 1 And Not Me.InMemory Then
+        Using con As New SqlConnection(dsn)
+          con.Open()
+          Dim command As New SqlCommand("UPDATE supplierinvoice SET str_debug_data = @debugData WHERE id = @id", con)
+          command.Parameters.AddWithValue("@debugData", debugData)
+          command.Parameters.AddWithValue("@id", InvoiceId)
+          command.ExecuteNonQuery()
+          con.Close()
+        End Using
+      End If
     Catch ex As Exception
       log("Supplier invoice(invoice id = " & InvoiceId & "), Post process - Set debug data: " & ex.ToString)
     End Try

@@ -219,7 +219,7 @@ Partial Module MelroroBL
                         Try
                             linePriceSum += linePriceNetto
 
-                            If linePt <> "" Then
+                            If Not IsDBNull(linePt) AndAlso linePt <> "" Then
                                 If lineDict.ContainsKey(linePt) Then
                                     lineDict(linePt) += linePriceNetto
                                 Else
@@ -230,6 +230,7 @@ Partial Module MelroroBL
                             Throw New Exception("Error summing up the project rows", ex)
                         End Try
                     Loop
+                    rsLines.Close()
                     If lineDict.Count = 0 Then
                         lineDict.Add(ptRs, linePriceSum)
                     End If
@@ -306,6 +307,7 @@ Partial Module MelroroBL
                 rs.Close()
 
                 closeblconnection(connbl)
+                closeblconnection(connbl2)
 
             Catch ee As Exception
                 log("Error externalSyncImportBLInvoice: " & ee.Message)
@@ -489,7 +491,7 @@ Partial Module MelroroBL
 
                             Try
                                 If correctDiscount = "" Then
-                                    If itemIsDiscountPrice Then
+                                    If itemIsDiscountPrice AndAlso price.DiscountPrice.ToString > "0" AndAlso price.DiscountPrice.ToString <> "0,0000" Then
                                         'there is discountPrice so we don't care about discount or discountTg
                                         correctDiscount = price.DiscountPrice.ToString
                                     End If
@@ -516,6 +518,7 @@ Partial Module MelroroBL
 
                             Catch er As Exception
                                 log(String.Format("{0}, {1}, {2}, {3}, {4}, {5}", price.ProdNr, price.OutPrice, price.InPrice, price.DiscountPercent, price.DiscountPrice, price.DiscountTg))
+                                Continue For
                             End Try
 
                             Dim rows As Integer = 0
@@ -653,7 +656,7 @@ Partial Module MelroroBL
 
                 Do While rs.Read
 
-                    If rs.Item("Pt") Is DBNull.Value Or rs.Item("Pt") = "" Then
+                    If rs.Item("Pt") Is DBNull.Value OrElse rs.Item("Pt") = "" Then
                         Continue Do 'Skip datarow
                     End If
 

@@ -63,7 +63,7 @@ Partial Module MelroroBriljant
                             ' starts a new file. If anything fails before the rename, the output
                             ' stays behind under the .temp name.
                             Dim tempFileName As Object = exportpath & "\" & fileName
-                            Dim fil As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(tempFileName, True)
+                            Using fil As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(tempFileName, True)
 
                             'Grunddata för orderrader.
                             Dim headOrderRad As Array = Split("First;Projektnr;Benämning;Beskrivning;GruppAvd;Kund;Projekttyp;Kategori;Priskod;Momskod;Påläggsmall;Fakturamall;Avslutat;Notering;Statistik1;Statistik2;Statistik3;Statistik4;Statistik5;Statistik6;Notering2;Frittalfa1;Frittalfa2;Frittalfa3;Frittalfa4;Frittalfa5;Frittalfa6;Frittalfa7;Frittalfa8;Frittalfa9;Frittalfa10;Erreferens;Vårreferens;Övertidsmall;Frittbelopp1;Frittbelopp2;Frittbelopp3;Avtal", ";")
@@ -195,6 +195,7 @@ Partial Module MelroroBriljant
                             ' The accumulated file text is stored as str_debugdata, both on
                             ' completion and on failure.
                             myString = myString & Join(dataList.ToArray, vbNewLine)
+                            End Using
                         ElseIf procStorageOption = ProjectStorageOption.DtTableTpr Then
 
                             'ordrar
@@ -202,9 +203,9 @@ Partial Module MelroroBriljant
 
                             Dim alfa10 = "Frittalfa10"
 
-                            ' This branch names the file .txt from the start, so it is visible
-                            ' under its final name while being written.
-                            Dim fileName As String = String.Format("project-{0}-{1}.txt", nodeContent(rs2("str_data"), "id", "xxx"), Guid.NewGuid.ToString())
+                            ' This branch names the file .temp and renames it to .txt once it
+                            ' is written.
+                            Dim fileName As String = String.Format("project-{0}-{1}.temp", nodeContent(rs2("str_data"), "id", "xxx"), Guid.NewGuid.ToString())
                             Dim tempFileName As Object = exportpath & "\" & fileName
                             Dim fil As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(tempFileName, True)
 
@@ -334,7 +335,7 @@ Partial Module MelroroBriljant
                     Dim fileName As String = String.Format("invoice-{0}-{1}.temp", nodeContent(rs2("str_data"), "id", "xxx"), Guid.NewGuid.ToString())
 
                     Dim tempFileName As Object = exportpath & "\" & fileName
-                    Dim fil As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(tempFileName, True)
+                    Using fil As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(tempFileName, True)
 
                     Dim dataList As New List(Of String) 'innehåller datarader
 
@@ -594,7 +595,7 @@ Partial Module MelroroBriljant
                                 dict2(Array.IndexOf(head, "Rabatt")) = nodeContent(xnode, "row[" & i & "]/dec_discount", "")
                             End If
 
-                            If dict2.ContainsKey(Array.IndexOf(head, "Artikelnummer")) = False Then
+                            If dict2(Array.IndexOf(head, "Artikelnummer")) = "" Then
                                 dict2(Array.IndexOf(head, "Momskod")) = "25"
                             End If
                             dict2(Array.IndexOf(head, "Projektnr")) = project
@@ -626,7 +627,7 @@ Partial Module MelroroBriljant
                                    "where int_supplierinvoice = supplierinvoice.id and int_preinvoice = @int_preinvoice and isnull(int_exclude, 0) = 0"
                         Dim cmd1 = New SqlClient.SqlCommand(cmd2, conn4)
                         cmd1.Parameters.AddWithValue("@int_preinvoice", rs2("int_writebackid"))
-                        Dim rs1_1 = cmd1.ExecuteReader
+                        Using rs1_1 = cmd1.ExecuteReader
                         Dim bin_pdfdata As Byte()
                         Dim str_suppliername As String
                         Dim str_invoicenumber As String
@@ -642,12 +643,13 @@ Partial Module MelroroBriljant
                             ' supplier "Nord Ö", invoice "F-12", document 7 and writeback id 42
                             ' give "NordF12742.pdf".
                             str_filename = Regex.Replace(str_filename, "[^a-zA-Z\d]", "") + ".pdf"
-                            ' Append is True, so when two rows produce the same name, the second
-                            ' PDF's bytes are added to the end of the first file.
-                            My.Computer.FileSystem.WriteAllBytes(Path.Combine(exportpath, str_filename), bin_pdfdata, True)
+                            ' Append is False, so an existing file with the same name is
+                            ' replaced.
+                            My.Computer.FileSystem.WriteAllBytes(Path.Combine(exportpath, str_filename), bin_pdfdata, False)
                             dataList.Add(String.Format("3;{0}", str_filename))
                         End While
                         rs1_1.Close()
+                        End Using
                     End If
 
                     'Run it!
@@ -663,6 +665,7 @@ Partial Module MelroroBriljant
                         fileCreated = 1
                     End If
                     myString = myString & Join(dataList.ToArray, vbNewLine)
+                    End Using
 
                 Case 3  'leverantörsfakturor
                     Try
@@ -698,7 +701,7 @@ Partial Module MelroroBriljant
                             Dim fileName As String = String.Format("supplierinvoice-{0}-{1}.temp", nodeContent(rs2("str_data"), "id", "xxx"), Guid.NewGuid.ToString())
 
                             Dim tempFileName As Object = exportpath & "\" & fileName
-                            Dim fil As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(tempFileName, True)
+                            Using fil As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(tempFileName, True)
 
                             'Data
                             Dim dataList As New List(Of String) 'innehåller datarader
@@ -970,6 +973,7 @@ Partial Module MelroroBriljant
                                 fileCreated = 1
                             End If
                             myString = myString & Join(dataList.ToArray, vbNewLine)
+                            End Using
                         End If
 
                     Catch error0 As Exception

@@ -30,7 +30,7 @@ Partial Module MelroroBriljant
             Try
                 File.Copy(path, copiedPath, True)
             Catch ex As Exception
-
+                log(String.Format("ERROR Briljant copy database, the last copy is read: {0}", ex.Message))
             End Try
 
             If conn Is Nothing Then

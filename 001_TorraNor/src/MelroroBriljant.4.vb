@@ -62,7 +62,7 @@ Partial Module MelroroBriljant
                             ' A throw in processEntryBriljant therefore still moves the row into
                             ' its next backoff window. This runs on conn3 because rs2 still holds
                             ' conn2 open.
-                            query = New SqlCommand("update external_sync set time_executed = getdate(), int_attempts = int_attempts + 1 where id = @id", conn3)
+                            query = New SqlCommand("update external_sync set time_executed = getdate(), int_attempts = isnull(int_attempts, 0) + 1 where id = @id", conn3)
                             query.Parameters.AddWithValue("@id", id)
                             query.ExecuteNonQuery()
                             processEntryBriljant()

@@ -375,7 +375,9 @@ Module MelroroBriljantASP
                         invdate = invdate.Substring(0, 4) & "-" & invdate.Substring(4, 2) & "-" & invdate.Substring(6, 2)
 
                         Dim invRowSqlString As String = "select * from rtr where vtyp = 32 and ver = " & invoiceno
-                        Dim invRowDT As DataTable = GetBriljantSoapClient(briljantsSyncEndpoint, briljantsSyncUsername, briljantsSyncPassword).GetData("dr", briljantsSyncSeatId, invRowSqlString)
+                        Dim invRowClient As BriljantASP.BriljantASPSoap = GetBriljantSoapClient(briljantsSyncEndpoint, briljantsSyncUsername, briljantsSyncPassword)
+                        Dim invRowDT As DataTable = invRowClient.GetData("dr", briljantsSyncSeatId, invRowSqlString)
+                        TryCast(invRowClient, ICommunicationObject)?.Close()
                         Dim invRows As New Dictionary(Of String, Dictionary(Of String, Double))
 
                         For Each rowInvRow As Datarow In invRowDT.Rows
@@ -386,11 +388,11 @@ Module MelroroBriljantASP
                             Dim row_vat As Object = rowInvRow("vbel")
 
                             If Not invRows.ContainsKey(project) Then
-                                invRows.Add(project, New Dictionary(Of String, Double) From {{"sum", Double.Parse(row_sum)}, {"vat", Double.Parse(row_vat)}})
+                                invRows.Add(project, New Dictionary(Of String, Double) From {{"sum", Convert.ToDouble(row_sum, System.Globalization.CultureInfo.InvariantCulture)}, {"vat", Convert.ToDouble(row_vat, System.Globalization.CultureInfo.InvariantCulture)}})
                             Else
                                 Try
-                                    invRows(project)("sum") += Double.Parse(Replace(row_sum, ".", ","))
-                                    invRows(project)("vat") += Double.Parse(Replace(row_vat, ".", ","))
+                                    invRows(project)("sum") += Convert.ToDouble(row_sum, System.Globalization.CultureInfo.InvariantCulture)
+                                    invRows(project)("vat") += Convert.ToDouble(row_vat, System.Globalization.CultureInfo.InvariantCulture)
                                 Catch ex As Exception
                                     Throw New Exception("Summation error", ex)
                                 End Try
@@ -399,7 +401,9 @@ Module MelroroBriljantASP
                         Next
 
                         Dim getProjSqlString As String = "select knamn from pfa where fnr = " & invoiceno
-                        Dim getProjDt As DataTable = GetBriljantSoapClient(briljantsSyncEndpoint, briljantsSyncUsername, briljantsSyncPassword).GetData("dp", briljantsSyncSeatId, getProjSqlString)
+                        Dim getProjClient As BriljantASP.BriljantASPSoap = GetBriljantSoapClient(briljantsSyncEndpoint, briljantsSyncUsername, briljantsSyncPassword)
+                        Dim getProjDt As DataTable = getProjClient.GetData("dp", briljantsSyncSeatId, getProjSqlString)
+                        TryCast(getProjClient, ICommunicationObject)?.Close()
                         For Each row_getProj As Datarow In getProjDt.Rows
                             If row_getProj("knamn").ToLower.Contains("makulerad") Then
                                 canceled = 1
@@ -640,7 +644,7 @@ Module MelroroBriljantASP
                             updatedRows = New SqlCommand(sqlString, conn2).ExecuteNonQuery()
 
                         Catch ex As Exception
-                            log(ex.StackTrace)
+                            log("ERROR externalSyncImportBriljantPrice: " & ex.Message.ToString & " " & ex.StackTrace)
                         End Try
 
                         If (updatedRows > 1) Then
@@ -751,7 +755,8 @@ Module MelroroBriljantASP
 
                         Dim projectString As String = ""
 
-                        Dim invoicetotal As Decimal = sum + vat
+                        Dim invoicetotal As Decimal = sum
+                        sum = sum - vat
 
                         If supplierinvoicedate.Length = 8 Then
                             supplierinvoicedate = supplierinvoicedate.Substring(0, 4) & "-" & supplierinvoicedate.Substring(4, 2) & "-" & supplierinvoicedate.Substring(6, 2)
@@ -1178,10 +1183,8 @@ Module MelroroBriljantASP
                                                     & "0" _
                                                     & ")"
 
-                                    query = New SqlCommand(sqlString, conn2)
-                                    query.ExecuteNonQuery()
-
-                                    rs2 = New SqlCommand("select scope_identity()", conn2).ExecuteReader
+                                    query = New SqlCommand(sqlString & "; select scope_identity()", conn2)
+                                    rs2 = query.ExecuteReader
 
                                     If rs2.Read() Then
                                         return_id = rs2(0)

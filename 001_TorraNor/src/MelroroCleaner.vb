@@ -87,12 +87,12 @@ Module MelroroCleaner
                     Else
                         'delete
                         Try
-                            ' Both deletes share one Try, so _out is removed only if removing _in
-                            ' succeeded; if _out is missing, _in is already gone when the error is
-                            ' swallowed.
+                            ' Both deletes share one Try, so _in is removed only if removing _out
+                            ' succeeded; a missing _out is skipped and _in is still removed.
+                            If IO.Directory.Exists(outout) Then IO.Directory.Delete(outout, True)
                             IO.Directory.Delete(outin, True)
-                            IO.Directory.Delete(outout, True)
                         Catch ex As Exception
+                            log("ERROR cleanMergeFolder " & ex.Message)
 
 
                         End Try
@@ -127,9 +127,10 @@ Module MelroroCleaner
                     Else
                         'delete
                         Try
+                            If IO.Directory.Exists(outout) Then IO.Directory.Delete(outout, True)
                             IO.Directory.Delete(outin, True)
-                            IO.Directory.Delete(outout, True)
                         Catch ex As Exception
+                            log("ERROR cleanZipFolder " & ex.Message)
 
 
                         End Try

@@ -681,7 +681,7 @@ Public Module MelroroCommon
             ' thousands group, so "1 234" becomes "1,234.00".
             If result.Last.Length < 3 Then
                 ' om det bara är t.ex. .5
-                decstring = String.Format("{0}.{1}", result(0), result(1))
+                decstring = String.Format("{0}.{1}", result(0), result(1).PadRight(2, "0"c))
             Else
                 decstring = String.Format("{0},{1}.00", result(0), result(1))
             End If
@@ -692,6 +692,7 @@ Public Module MelroroCommon
             ' becomes "1,234.50" and "1 234 567" becomes "1,234,567.00".
             If result.Last.Length < 3 Then
                 ' sista strängen är inte kr
+                result(result.Count - 1) = result.Last.PadRight(2, "0"c)
                 Dim count = 0
                 For Each r In result
                     formatstring &= "{" & count & "}"
@@ -801,7 +802,7 @@ Public Module MelroroCommon
     ''' </summary>
     Public Function getProjectSegments(str_project As String, segmentnumber As Integer)
         Try
-            Dim conn = New SqlConnection(dsn)
+            Using conn = New SqlConnection(dsn)
             conn.Open()
 
             Dim int_project0 As Integer = 0
@@ -846,6 +847,7 @@ Public Module MelroroCommon
                 Case Else : getProjectSegments = int_project2
             End Select
             conn.Close()
+            End Using
         Catch ex As Exception
             getProjectSegments = 0
         End Try
@@ -970,10 +972,10 @@ Public Module MelroroCommon
     ''' only, is negative if any "-" appears, and throws for a value beyond Long range.
     ''' </summary>
     Function intSafeSQL(indata)
-        Dim negative As Boolean = (InStr(indata, "-") > 0)
         If IsDBNull(indata) Then
             intSafeSQL = 0
         Else
+            Dim negative As Boolean = (InStr(indata, "-") > 0)
             intSafeSQL = numbers(indata)
             If intSafeSQL = "" Then intSafeSQL = 0
             If negative Then
@@ -1150,6 +1152,7 @@ Public Module MelroroCommon
         request.Credentials = credential
         Try
             Dim response = DirectCast(request.GetResponse(), FtpWebResponse)
+            response.Close()
         Catch ex As Exception
             log("Error FTPDelete function - request: " & ex.Message)
             Return False
@@ -1169,9 +1172,10 @@ Public Module MelroroCommon
         request.Credentials = credential
         Try
             Dim response = DirectCast(request.GetResponse(), FtpWebResponse)
+            response.Close()
         Catch e As WebException
             '550 filen finns inte
-            If DirectCast(e.Response, FtpWebResponse).StatusCode = System.Net.FtpStatusCode.ActionNotTakenFileUnavailable Then
+            If e.Response IsNot Nothing AndAlso DirectCast(e.Response, FtpWebResponse).StatusCode = System.Net.FtpStatusCode.ActionNotTakenFileUnavailable Then
                 Return False
             End If
         Catch ex As Exception
@@ -1201,8 +1205,10 @@ Public Module MelroroCommon
         Catch ex As Exception
             log("Error FTPREname function - response: " & ex.Message)
         End Try
-        FTPRename = response.StatusDescription
-        response.Close()
+        If response IsNot Nothing Then
+            FTPRename = response.StatusDescription
+            response.Close()
+        End If
     End Function
 
     ''' <summary>
@@ -1395,7 +1401,6 @@ Public Module MelroroCommon
             fromHTML = indata
             fromHTML = Replace(fromHTML, "&quot;", Chr(34))
             fromHTML = Replace(fromHTML, "&apos;", "'")
-            fromHTML = Replace(fromHTML, "&amp;", "&")
             fromHTML = Replace(fromHTML, "&lt;", "<")
             fromHTML = Replace(fromHTML, "&gt;", ">")
             ' &nbsp; is removed, not turned into a space.
@@ -1412,7 +1417,7 @@ Public Module MelroroCommon
             fromHTML = Replace(fromHTML, "&ordf;", "ª")
             fromHTML = Replace(fromHTML, "&laquo;", "«")
             fromHTML = Replace(fromHTML, "&not;", "¬")
-            fromHTML = Replace(fromHTML, "&shy;", ChrW(&HAD) & ChrW(&HAD))
+            fromHTML = Replace(fromHTML, "&shy;", ChrW(&HAD))
             fromHTML = Replace(fromHTML, "&reg;", "®")
             fromHTML = Replace(fromHTML, "&macr;", "¯")
             fromHTML = Replace(fromHTML, "&deg;", "°")
@@ -1511,6 +1516,7 @@ Public Module MelroroCommon
                 fromHTML = Replace(fromHTML, "&#" & i & ";", Chr(i))
                 i += 1
             Loop While i <= 255
+            fromHTML = Replace(fromHTML, "&amp;", "&")
         End If
         Return fromHTML
     End Function
@@ -1548,11 +1554,11 @@ Public Module MelroroCommon
                 Case 0
                     If Regex.IsMatch(line, "^Content-Type:") Then
                         fileTag = Regex.Match(line, "^Content-Type:\s+(.+);").Groups.Item(1).Value
-                        If Regex.IsMatch(line, "^Content-Type:\s+(.+);\s+name=("")?(.+)("")?") Then
-                            filename = Regex.Match(line, "^Content-Type:\s+(.+);\s+name=("")?(.+)("")?").Groups(3).Value
+                        If Regex.IsMatch(line, "^Content-Type:\s+(.+);\s+name=("")?([^""]+)("")?") Then
+                            filename = Regex.Match(line, "^Content-Type:\s+(.+);\s+name=("")?([^""]+)("")?").Groups(3).Value
                         Else
                             ' Om "Content-Type"-raden är för lång så kommer name-attributet på nästa rad, istället.
-                            filename = Regex.Match(line & lines(i + 1), "^Content-Type:\s+(.+);[\s\r\n\t]+name=("")?(.+)("")?").Groups(3).Value
+                            filename = Regex.Match(line & lines(i + 1), "^Content-Type:\s+(.+);[\s\r\n\t]+name=("")?([^""]+)("")?").Groups(3).Value
                         End If
                         ' The MIME type is compared in lower case, so "Application/PDF" also
                         ' matches. filename is "" when no name is found on this line or the next,

@@ -107,6 +107,7 @@ Public Module MelroroEdiImport
             ' Only exceptions raised outside a handler's per-file Try reach here, such as a
             ' missing folder or a non-numeric parameter 3.
             log("Error syncHandlerEdiImport: " & ex.Message)
+            If conn IsNot Nothing Then conn.Close()
         End Try
     End Sub
 
@@ -142,12 +143,12 @@ Public Module MelroroEdiImport
                     ' configured" value is stored as 0 in int_supplier, and any other value as is.
                     header.ArticleSupplierNumber = IIf(paramSupplierNumber < 0, Nothing, paramSupplierNumber)
                     header.Suppliername = name
-                    ' The header must go in first: Insert sets header.Id, which each line stores
-                    ' as Head.
-                    header.Insert(conn)
                     ' The file is read and split a second time here, by a fresh header object of
                     ' the same supplier.
                     Dim ediLines = ReadEdiLines(filename, EdiSupplier.Lindab, False)
+                    ' The header must go in first: Insert sets header.Id, which each line stores
+                    ' as Head.
+                    header.Insert(conn)
                     For Each ediLine In ediLines
                         ediLine.Head = header.Id
                         ediLine.Insert(conn)
@@ -517,7 +518,7 @@ Public Module MelroroEdiImport
                 ' back. The release character stays in the stored value: "LIN+1++AB?+C" gives
                 ' "AB?+C" as element 3.
                 If lin.Contains("?+") Then
-                    Dim cleanStr = lin.Replace("?+", "%%")
+                    Dim cleanStr = lin.Trim("'").Replace("?+", "%%")
                     currentLine = cleanStr.Split("+")
                     For i = 0 To UBound(currentLine)
                         currentLine(i) = currentLine(i).Replace("%%", "?+")
@@ -546,11 +547,12 @@ Public Module MelroroEdiImport
             Next
 
             ' The last section is never closed by a following LIN, so it is parsed here. With no
-            ' LIN in the file the list is still empty. One row with default values (ArtNo "", Qty
-            ' 0) is then returned and inserted.
-            Dim lastEdiRow = EdiRow.Create(supplierType)
-            lastEdiRow.Parse(lineSection)
-            ediRows.Add(lastEdiRow)
+            ' LIN in the file there is no section and no row is added.
+            If isLineSection Then
+                Dim lastEdiRow = EdiRow.Create(supplierType)
+                lastEdiRow.Parse(lineSection)
+                ediRows.Add(lastEdiRow)
+            End If
         End If
 
         Return ediRows
@@ -1288,7 +1290,7 @@ Public Module MelroroEdiImport
             Description = row("SellerArticleDescription").InnerText
             Pricebuy = Replace(row("Price").InnerText, ".", ",")
             ' The quantity sits in the nested DeliveryPlan element.
-            Qty = row("DeliveryPlan")("Quantity").InnerText
+            Qty = Replace(row("DeliveryPlan")("Quantity").InnerText, ".", ",")
             Unit = row("UnitCode").InnerText
         End Sub
     End Class

@@ -226,6 +226,7 @@ Partial Module MelroroFortnox
 
                             Catch ex As Exception
                                 log("Error externalSyncImportFortnoxCustomer insert " & ex.Message)
+                                Continue For
                             End Try
 
 
@@ -282,7 +283,7 @@ Partial Module MelroroFortnox
                         If "error".Equals(invoiceXml.Root.Name.ToString()) Then
                             log("error getting one invoice")
                             log(invoiceXml.ToString())
-                            Exit Sub
+                            Continue For
                         End If
 
                         Dim projectid = toSQLstr(invoiceXml.Root.Element("projectfollowupid").Value)
@@ -809,7 +810,7 @@ Partial Module MelroroFortnox
                                             If Not rs1("int_status") = 2 Then   'Only on incremental sync - All other cases, run insert
                                                 Dim s As String = "update imported_voucher " & _
                                                                 "set time_date = '" & toSQLstr(voucherDate) & "', " & _
-                                                                "str_info = '" & toSQLstr(info) & "', " & _
+                                                                "str_info = '" & toSQLstr(voucherinfo) & "', " & _
                                                                 "dec_sum = '" & toSQLdec(sum) & "' " & _
                                                             "where int_documentno " & inlineIf(verificationNo = "null", "is", "=") & " " & verificationNo & " " & _
                                                             "and int_project0 = '" & toSQLint(p0) & "' " & _
@@ -848,7 +849,7 @@ Partial Module MelroroFortnox
                                                                 ", " & typ & _
                                                                 ", '" & toSQLint(rs1("int_company")) & "'" & _
                                                                 ", '" & toSQLstr(voucherDate) & "'" & _
-                                                                ", '" & toSQLstr(info) & "'" & _
+                                                                ", '" & toSQLstr(voucherinfo) & "'" & _
                                                                 ", '" & toSQLdec(sum) & "'" & _
                                                                 ", '" & p0 & "'" & _
                                                                 ", '" & p1 & "'" & _
@@ -1418,7 +1419,7 @@ Partial Module MelroroFortnox
                     Dim unixTimestamp As Long = convertToTimeStamp(lastSync)
 
                     Dim parameters = New Dictionary(Of String, String)
-                    parameters.Add("modified", lastSync)
+                    parameters.Add("modified", unixTimestamp.ToString)
                     Dim xml As XDocument = FNRequestGet("get_currencies", parameters)
                     If "error".Equals(xml.Root.Name.ToString()) Then
                         log("error externalSyncImportFortnoxAccounts get_currencies")

@@ -47,12 +47,14 @@ Partial Module MelroroFortnox3
                 articleSubsets = connectorArticle.Find
             Catch ex As IOException
                 log(ex.Message)
-                ' The page counter is not advanced here, so the same page is requested again
-                ' while the loop condition holds.
-                Continue Do
+                ' The page cannot be read, so the import stops here.
+                Exit Do
             End Try
+            If connectorArticle.HasError Then
+                log("ERROR externalSyncImportFortnox3MelroroArticle: " + connectorArticle.Error.Message)
+                If articleSubsets Is Nothing Then Exit Do
+            End If
             Dim totalResources As Integer = articleSubsets.TotalResources
-            If connectorArticle.HasError Then log("ERROR externalSyncImportFortnox3MelroroArticle: " + connectorArticle.Error.Message)
 
             Dim filter As String = ""
             ' An empty or null parameter means no filter, so every article is imported.
@@ -79,7 +81,7 @@ Partial Module MelroroFortnox3
                 Else
                     fetchedArticles += "," & fa.ArticleNumber
 
-                    If Not Regex.IsMatch(fa.Note.ToUpper, filter.ToUpper) And filter <> "" Then
+                    If filter <> "" AndAlso Not Regex.IsMatch(If(fa.Note, "").ToUpper, filter.ToUpper) Then
                         Continue For          ' keep passing from sync
                     End If
 
@@ -89,9 +91,9 @@ Partial Module MelroroFortnox3
                         Dim articleName As String = fa.Description
                         Dim articleUnit As Integer = 0
                         Dim unit As String = fa.Unit
-                        ' LIKE is used, so % or _ in a unit name act as wildcards. A missing
+                        ' The unit is matched on its exact name. A missing
                         ' unit is looked up as an empty string.
-                        Dim unitCmd As New SqlCommand("select int_no from object_value where int_property = (select id from object_property where str_name = 'article_unit') and str_name like @unit", conn2)
+                        Dim unitCmd As New SqlCommand("select int_no from object_value where int_property = (select id from object_property where str_name = 'article_unit') and str_name = @unit", conn2)
                         unitCmd.Parameters.AddWithValue("@unit", If(unit, ""))
                         rs2 = unitCmd.ExecuteReader
                         Try
@@ -115,7 +117,7 @@ Partial Module MelroroFortnox3
                                 importedCategories = importedCategories + 1
 
                                 ' The row is read again to get the number the insert assigned.
-                                sqlcmd = New SqlCommand("select int_no from object_value where int_property = (select id from object_property where str_name = 'article_unit') and str_name like @unit", conn2)
+                                sqlcmd = New SqlCommand("select int_no from object_value where int_property = (select id from object_property where str_name = 'article_unit') and str_name = @unit", conn2)
                                 sqlcmd.Parameters.AddWithValue("@unit", If(unit, ""))
                                 log(sqlcmd.CommandText)
                                 rs2 = sqlcmd.ExecuteReader
@@ -127,7 +129,7 @@ Partial Module MelroroFortnox3
                                 createArticles = createArticles + 1
                             End If
                         Catch ex As Exception
-                            log("ERROR externalSyncImportFortnox3MelroroArticle: " & ex.Message & ", " & sqlcmd.CommandText)
+                            log("ERROR externalSyncImportFortnox3MelroroArticle: " & ex.Message & ", " & If(sqlcmd Is Nothing, unitCmd.CommandText, sqlcmd.CommandText))
                             ' A unit failure ends the whole import, while article write
                             ' failures below are only logged.
                             Throw ex
@@ -181,7 +183,7 @@ Partial Module MelroroFortnox3
 
                                 ' New articles always get a sales price of 0, product type 2
                                 ' and no flags. Only the purchase price comes from Fortnox.
-                                Call New SqlCommand("insert into article (str_no, str_name, int_unit, dec_pricebuy, dec_price, int_no, int_category, int_producttype, time_created, int_deleted, int_type, int_flags) values " & _
+                                rs2 = New SqlCommand("insert into article (str_no, str_name, int_unit, dec_pricebuy, dec_price, int_no, int_category, int_producttype, time_created, int_deleted, int_type, int_flags) values " & _
                                             "('" & Left(toSQLstr(fa.ArticleNumber), 255) & "', " & _
                                             "'" & Left(toSQLstr(articleName), 255) & "', " & _
                                             toSQLint(articleUnit) & ", " & _
@@ -193,12 +195,14 @@ Partial Module MelroroFortnox3
                                             "getdate(), " & _
                                             "0, " & _
                                             toSQLint(articleType) & ", " & _
-                                            "0" & ")", conn2).ExecuteNonQuery()
-                                rs2 = New SqlCommand("select scope_identity()", conn2).ExecuteReader
-                                If rs2.Read Then
-                                    articleID = rs2(0)
-                                End If
-                                rs2.Close()
+                                            "0" & "); select scope_identity()", conn2).ExecuteReader
+                                Try
+                                    If rs2.Read Then
+                                        articleID = rs2(0)
+                                    End If
+                                Finally
+                                    rs2.Close()
+                                End Try
                             End If
 
                             If articleID > 0 Then
@@ -218,7 +222,7 @@ Partial Module MelroroFortnox3
                                     If fa.Active = "false" Then
                                         Call New SqlCommand("delete from article_imported_link where id = " & importID, conn2).ExecuteNonQuery()
                                     End If
-                                Else
+                                ElseIf fa.Active = "true" Then
                                     Call New SqlCommand("insert into article_imported_link (int_company, str_imported_articleno, int_article) values (" & rs1("int_company") & ", " & _
                                             "'" & Left(toSQLstr(fa.ArticleNumber), 255) & "', " & toSQLint(articleID) & ")", conn2).ExecuteNonQuery()
                                 End If

@@ -510,8 +510,6 @@ Partial Module MelroroFortnox3
                                 entries3.Add("Project: " & toSQLstr(nodeContent(rs2("str_data"), "str_project", "")))
                             End If
 
-                            Dim intProject = CInt(nodeContent(rs2("str_data"), "str_project", ""))
-
                             ' This is the same header value on every pass. It reaches the invoice
                             ' only when at least one row exists and the value is not empty.
                             strInvoiceCostCenter = nodeContent(rs2("str_data"), "str_profitcentre", "")
@@ -611,11 +609,11 @@ Partial Module MelroroFortnox3
                             Not (nodeContent(rs2("str_data"), "int_status", vbNullChar) = "4") Then
                             Try
                                 Dim bIsCredit As Boolean = nodeContent(rs2("str_data"), "str_type_of_invoice", "") = "K"
-                                ' Both dec_total and dec_vat_amount must convert with CDec under
-                                ' the current culture. An empty or invalid value fails header
-                                ' setup through the catch below.
+                                ' dec_total, and dec_vat_amount when given, must convert with CDec
+                                ' under the current culture. An empty total or an invalid value
+                                ' fails header setup through the catch below.
                                 Dim decTotal As Double = CDec(nodeContent(rs2("str_data"), "dec_total", ""))
-                                Dim decVAT As Double = CDec(nodeContent(rs2("str_data"), "dec_vat_amount", ""))
+                                Dim decVAT As Double = If(nodeContent(rs2("str_data"), "dec_vat_amount", "") = "", 0D, CDec(nodeContent(rs2("str_data"), "dec_vat_amount", "")))
 
                                 ' Credit invoices are sent with negated amounts together with
                                 ' Credit = True. Example: dec_total 1250 and VAT 250 become -1250
@@ -903,6 +901,11 @@ Partial Module MelroroFortnox3
                         If requestedAccrual IsNot Nothing Then
                             requestedAccrual.SupplierInvoiceNumber = newInvoice.GivenNumber
                             accrualConnector.Create(requestedAccrual)
+                            If accrualConnector.HasError Then
+                                Dim strError = String.Format("Error on createing accrual on supplierinvoice {0} - {1}, {2}", newInvoice.GivenNumber, accrualConnector.Error.Code, accrualConnector.Error.Message)
+                                HandleSynkException(entry, strError)
+                                Throw New Exception(strError)
+                            End If
 
                         End If
 
@@ -928,6 +931,7 @@ Partial Module MelroroFortnox3
                                 reader = selectCommand.ExecuteReader
                                 Dim filepath = String.Concat(TEMP_FOLDER, "/supplierinvoice_", finalInvoice.GivenNumber, ".pdf")
 
+                                Try
                                 While reader.Read
                                     ' Every row read overwrites the same temp file, named after
                                     ' the given number. A DBNull bin_invoice makes this cast
@@ -937,7 +941,9 @@ Partial Module MelroroFortnox3
                                     str1.Write(bin, 0, bin.Length)
                                     str1.Close()
                                 End While
-                                reader.Close()
+                                Finally
+                                    reader.Close()
+                                End Try
 
                                 Dim supplierInvoiceArchive As Folder = archiveConnector.Find(ArchiveConnector.RootFolder.InkomnaFakturor)
 
@@ -1149,6 +1155,7 @@ Partial Module MelroroFortnox3
                                 ") " & vbCrLf &
                                 "order by int_workorder_office, int_workorder_project1, int_workorder_ordertype, int_salesman_office, int_salesman_category", conn3).ExecuteReader
 
+                            Try
                             If conditionReader.Read Then
                                 For rowIndex As Object = 0 To occurrences(rs2("str_data"), "<row>") - 1
                                     If nodeContent(rs2("str_data"), "row[" & rowIndex & "]/str_voucher_account", "") <> "" And
@@ -1209,9 +1216,11 @@ Partial Module MelroroFortnox3
                                     End If
                                 Next
                             End If
+                            Finally
                             ' Must be closed before the next SqlCommand runs on conn3. Without
                             ' MARS, an open reader blocks other commands on the same connection.
                             conditionReader.Close()
+                            End Try
 
                             strOrigDebug &= Join(entries2.ToArray(), vbCrLf)
 

@@ -184,9 +184,8 @@ Partial Module MelroroFortnox3
                 allArticles = articleConnector.Find()
             Catch ex As IOException
                 HandleSynkException(syncConfig, ex.Message)
-                ' pageNo is not advanced, so the loop condition is checked and the same page is
-                ' requested again.
-                Continue Do
+                ' An I/O error on the page query ends the whole import, as an API error does.
+                Exit Sub
             End Try
 
             ' If an error occured, write a message on the torranor tool.
@@ -203,6 +202,7 @@ Partial Module MelroroFortnox3
             Dim currentPage = 1
             For Each articleSubset As ArticleSubset In allArticles.ArticleSubset
                 Dim shouldRetry = True
+                Dim tries = 0
 
                 Do
                     Try
@@ -218,6 +218,9 @@ Partial Module MelroroFortnox3
                     Catch ex As IOException
                         log("ERROR " + ex.Message)
                         shouldRetry = False
+                        ' An article that keeps failing is skipped after five tries.
+                        tries += 1
+                        If tries >= 5 Then Continue For
                     End Try
                 Loop While shouldRetry = False
 

@@ -26,7 +26,7 @@ Partial Module MelroroFortnox3
                 foundCustomers = connector.Find()
             Catch ex As IOException
                 MelroroCommon.log(ex.Message)
-                Continue Do
+                Exit Sub
             End Try
 
             If connector.HasError Then
@@ -46,6 +46,7 @@ Partial Module MelroroFortnox3
                         fortnoxCustomer = connector.Get(subsetItem.CustomerNumber)
                         If connector.HasError Then
                             MelroroCommon.log(String.Format("{0}", connector.Error.Message))
+                            intGetTries = 0
                             Continue For
                         End If
                         booCustomerImportSuccess = True
@@ -71,22 +72,22 @@ Partial Module MelroroFortnox3
                     Dim sql As String = ""
                     If Not full Then
                         sql = "update imported_customer " &
-                              "set str_corporateno = " & "'" & Left(CStr(MelroroCommon.toSQLstr(fortnoxCustomer.OrganisationNumber)), 15) & "', " &
-                              "str_assigner = " & "'" & Left(CStr(MelroroCommon.toSQLstr(fortnoxCustomer.Name)), 50) & "', " &
-                              "str_invoice_name = " & "'" & Left(CStr(MelroroCommon.toSQLstr(fortnoxCustomer.YourReference)), 100) & "', " & ' contact person
-                              "str_invoice_address1 = " & "'" & Left(CStr(MelroroCommon.toSQLstr(fortnoxCustomer.Address1)), 50) & "', " &
-                              "str_invoice_address2 = " & "'" & Left(CStr(MelroroCommon.toSQLstr(fortnoxCustomer.Address2)), 50) & "', " &
-                              "str_invoice_postcode = " & "'" & Left(CStr(MelroroCommon.toSQLstr(fortnoxCustomer.ZipCode)), 20) & "', " &
-                              "str_invoice_city = " & "'" & Left(CStr(MelroroCommon.toSQLstr(fortnoxCustomer.City)), 50) & "', " &
-                              "str_invoice_phone = " & "'" & Left(CStr(MelroroCommon.toSQLstr(fortnoxCustomer.Phone1)), 50) & "', " &
-                              "str_pricelist = " & "'" & Left(CStr(MelroroCommon.toSQLstr(fortnoxCustomer.PriceList)), 50) & "', " & ' sista pris från faktura
-                              "str_invoice_fax = " & "'" & Left(CStr(MelroroCommon.toSQLstr(fortnoxCustomer.Fax)), 50) & "', " &
-                              "str_invoice_mobile = " & "'" & Left(CStr(MelroroCommon.toSQLstr(fortnoxCustomer.Phone2)), 50) & "', " &
-                              "str_invoice_email = " & "'" & Left(CStr(MelroroCommon.toSQLstr(fortnoxCustomer.EmailInvoice)), 80) & "', " &
-                              "str_paycond = " & "'" & Left(CStr(MelroroCommon.toSQLstr(fortnoxCustomer.TermsOfPayment)), 50) & "', " &
+                              "set str_corporateno = " & "'" & CStr(MelroroCommon.toSQLstr(Left(fortnoxCustomer.OrganisationNumber, 15))) & "', " &
+                              "str_assigner = " & "'" & CStr(MelroroCommon.toSQLstr(Left(fortnoxCustomer.Name, 50))) & "', " &
+                              "str_invoice_name = " & "'" & CStr(MelroroCommon.toSQLstr(Left(fortnoxCustomer.YourReference, 100))) & "', " & ' contact person
+                              "str_invoice_address1 = " & "'" & CStr(MelroroCommon.toSQLstr(Left(fortnoxCustomer.Address1, 50))) & "', " &
+                              "str_invoice_address2 = " & "'" & CStr(MelroroCommon.toSQLstr(Left(fortnoxCustomer.Address2, 50))) & "', " &
+                              "str_invoice_postcode = " & "'" & CStr(MelroroCommon.toSQLstr(Left(fortnoxCustomer.ZipCode, 20))) & "', " &
+                              "str_invoice_city = " & "'" & CStr(MelroroCommon.toSQLstr(Left(fortnoxCustomer.City, 50))) & "', " &
+                              "str_invoice_phone = " & "'" & CStr(MelroroCommon.toSQLstr(Left(fortnoxCustomer.Phone1, 50))) & "', " &
+                              "str_pricelist = " & "'" & CStr(MelroroCommon.toSQLstr(Left(fortnoxCustomer.PriceList, 50))) & "', " & ' sista pris från faktura
+                              "str_invoice_fax = " & "'" & CStr(MelroroCommon.toSQLstr(Left(fortnoxCustomer.Fax, 50))) & "', " &
+                              "str_invoice_mobile = " & "'" & CStr(MelroroCommon.toSQLstr(Left(fortnoxCustomer.Phone2, 50))) & "', " &
+                              "str_invoice_email = " & "'" & CStr(MelroroCommon.toSQLstr(Left(fortnoxCustomer.EmailInvoice, 80))) & "', " &
+                              "str_paycond = " & "'" & CStr(MelroroCommon.toSQLstr(Left(fortnoxCustomer.TermsOfPayment, 50))) & "', " &
                               "int_buildservice = " & "'" & MelroroCommon.toSQLint(intBuildingService) & "', " &
                               "int_inactive = " & IIf(fortnoxCustomer.Active = "true", 0, 1) & " " & ' negerat eftersom Active = true = aktiv
-                              "where str_no = " & "'" & Left(CStr(MelroroCommon.toSQLstr(fortnoxCustomer.CustomerNumber)), 50) & "' " &
+                              "where str_no = " & "'" & CStr(MelroroCommon.toSQLstr(Left(fortnoxCustomer.CustomerNumber, 50))) & "' " &
                               "and int_company = " & "'" & MelroroCommon.toSQLint(MelroroCommon.rs1("int_company")) & "'"
 
                         cmd = New SqlCommand(sql, MelroroCommon.conn2)
@@ -95,22 +96,22 @@ Partial Module MelroroFortnox3
                     If intUpdated = 0 Then
                         sql = "INSERT INTO imported_customer (int_company, str_no, str_corporateno, str_assigner, str_invoice_name, str_invoice_address1, str_invoice_address2, str_invoice_postcode, str_invoice_city, str_invoice_phone, str_pricelist, str_invoice_fax, str_invoice_mobile, str_invoice_email, int_buildservice, int_inactive, str_paycond) values (" &
                             "'" & MelroroCommon.toSQLint(MelroroCommon.rs1("int_company")) & "', " &
-                            "'" & Left(CStr(MelroroCommon.toSQLstr(fortnoxCustomer.CustomerNumber)), 50) & "', " &
-                            "'" & Left(CStr(MelroroCommon.toSQLstr(fortnoxCustomer.OrganisationNumber)), 15) & "', " &
-                            "'" & Left(CStr(MelroroCommon.toSQLstr(fortnoxCustomer.Name)), 50) & "', " &
-                            "'" & Left(CStr(MelroroCommon.toSQLstr(fortnoxCustomer.YourReference)), 100) & "', " & ' contact person
-                            "'" & Left(CStr(MelroroCommon.toSQLstr(fortnoxCustomer.Address1)), 50) & "', " &
-                            "'" & Left(CStr(MelroroCommon.toSQLstr(fortnoxCustomer.Address2)), 50) & "', " &
-                            "'" & Left(CStr(MelroroCommon.toSQLstr(fortnoxCustomer.ZipCode)), 20) & "', " &
-                            "'" & Left(CStr(MelroroCommon.toSQLstr(fortnoxCustomer.City)), 50) & "', " &
-                            "'" & Left(CStr(MelroroCommon.toSQLstr(fortnoxCustomer.Phone1)), 50) & "', " &
-                            "'" & Left(CStr(MelroroCommon.toSQLstr(fortnoxCustomer.PriceList)), 50) & "', " & 'last price on invoice
-                            "'" & Left(CStr(MelroroCommon.toSQLstr(fortnoxCustomer.Fax)), 50) & "', " &
-                            "'" & Left(CStr(MelroroCommon.toSQLstr(fortnoxCustomer.Phone2)), 50) & "', " &
-                            "'" & Left(CStr(MelroroCommon.toSQLstr(fortnoxCustomer.EmailInvoice)), 80) & "', " &
+                            "'" & CStr(MelroroCommon.toSQLstr(Left(fortnoxCustomer.CustomerNumber, 50))) & "', " &
+                            "'" & CStr(MelroroCommon.toSQLstr(Left(fortnoxCustomer.OrganisationNumber, 15))) & "', " &
+                            "'" & CStr(MelroroCommon.toSQLstr(Left(fortnoxCustomer.Name, 50))) & "', " &
+                            "'" & CStr(MelroroCommon.toSQLstr(Left(fortnoxCustomer.YourReference, 100))) & "', " & ' contact person
+                            "'" & CStr(MelroroCommon.toSQLstr(Left(fortnoxCustomer.Address1, 50))) & "', " &
+                            "'" & CStr(MelroroCommon.toSQLstr(Left(fortnoxCustomer.Address2, 50))) & "', " &
+                            "'" & CStr(MelroroCommon.toSQLstr(Left(fortnoxCustomer.ZipCode, 20))) & "', " &
+                            "'" & CStr(MelroroCommon.toSQLstr(Left(fortnoxCustomer.City, 50))) & "', " &
+                            "'" & CStr(MelroroCommon.toSQLstr(Left(fortnoxCustomer.Phone1, 50))) & "', " &
+                            "'" & CStr(MelroroCommon.toSQLstr(Left(fortnoxCustomer.PriceList, 50))) & "', " & 'last price on invoice
+                            "'" & CStr(MelroroCommon.toSQLstr(Left(fortnoxCustomer.Fax, 50))) & "', " &
+                            "'" & CStr(MelroroCommon.toSQLstr(Left(fortnoxCustomer.Phone2, 50))) & "', " &
+                            "'" & CStr(MelroroCommon.toSQLstr(Left(fortnoxCustomer.EmailInvoice, 80))) & "', " &
                             "'" & MelroroCommon.toSQLint(intBuildingService) & "', " &
                             IIf(fortnoxCustomer.Active = "true", 0, 1) & ", " & 'negated because fortnox Active = true => active
-                            "'" & Left(CStr(MelroroCommon.toSQLstr(fortnoxCustomer.TermsOfPayment)), 50) & "')" 'paycondition
+                            "'" & CStr(MelroroCommon.toSQLstr(Left(fortnoxCustomer.TermsOfPayment, 50))) & "')" 'paycondition
                         cmd = New SqlCommand(sql, MelroroCommon.conn2)
                         intUpdated = cmd.ExecuteNonQuery
                     End If

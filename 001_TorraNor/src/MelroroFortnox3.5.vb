@@ -57,7 +57,7 @@ Partial Module MelroroFortnox3
 
             For Each invoiceSubSet In invoices.InvoiceSubset
                 ' Any exception in this block, including the wrapped summation errors, is caught
-                ' by the empty handler below. The invoice is then skipped without a log entry.
+                ' by the handler below. The invoice is then logged and skipped.
                 Try
                     ' The list entry lacks rows, so the full invoice is fetched. An error here
                     ' skips only this invoice.
@@ -75,23 +75,24 @@ Partial Module MelroroFortnox3
                     Dim subs As New Dictionary(Of String, Dictionary(Of String, Double))
                     Try
                         For Each iF3row In iF3inv.InvoiceRows
+                            Dim rowProject As String = If(iF3row.Project, "")
                             ' And binds tighter than Or, so a row counts when it has a non-empty
                             ' project or a non-zero total. Both operands are always evaluated, so
                             ' the Total parse runs for every row.
                             If iF3row.Project <> "" And iF3row.Project IsNot Nothing Or Math.Abs(Double.Parse(Replace(iF3row.Total, ".", ","))) > 0 Then
-                                If Not subs.ContainsKey(iF3row.Project) Then
+                                If Not subs.ContainsKey(rowProject) Then
                                     Try
                                         ' Rows are grouped by project. "vat" is the VAT percent
                                         ' applied to the row total, e.g. total 1000 at VAT 25
                                         ' gives 250.
-                                        subs.Add(iF3row.Project, New Dictionary(Of String, Double) From {{"sum", Double.Parse(Replace(iF3row.Total, ".", ","))}, {"vat", Double.Parse(Replace(iF3row.VAT, ".", ",")) / 100 * Double.Parse(Replace(iF3row.Total, ".", ","))}})
+                                        subs.Add(rowProject, New Dictionary(Of String, Double) From {{"sum", Double.Parse(Replace(iF3row.Total, ".", ","))}, {"vat", Double.Parse(Replace(iF3row.VAT, ".", ",")) / 100 * Double.Parse(Replace(iF3row.Total, ".", ","))}})
                                     Catch ex As Exception
                                         Throw New Exception("Summation initiation error", ex)
                                     End Try
                                 Else
                                     Try
-                                        subs(iF3row.Project)("sum") = subs(iF3row.Project)("sum") + Double.Parse(Replace(iF3row.Total, ".", ","))
-                                        subs(iF3row.Project)("vat") = subs(iF3row.Project)("vat") + Double.Parse(Replace(iF3row.VAT, ".", ",")) / 100 * Double.Parse(Replace(iF3row.Total, ".", ","))
+                                        subs(rowProject)("sum") = subs(rowProject)("sum") + Double.Parse(Replace(iF3row.Total, ".", ","))
+                                        subs(rowProject)("vat") = subs(rowProject)("vat") + Double.Parse(Replace(iF3row.VAT, ".", ",")) / 100 * Double.Parse(Replace(iF3row.Total, ".", ","))
                                     Catch ex As Exception
                                         Throw New Exception("Summation error", ex)
                                     End Try
@@ -239,6 +240,7 @@ Partial Module MelroroFortnox3
                         Next
                     End If
                 Catch ex As Exception
+                    log(String.Format("Error on import of invoice with DocumentNumber {0}: {1}", invoiceSubSet.DocumentNumber, ex.ToString))
                 End Try
                 i = i + 1
 
@@ -298,6 +300,10 @@ Partial Module MelroroFortnox3
 
             For Each supInvPaySubSet In supplierInvoicePayments.SupplierInvoicePaymentSubset
                 Dim supInvPay As FortnoxAPILibrary.SupplierInvoicePayment = iF3.Get(supInvPaySubSet.Number)
+                If iF3.HasError Then
+                    log(String.Format("Fortnox Error on import of supplier invoice payment with Number {0}: {1}", supInvPaySubSet.Number, iF3.Error.Message))
+                    Continue For
+                End If
                 ' An empty amount gives Nothing, which a Double holds as 0, so it is stored as 0.
                 ' Otherwise "1500.25" becomes 1500.25 on a comma-decimal system.
                 Dim amountCurrency As Double = If(supInvPay.AmountCurrency = "", Nothing, CDbl(Replace(supInvPay.AmountCurrency, ".", ",")))
@@ -399,6 +405,10 @@ Partial Module MelroroFortnox3
 
             For Each invPayment In invoicePayments.InvoicePaymentSubset
                 Dim invPay As FortnoxAPILibrary.InvoicePayment = iF3.Get(invPayment.Number)
+                If iF3.HasError Then
+                    log(String.Format("Fortnox Error on import of invoice payment with Number {0}: {1}", invPayment.Number, iF3.Error.Message))
+                    Continue For
+                End If
                 ' An empty amount is stored as 0; otherwise the point is replaced by a comma
                 ' before conversion.
                 Dim amountCurrency As Double = If(invPay.AmountCurrency = "", Nothing, CDbl(Replace(invPay.AmountCurrency, ".", ",")))

@@ -37,6 +37,10 @@ Partial Module MelroroFortnox3
                 ' Find returns subsets only. Each item costs one more request, so a page of 100
                 ' items makes 101 calls.
                 Dim project As FortnoxAPILibrary.Project = connector.Get(item.ProjectNumber)
+                If connector.HasError Then
+                    log(String.Format("Fortnox Error on project import: {0} project item: {1}", connector.Error.Message, item.ProjectNumber.ToString))
+                    Continue For
+                End If
                 Dim isClosed As Integer = 0
                 ' Only COMPLETED marks the project closed. Every other status stores 0.
                 If project.Status = FortnoxAPILibrary.Connectors.ProjectConnector.Status.COMPLETED Then

@@ -61,25 +61,25 @@ Partial Module MelroroFortnox3
                 'edit
                 If int_status <> 2 Then
                     sql = "update imported_supplier set " &
-                        "str_organisation_number = '" & Left(toSQLstr(supplier.OrganisationNumber), 14) & "', " & _
-                        "str_bgiro = '" & Left(toSQLstr(supplier.BG), 34) & "', " & _
-                        "str_pgiro = '" & Left(toSQLstr(supplier.PG), 13) & "', " & _
-                        "str_telephone = '" & Left(toSQLstr(supplier.Phone1), 255) & "', " & _
-                        "str_telephone2 = '" & Left(toSQLstr(supplier.Phone2), 255) & "', " & _
-                        "str_name = '" & Left(toSQLstr(supplier.Name), 50) & "', " & _
-                        "str_our_customer_number = '" & Left(toSQLstr(supplier.OurCustomerNumber), 20) & "', " & _
-                        "str_mailing_address = '" & Left(toSQLstr(supplier.Address1), 35) & "', " & _
-                        "str_mailing_address2 = '" & Left(toSQLstr(supplier.Address2), 35) & "', " & _
-                        "str_zipcode = '" & Left(toSQLstr(supplier.ZipCode), 12) & "', " & _
-                        "str_city = '" & Left(toSQLstr(supplier.City), 24) & "', " & _
-                        "str_code_of_terms_of_payment = '" & Left(toSQLstr(supplier.TermsOfPayment), 8) & "', " & _
+                        "str_organisation_number = '" & toSQLstr(Left(supplier.OrganisationNumber, 14)) & "', " & _
+                        "str_bgiro = '" & toSQLstr(Left(supplier.BG, 34)) & "', " & _
+                        "str_pgiro = '" & toSQLstr(Left(supplier.PG, 13)) & "', " & _
+                        "str_telephone = '" & toSQLstr(Left(supplier.Phone1, 255)) & "', " & _
+                        "str_telephone2 = '" & toSQLstr(Left(supplier.Phone2, 255)) & "', " & _
+                        "str_name = '" & toSQLstr(Left(supplier.Name, 50)) & "', " & _
+                        "str_our_customer_number = '" & toSQLstr(Left(supplier.OurCustomerNumber, 20)) & "', " & _
+                        "str_mailing_address = '" & toSQLstr(Left(supplier.Address1, 35)) & "', " & _
+                        "str_mailing_address2 = '" & toSQLstr(Left(supplier.Address2, 35)) & "', " & _
+                        "str_zipcode = '" & toSQLstr(Left(supplier.ZipCode, 12)) & "', " & _
+                        "str_city = '" & toSQLstr(Left(supplier.City, 24)) & "', " & _
+                        "str_code_of_terms_of_payment = '" & toSQLstr(Left(supplier.TermsOfPayment, 8)) & "', " & _
                         "int_ocr_supplier = '" & "" & "', " & _
                         "str_document = '" & "" & "', " & _
-                        "str_www = '" & Left(toSQLstr(supplier.WWW), 160) & "', " & _
-                        "str_email = '" & Left(toSQLstr(supplier.Email), 70) & "', " & _
-                        "str_preacct = '" & Left(toSQLstr(supplier.PreDefinedAccount), 6) & "', " & _
+                        "str_www = '" & toSQLstr(Left(supplier.WWW, 160)) & "', " & _
+                        "str_email = '" & toSQLstr(Left(supplier.Email, 70)) & "', " & _
+                        "str_preacct = '" & toSQLstr(Left(supplier.PreDefinedAccount, 6)) & "', " & _
                         "int_inactive = " & IIf(supplier.Active = "true", 0, 1) & " " & _
-                        "where str_number = '" & Left(toSQLstr(supplier.SupplierNumber), 16) & "' " & _
+                        "where str_number = '" & toSQLstr(Left(supplier.SupplierNumber, 16)) & "' " & _
                         "and int_company = '" & toSQLint(rs1("int_company")) & "'"
 
                     query = New SqlCommand(sql, conn2)
@@ -93,10 +93,10 @@ Partial Module MelroroFortnox3
                         "str_telephone, str_telephone2, str_name, str_our_customer_number, str_mailing_address, " & _
                         "str_mailing_address2, str_zipcode, str_city, str_code_of_terms_of_payment, int_ocr_supplier, " & _
                         "str_document, str_www, str_email, int_company, str_preacct, int_inactive) " & _
-                        "values ('" & Left(toSQLstr(supplier.SupplierNumber), 16) & "', '" & Left(toSQLstr(supplier.OrganisationNumber), 14) & "', '" & Left(toSQLstr(supplier.BG), 34) & "', '" & Left(toSQLstr(supplier.PG), 13) & "', '" &
-                        Left(toSQLstr(supplier.Phone1), 255) & "', '" & Left(toSQLstr(supplier.Phone2), 255) & "', '" & Left(toSQLstr(supplier.Name), 50) & "', '" & Left(toSQLstr(supplier.OurCustomerNumber), 20) & "', '" & Left(toSQLstr(supplier.Address1), 35) & "', '" &
-                        Left(toSQLstr(supplier.Address2), 35) & "', '" & Left(toSQLstr(supplier.ZipCode), 12) & "', '" & Left(toSQLstr(supplier.City), 24) & "', '" & Left(toSQLstr(supplier.TermsOfPayment), 8) & "', '" & "" & "', '" &
-                        "" & "', '" & Left(toSQLstr(supplier.WWW), 160) & "', '" & Left(toSQLstr(supplier.Email), 70) & "', '" & rs1("int_company") & "', '" & Left(toSQLstr(supplier.PreDefinedAccount), 6) & "', " & IIf(supplier.Active = "true", 0, 1) & ")"
+                        "values ('" & toSQLstr(Left(supplier.SupplierNumber, 16)) & "', '" & toSQLstr(Left(supplier.OrganisationNumber, 14)) & "', '" & toSQLstr(Left(supplier.BG, 34)) & "', '" & toSQLstr(Left(supplier.PG, 13)) & "', '" &
+                        toSQLstr(Left(supplier.Phone1, 255)) & "', '" & toSQLstr(Left(supplier.Phone2, 255)) & "', '" & toSQLstr(Left(supplier.Name, 50)) & "', '" & toSQLstr(Left(supplier.OurCustomerNumber, 20)) & "', '" & toSQLstr(Left(supplier.Address1, 35)) & "', '" &
+                        toSQLstr(Left(supplier.Address2, 35)) & "', '" & toSQLstr(Left(supplier.ZipCode, 12)) & "', '" & toSQLstr(Left(supplier.City, 24)) & "', '" & toSQLstr(Left(supplier.TermsOfPayment, 8)) & "', '" & "" & "', '" &
+                        "" & "', '" & toSQLstr(Left(supplier.WWW, 160)) & "', '" & toSQLstr(Left(supplier.Email, 70)) & "', '" & rs1("int_company") & "', '" & toSQLstr(Left(supplier.PreDefinedAccount, 6)) & "', " & IIf(supplier.Active = "true", 0, 1) & ")"
 
                     query = New SqlCommand(sql, conn2)
                     updatedRows = query.ExecuteNonQuery()

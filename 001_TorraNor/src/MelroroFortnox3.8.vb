@@ -29,6 +29,10 @@ Partial Module MelroroFortnox3
         financialYearConnector.SortOrder = IIf(strModifiedFilter, SqlClient.SortOrder.Descending, SqlClient.SortOrder.Ascending)
 
         Dim financialYears As FinancialYears = financialYearConnector.Find()
+        If (financialYearConnector.HasError) Then
+            log("ERROR externalSyncImportFortnox3Voucher: " & financialYearConnector.Error.Message)
+            Exit Sub
+        End If
 
         Dim intFinancialYearCounter As Integer = 0
         Dim i As Integer = 0
@@ -342,10 +346,10 @@ Partial Module MelroroFortnox3
                 priceItems = priceConnector.Find()
             Catch ex As System.IO.IOException
                 log(ex.Message)
-                Continue Do
+                Exit Do
             Catch notify As System.Net.WebException
                 log(notify.Message)
-                Continue Do
+                Exit Do
             End Try
 
             If (priceConnector.HasError) Then
@@ -394,7 +398,7 @@ Partial Module MelroroFortnox3
                         query = New SqlClient.SqlCommand(sql, conn2)
                         query.Parameters.AddWithValue("@dec_price", Left(toSQLdec(priceItem.PriceValue), 20))
                         query.Parameters.AddWithValue("@str_no", SqlTextValue(priceItem.ArticleNumber, 20))
-                        query.Parameters.AddWithValue("@str_pricelist", SqlTextValue(priceItem.PriceList))
+                        query.Parameters.AddWithValue("@str_pricelist", SqlTextValue(priceItem.PriceList, 20))
                         query.Parameters.AddWithValue("@int_company", toSQLint(rs1("int_company")))
                         updatedRows = query.ExecuteNonQuery()
 

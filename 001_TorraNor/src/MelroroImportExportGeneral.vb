@@ -27,9 +27,9 @@ Module MelroroImportExportGeneral
                 For Each filename As String In IO.Directory.GetFiles(folderparameter, fileparameter)
 
                     Dim filenamewithoutfolder = IO.Path.GetFileName(filename)
-                    Dim fileextension = Mid(filenamewithoutfolder, InStrRev(filenamewithoutfolder, "."))
+                    Dim fileextension = If(InStrRev(filenamewithoutfolder, ".") > 0, Mid(filenamewithoutfolder, InStrRev(filenamewithoutfolder, ".")), "")
 
-                    Dim reader As New IO.StreamReader(filename, System.Text.Encoding.Default)
+                    Using reader As New IO.StreamReader(filename, System.Text.Encoding.Default)
                     Dim headerline = True
                     While Not reader.EndOfStream
                         Dim line = reader.ReadLine()
@@ -122,6 +122,7 @@ Module MelroroImportExportGeneral
                     End While
 
                     reader.Close()
+                    End Using
 
                     If IO.File.Exists(folderparameter + "processed\" + filenamewithoutfolder) Then
                         IO.File.Move(filename, folderparameter + "processed\" + Left(filenamewithoutfolder, Len(filenamewithoutfolder) - Len(fileextension)) + "-" + Replace(Replace(Replace(Now, ":", ""), "-", ""), " ", "-") + fileextension)
@@ -178,6 +179,7 @@ Module MelroroImportExportGeneral
                                             & IIf(IsDBNull(rs1("str_synckey")), "", "and wv.id > " & toSQLint(rs1("str_synckey"))) & " " _
                                             & "order by wv.id", conn2)
                 rs2 = query.ExecuteReader
+                Try
 
                 While rs2.Read
 
@@ -190,8 +192,9 @@ Module MelroroImportExportGeneral
                     query = New SqlClient.SqlCommand("update external_sync_config set time_sync = getdate(), str_synckey = '" & rs2("int_workorder") & "' where id = " & rs1("id"), conn3)
                     query.ExecuteNonQuery()
                 End While
-
+                Finally
                 rs2.Close()
+                End Try
 
             Catch ex As Exception
                 Try

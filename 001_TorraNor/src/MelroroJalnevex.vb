@@ -100,7 +100,7 @@ Module MelroroJalnevex
                             'This watchdog stuff doesn't seem to work :/
                             syncStatus = False
                             Dim s As Stopwatch = Stopwatch.StartNew
-                            Dim sql2 = "update external_sync set time_executed = getdate(), int_attempts = int_attempts + 1 where id = " & id
+                            Dim sql2 = "update external_sync set time_executed = getdate(), int_attempts = isnull(int_attempts, 0) + 1 where id = " & id
                             query = New SqlCommand(sql2, conn3)
                             query.ExecuteNonQuery()
                             processEntryJalnevex()
@@ -284,14 +284,14 @@ Module MelroroJalnevex
         Public Function ExportSupplierInvoice(data As String, exportFolder As String) As Boolean
             Dim xmlDoc As New Xml.XmlDocument
             xmlDoc.LoadXml("<supplier_invoice>" & data & "</supplier_invoice>")
-            Dim filename = exportFolder & "\supplierinvoice." & rs2("id") & "." & Date.Now.ToString("yyyyMMdd\.hhmmss\.ffff") & ".xml"
+            Dim filename = exportFolder & "\supplierinvoice." & rs2("id") & "." & Date.Now.ToString("yyyyMMdd\.HHmmss\.ffff") & ".xml"
             xmlDoc.Save(filename)
         End Function
 
         Public Function ExportInvoice(data As String, exportFolder As String) As Boolean
             Dim xmlDoc As New Xml.XmlDocument
             xmlDoc.LoadXml("<invoice>" & data & "</invoice>")
-            Dim filename = exportFolder & "\invoice." & rs2("id") & "." & Date.Now.ToString("yyyyMMdd\.hhmmss\.ffff") & ".xml"
+            Dim filename = exportFolder & "\invoice." & rs2("id") & "." & Date.Now.ToString("yyyyMMdd\.HHmmss\.ffff") & ".xml"
             xmlDoc.Save(filename)
         End Function
 

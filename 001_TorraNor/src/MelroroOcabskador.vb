@@ -124,7 +124,9 @@ Module MelroroOcabskador
                 ' Files are exported only if the project exists for int_company; otherwise neither
                 ' the files nor the subfolders are visited. The check repeats at every depth,
                 ' using the second segment.
-                Dim rs2 As SqlClient.SqlDataReader = New SqlClient.SqlCommand("select id from projectview with(nolock) where int_company = " & int_company & " and str_project = '" & toSQLint(spath(1)) & "'", conn3).ExecuteReader
+                Dim cmdp As New SqlClient.SqlCommand("select id from projectview with(nolock) where int_company = " & int_company & " and str_project = @str_project", conn3)
+                cmdp.Parameters.AddWithValue("@str_project", spath(1) & "")
+                Dim rs2 As SqlClient.SqlDataReader = cmdp.ExecuteReader
                 export = rs2.Read
                 rs2.Close()
                 str_project = spath(1)
@@ -179,20 +181,21 @@ Module MelroroOcabskador
                     Select Case name
                         Case "order" 'Workorder
                             Dim i As Integer = 1
-                            ' i changes only when rs.Read returns False, so this writes every
-                            ' remaining row of rs, starting with the current one, and leaves rs
-                            ' exhausted. A projectsperfile below 1 writes no order at all.
+                            ' Writes up to projectsperfile rows of rs, starting with the current
+                            ' one, and leaves rs on the last row written. A projectsperfile below
+                            ' 1 writes no order at all.
                             While i <= sync_ocabskador_projectsperfile
                                 str = str & _
                                     Left("			", indent) & "<" & name & ">" & vbNewLine & _
                                     ocabskadorXMLTree(item.childnodes, indent2, path2, rs, sync_ocabskador_fieldmapping, sync_ocabskador_projectsperfile) & _
                                     Left("			", indent) & "</" & name & ">" & vbNewLine
-                                ' Reading here consumes the caller's reader, so the caller's While
-                                ' loop finds no further rows and every project of the run goes
-                                ' into one file. Template fields after this element read an
-                                ' exhausted reader and come out empty, because
+                                ' Reading here advances the caller's reader only when another
+                                ' order is to be written, so the caller's While loop continues
+                                ' with the next unwritten row. If the reader runs out, template
+                                ' fields after this element come out empty, because
                                 ' ocabskadorfieldvalue swallows the error.
-                                If rs.Read = False Then
+                                i = i + 1
+                                If i <= sync_ocabskador_projectsperfile AndAlso rs.Read = False Then
                                     i = sync_ocabskador_projectsperfile + 1
                                 End If
                             End While

@@ -70,6 +70,11 @@ Module MelroroPdfMerge
 
             Catch ex As Exception
                 log("Error pdfmerge: " & ex.Message)
+                ' A failed merge leaves no "_out_temp" behind, so the batch is tried again on a later pass.
+                Try
+                    If dirOutMerge <> "" AndAlso Directory.Exists(dirOutMerge) Then Directory.Delete(dirOutMerge, True)
+                Catch
+                End Try
                 log("in folder: " & dirIn)
                 log("out folder: " & dirOut)
             End Try
@@ -82,15 +87,19 @@ Module MelroroPdfMerge
 
     Sub MergeFiles(ByVal destinationFile As String, ByVal sourceFiles As String())
 
+        Dim reader As PdfReader = Nothing
+        Dim output As FileStream = Nothing
+
         Try
             Dim f As Integer = 0
 
-            ' An empty batch throws here; MergeFiles logs the error without rethrowing.
-            Dim reader As PdfReader = New PdfReader(sourceFiles(f))
+            ' An empty batch throws here; MergeFiles logs the error and rethrows it.
+            reader = New PdfReader(sourceFiles(f))
             Dim n As Integer = reader.NumberOfPages
 
             Dim document As Document = New Document(reader.GetPageSizeWithRotation(1))
-            Dim writer As PdfWriter = PdfWriter.GetInstance(document, New FileStream(destinationFile, FileMode.Create))
+            output = New FileStream(destinationFile, FileMode.Create)
+            Dim writer As PdfWriter = PdfWriter.GetInstance(document, output)
 
             document.Open()
 
@@ -125,6 +134,8 @@ Module MelroroPdfMerge
 
                 ' The last reader stays open for disposal below.
                 If f < sourceFiles.Length Then
+                    writer.FreeReader(reader)
+                    reader.Close()
                     reader = New PdfReader(sourceFiles(f))
                     n = reader.NumberOfPages
                 End If
@@ -138,6 +149,9 @@ Module MelroroPdfMerge
 
         Catch ex As Exception
             log(ex.Message)
+            If reader IsNot Nothing Then reader.Close()
+            If output IsNot Nothing Then output.Close()
+            Throw
         End Try
 
 

@@ -275,7 +275,7 @@ Module MelroroPriceImport
 
 							Dim fields2() As String = line2.Split(New Char() {";"})
 
-							If fields2(0) = g Then
+							If fields2.Length > 1 AndAlso fields2(0) = g Then
 								articletypecash(g) = fields2(1)
 							End If
 						End If
@@ -378,7 +378,7 @@ Module MelroroPriceImport
 
 		scandmatfile = File.ReadAllLines(discountfile, Encoding.Default).ToList
 
-		Dim materialClasses = String.Join(", ", scandmatfile.Select(Function(line) Mid(line, 25, 3)).ToArray)
+		Dim materialClasses = String.Join(", ", scandmatfile.Select(Function(line) Mid(line, 19, 6).Trim).ToArray)
 
 		log($"Discount materialklasser: {materialClasses}")
 
@@ -574,6 +574,7 @@ Module MelroroPriceImport
 			UpdateSyncTime(rs1("id"))
 
 		Next
+		UpdateSyncStatistics(total, counter, rs1("id"))
 
 	End Sub
 
@@ -733,7 +734,7 @@ Module MelroroPriceImport
 				Dim price As Double = Replace(fields(5), ".", "")
 
 				' Sales price is the list price plus the markup: 100 with "25" gives 125.00.
-				Dim _newprice As Double = Math.Round(CDbl(fields(5)) * (1 + CDbl(extrapercent) / 100), 2)
+				Dim _newprice As Double = Math.Round(price * (1 + If(extrapercent = "", 0D, CDbl(extrapercent)) / 100), 2)
 
 				If Not artnr = "" Then
 
@@ -1351,7 +1352,7 @@ Module MelroroPriceImport
 							If Not Trim(line2) = "" Then
 								' In discount lines, columns 1-6 hold the discount group and
 								' columns 40-43 the percent.
-								Dim discountGroup = Mid(line2, 1, 6)
+								Dim discountGroup = Trim(Mid(line2, 1, 6))
 								Dim discountPercent As Double = Replace(Mid(line2, 40, 4), ".", ",")
 								If discountGroup = purchaseArt Then
 									articletypecash(purchaseArt) = discountPercent
@@ -1455,7 +1456,7 @@ Module MelroroPriceImport
 						If Not colCoords.Keys.Any(Function(x) x = col) Then
 							importLine.Add(col, String.Empty)
 						Else
-							importLine.Add(col, worksheet.Cells(i, colCoords(col).Value, i, colCoords(col).Value).Value.ToString)
+							importLine.Add(col, If(worksheet.Cells(i, colCoords(col).Value, i, colCoords(col).Value).Value?.ToString, String.Empty))
 						End If
 					Next
 					importLines.Add(importLine)
@@ -1549,6 +1550,7 @@ Module MelroroPriceImport
 			For i = 1 To pricelines.Count - 1
 				Dim importLine As New Dictionary(Of String, String)
 				Dim row As String() = pricelines(i).Split(";"c)
+				If keyValue.Values.Any(Function(x) x.Value >= row.Length) Then Continue For
 
 				For Each col In importColumns
 					If Not keyValue.Keys.Any(Function(x) x = col) Then
@@ -1561,8 +1563,8 @@ Module MelroroPriceImport
 				importLines.Add(importLine)
 			Next
 		Catch ex As Exception
-			' A row shorter than a mapped column index throws, and the import then ends before any
-			' article is written.
+			' A row shorter than a mapped column index is skipped. Any other failure here ends the
+			' import before any article is written.
 			Return
 		End Try
 
@@ -1643,8 +1645,8 @@ Module MelroroPriceImport
 	''' Looks the article up by prefix plus article number within the supplier. When no row matches,
 	''' ExecuteScalar returns Nothing, which converts to 0, so articleExists becomes False. This
 	''' opens conn and leaves it open, because AddArticle and UpdateArticle run on that open
-	''' connection and the caller closes it afterwards. On an error the failure is logged and
-	''' articleExists is not set here.
+	''' connection and the caller closes it afterwards. On an error the failure is logged, conn is
+	''' closed, articleExists is False and 0 is returned.
 	''' </summary>
 	Private Function GetArticleId(artnr As String, articleNumberPrefix As String, articleSupplierValue As Object, articleId As Integer, ByRef articleExists As Boolean) As Integer
 		Try
@@ -1660,6 +1662,9 @@ Module MelroroPriceImport
 			articleExists = articleId <> 0
 		Catch ex As System.Exception
 			log("search article")
+			articleId = 0
+			articleExists = False
+			conn.Close()
 		End Try
 
 		Return articleId

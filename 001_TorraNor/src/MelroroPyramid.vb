@@ -83,12 +83,15 @@ Module MelroroPyramid
 
                         ' Request file
                         Try
+                            ftpResponse = Nothing
                             ftpResponse = DirectCast(ftpWebRequestGet.GetResponse(), FtpWebResponse)
                         Catch e As Exception
                             If ftpResponse IsNot Nothing Then
                                 ftpResponse.Close()
                             End If
                             MelroroCommon.log("FTPdownload error - FtpWebResponse: " & e.Message)
+                            localFileStream.Close()
+                            Continue While
                         End Try
 
                         ' Open a stream
@@ -99,6 +102,9 @@ Module MelroroPyramid
                                 ftpStream.Close()
                             End If
                             MelroroCommon.log("FTPdownload error - ftpStream: " & e.Message)
+                            ftpResponse.Close()
+                            localFileStream.Close()
+                            Continue While
                         End Try
 
                         Dim fileSize As Long = ftpResponse.ContentLength
@@ -116,6 +122,7 @@ Module MelroroPyramid
                                 End While
                             Catch e As Exception
                                 MelroroCommon.log("FTPdownload error - buffer reader: " & e.Message)
+                                Continue While
                             End Try
                         Finally
                             ftpStream.Close()
@@ -132,6 +139,7 @@ Module MelroroPyramid
                             IO.File.Move(TEMP_FOLDER & filename, DOWNLOAD_FOLDER & "pyramid\" & filename)
                         Catch e As Exception
                             MelroroCommon.log("FTPdownload error - Move the file: " & e.Message)
+                            Continue While
                         End Try
 
                         ' Move the file to processed...
@@ -181,6 +189,7 @@ Module MelroroPyramid
                     MelroroCommon.log("FTPdownload error - close response object: " & e1.Message)
                 End Try
             End If
+            Return False
         End Try
 
         Return True
@@ -232,6 +241,7 @@ Module MelroroPyramid
 
                 If Not Left(res, 3) = "250" Then
                     MelroroCommon.log("FTP rename " & path & ": " & res)
+                    Continue For
                 End If
 
             Loop
@@ -307,6 +317,7 @@ Module MelroroPyramid
                 Dim si = Nothing
 
                 ' Read every line
+                Try
                 While rs2.Read()
 
                     ' If we need a new file
@@ -359,10 +370,13 @@ Module MelroroPyramid
                     ).ExecuteReader
 
                     ' Write CB lines to current stream
-                    While rs3.Read()
-                        si.WriteLine(pad(pad("21" & IIf(IsDBNull(rs3("str_account_number")), "", rs3("str_account_number")), 8) & padcurrency(IIf(IsDBNull(rs3("dec_amount")), "0", rs3("dec_amount")), 12) & pad(IIf(IsDBNull(rs3("str_project")), "", rs3("str_project")), 8) & pad(IIf(IsDBNull(rs3("str_profit_centre")), "", rs3("str_profit_centre")), 4), 125))
-                    End While
-                    rs3.Close()
+                    Try
+                        While rs3.Read()
+                            si.WriteLine(pad(pad("21" & IIf(IsDBNull(rs3("str_account_number")), "", rs3("str_account_number")), 8) & padcurrency(IIf(IsDBNull(rs3("dec_amount")), "0", rs3("dec_amount")), 12) & pad(IIf(IsDBNull(rs3("str_project")), "", rs3("str_project")), 8) & pad(IIf(IsDBNull(rs3("str_profit_centre")), "", rs3("str_profit_centre")), 4), 125))
+                        End While
+                    Finally
+                        rs3.Close()
+                    End Try
 
                     ' Fix timestamp
                     time_sync = rs2("time_sync")
@@ -378,6 +392,10 @@ Module MelroroPyramid
                     si.Close()
                     System.IO.File.Move(TEMP_FOLDER & filename, UPLOAD_FOLDER & "pyramid\" & filename)
                 End If
+                Finally
+                    If Not rs2.IsClosed Then rs2.Close()
+                    If si IsNot Nothing Then si.Close()
+                End Try
 
                 ' Upload the file to ftp server
                 PyramidFTPUpload(rs1("id"), sync_pyramid_ftp_hostname, sync_pyramid_ftp_username, sync_pyramid_ftp_password, sync_pyramid_ftp_folder_in)
@@ -411,6 +429,7 @@ Module MelroroPyramid
 
                                 ' Collect data from line
                                 Dim data() As String = Reader.ReadLine.Split("|")
+                                If data.Length < 8 Then Continue While
 
                                 ' Run query
                                 Dim rs2 As SqlClient.SqlDataReader = New SqlClient.SqlCommand(
@@ -526,6 +545,7 @@ Module MelroroPyramid
 
                                 ' Collect data from line
                                 Dim data() As String = Reader.ReadLine.Split("|")
+                                If data.Length < 3 Then Continue While
 
                                 ' Run query
                                 Dim rs2 As SqlClient.SqlDataReader = New SqlClient.SqlCommand(
@@ -773,6 +793,7 @@ Module MelroroPyramid
 
                                 ' Collect data from line
                                 Dim data() As String = Reader.ReadLine.Split("|")
+                                If data.Length < 3 Then Continue While
 
                                 ' Run query
                                 Dim rs2 As SqlClient.SqlDataReader = New SqlClient.SqlCommand(
@@ -892,6 +913,7 @@ Module MelroroPyramid
 
                                 ' Collect data from line
                                 Dim data() As String = Reader.ReadLine.Split("|")
+                                If data.Length < 3 Then Continue While
 
                                 ' Run query
                                 query = New SqlClient.SqlCommand(

@@ -39,7 +39,7 @@ Module MelroroReport
                             t.Start()
                             ' The count goes up after Start, so a worker's first log line may show
                             ' the count before its own slot is added.
-                            activeWorkers += 1
+                            System.Threading.Interlocked.Increment(activeWorkers)
 
                         End If
                         ' The reader must be closed before the next ExecuteReader on this
@@ -116,7 +116,7 @@ Module MelroroReport
                     {"<nästa tisdag>", DateAdd("d", -(((Weekday(Date.Today, FirstDayOfWeek.Sunday) + 3) Mod 7) + 1 - 7), Date.Today)},
                     {"<nästa onsdag>", DateAdd("d", -(((Weekday(Date.Today, FirstDayOfWeek.Sunday) + 2) Mod 7) + 1 - 7), Date.Today)},
                     {"<nästa torsdag>", DateAdd("d", -(((Weekday(Date.Today, FirstDayOfWeek.Sunday) + 1) Mod 7) + 1 - 7), Date.Today)},
-                    {"<nästa fredag>", DateAdd("d", -((Weekday(Date.Today, FirstDayOfWeek.Sunday) Mod 7) + 1 - 14), Date.Today)},
+                    {"<nästa fredag>", DateAdd("d", -((Weekday(Date.Today, FirstDayOfWeek.Sunday) Mod 7) + 1 - 7), Date.Today)},
                     {"<nästa lördag>", DateAdd("d", -(((Weekday(Date.Today, FirstDayOfWeek.Sunday) + 6) Mod 7) + 1 - 7), Date.Today)},
                     {"<nästa söndag>", DateAdd("d", -(((Weekday(Date.Today, FirstDayOfWeek.Sunday) + 5) Mod 7) + 1 - 7), Date.Today)},
                     {"<måndag förrförra veckan>", DateAdd("d", -(((Weekday(Date.Today, FirstDayOfWeek.Sunday) + 5) Mod 7)) - 14, Date.Today)},
@@ -132,15 +132,15 @@ Module MelroroReport
                     {"<fredag nästa vecka>", DateAdd("d", -(((Weekday(Date.Today, FirstDayOfWeek.Sunday) + 5) Mod 7)) + 4 + 7, Date.Today)},
                     {"<söndag nästa vecka>", DateAdd("d", -(((Weekday(Date.Today, FirstDayOfWeek.Sunday) + 5) Mod 7)) + 6 + 7, Date.Today)},
                     {"<första dagen förrförrförra månaden>", DateAdd("m", -3, DateAdd("d", 1 - (Day(Date.Today)), Date.Today))},
-                    {"<sista dagen förrförrförra månaden>", DateAdd("d", -(Day(Date.Today)), DateAdd("m", -2, Date.Today))},
+                    {"<sista dagen förrförrförra månaden>", DateAdd("d", -1, DateAdd("m", -2, DateAdd("d", 1 - (Day(Date.Today)), Date.Today)))},
                     {"<första dagen förrförra månaden>", DateAdd("m", -2, DateAdd("d", 1 - (Day(Date.Today)), Date.Today))},
-                    {"<sista dagen förrförra månaden>", DateAdd("d", -(Day(Date.Today)), DateAdd("m", -1, Date.Today))},
+                    {"<sista dagen förrförra månaden>", DateAdd("d", -1, DateAdd("m", -1, DateAdd("d", 1 - (Day(Date.Today)), Date.Today)))},
                     {"<första dagen förra månaden>", DateAdd("m", -1, DateAdd("d", 1 - (Day(Date.Today)), Date.Today))},
                     {"<sista dagen förra månaden>", DateAdd("d", -(Day(Date.Today)), Date.Today)},
                     {"<första dagen denna månad>", DateAdd("d", 1 - (Day(Date.Today)), Date.Today)},
                     {"<sista dagen denna månad>", DateAdd("d", -1, DateAdd("m", 1, DateAdd("d", 1 - (Day(Date.Today)), Date.Today)))},
                     {"<första dagen nästa månad>", DateAdd("m", 1, DateAdd("d", 1 - (Day(Date.Today)), Date.Today))},
-                    {"<sista dagen nästa månad>", DateAdd("d", -(Day(Date.Today)), DateAdd("m", 2, Date.Today))},
+                    {"<sista dagen nästa månad>", DateAdd("d", -1, DateAdd("m", 2, DateAdd("d", 1 - (Day(Date.Today)), Date.Today)))},
                     {"<första dagen förra året>", (Year(Date.Today) - 1) & "-01-01"},
                     {"<sista dagen förra året>", (Year(Date.Today) - 1) & "-12-31"},
                     {"<första dagen detta år>", (Year(Date.Today)) & "-01-01"},
@@ -237,8 +237,8 @@ Module MelroroReport
 
                     If rsScheduleComplete.Read Then
 
-                        ' Only the worker that finds zero remaining sends the mail request.
-                        If rsScheduleComplete("numincomplete") = 0 Then
+                        ' Only the first worker that finds zero remaining and claims the batch sends the mail request.
+                        If rsScheduleComplete("numincomplete") = 0 AndAlso claimDispatch(myReportScheduleHistoryId) Then
 
                             log("Dispatching int_schedule_history " & myReportScheduleHistoryId)
                             Dim strReply As String = ""
@@ -291,15 +291,19 @@ Module MelroroReport
                 resultFile.WriteLine(ex.ToString)
                 resultFile.Close()
 
+                dispatchIfComplete(connWorker, myReportScheduleHistoryId)
+
+            Finally
+
+                If connWorker.State = ConnectionState.Open Then
+                    connWorker.Close()
+                End If
+
+                ' This frees the slot checked against report_max_workers. It is reached after
+                ' success and after any failure.
+                System.Threading.Interlocked.Decrement(activeWorkers)
+
             End Try
-
-            If connWorker.State = ConnectionState.Open Then
-                connWorker.Close()
-            End If
-
-            ' This frees the slot checked against report_max_workers. It is reached after both
-            ' success and a handled failure.
-            activeWorkers -= 1
 
         Catch exMain As Exception
 
@@ -307,6 +311,33 @@ Module MelroroReport
 
         End Try
 
+    End Sub
+
+    Private dispatchedScheduleHistories As New System.Collections.Generic.HashSet(Of String)
+
+    Private Function claimDispatch(ByVal scheduleHistoryId As Object) As Boolean
+        SyncLock dispatchedScheduleHistories
+            Return dispatchedScheduleHistories.Add(CStr(scheduleHistoryId))
+        End SyncLock
+    End Function
+
+    Private Sub dispatchIfComplete(ByVal conn As SqlClient.SqlConnection, ByVal scheduleHistoryId As Object)
+        If IsDBNull(scheduleHistoryId) Then Return
+        Dim comm As New SqlClient.SqlCommand("select count(id) from report where int_schedule_history = @schedulehistory and int_deleted = 0 and time_requested is not null and time_completed is null", conn)
+        comm.Parameters.AddWithValue("@schedulehistory", scheduleHistoryId)
+        If CInt(comm.ExecuteScalar()) <> 0 OrElse Not claimDispatch(scheduleHistoryId) Then Return
+        log("Dispatching int_schedule_history " & scheduleHistoryId)
+        Try
+            Dim req As Net.HttpWebRequest = Net.WebRequest.Create(system_base_full_url & "report_mail.asp?hash=" & system_hash & "&int_schedule_history=" & scheduleHistoryId)
+            req.Timeout = 300000
+            Dim resp As Net.WebResponse = req.GetResponse()
+            Dim sr As New System.IO.StreamReader(resp.GetResponseStream())
+            log("Reply: " & sr.ReadToEnd())
+            sr.Close()
+            resp.Close()
+        Catch ex As Net.WebException
+            log(ex.ToString)
+        End Try
     End Sub
 
 End Module

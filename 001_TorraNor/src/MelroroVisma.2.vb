@@ -15,6 +15,7 @@ Partial Module MelroroVisma
         Dim rReturn As ADK.Api.ADKERROR
         Dim strSupplierNr As String
         Dim intDocumentNr As Integer
+        Dim blnDataCreated As Boolean = False
         Try
             Using context = New MelroroContext(dsn)
                 Dim configId As Integer = rs1.Item("id")
@@ -28,6 +29,7 @@ Partial Module MelroroVisma
                     If sync_debug Then log("Entry type is CUSTOMER")
                     If sync_debug Then log("Creating pData")
                     pData = ADK.Api.AdkCreateData(0)
+                    blnDataCreated = True
                     If rs2.Item("int_task") = 1 Then
                         If sync_debug Then log("Entry action is UPDATE")
                         rReturn = ADK.Api.AdkSetSortOrder(pData, CType(0, ADK.Api.ADK_SORT_ORDER))
@@ -71,6 +73,7 @@ Partial Module MelroroVisma
                 Case 1
                     If sync_debug Then log("Entry type is PROJECT")
                     pData = ADK.Api.AdkCreateData(10)
+                    blnDataCreated = True
                     If rs2.Item("int_task") = 1 Then
                         If sync_debug Then log("Entry action is UPDATE")
                         rReturn = ADK.Api.AdkSetSortOrder(pData, CType(23, ADK.Api.ADK_SORT_ORDER))
@@ -98,7 +101,7 @@ Partial Module MelroroVisma
                     ' start of the form YYYY-MM-DD gives YYYY-12-31.
                     If tmpTimeEnd = "" Then tmpTimeEnd = Left(nodeContent(rs2.Item("str_data"), "time_start", Now), 4) & "-12-31"
                     strAudit &= setAdkField(pData, 10, 3, tmpTimeEnd)
-                    Dim tmpJobNumber As Object = nodeContent(rs2.Item("str_data"), "str_project", Chr(0))
+                    Dim tmpJobNumber As Object = nodeContent(rs2.Item("str_data"), "str_project", "")
                     strAudit &= setAdkField(pData, 10, 0, nodeContent(rs2.Item("str_data"), "str_project", Chr(0)))
                     strAudit &= setAdkField(pData, 10, 1, nodeContent(rs2.Item("str_data"), "str_workingsite", Chr(0)))
                     strAudit &= setAdkField(pData, 10, 7, nodeContent(rs2.Item("str_data"), "str_assigner", Chr(0)))
@@ -127,6 +130,7 @@ Partial Module MelroroVisma
                     If sync_debug Then log("Entry type is INVOICE")
                     If sync_debug Then log("Setting fields")
                     pData = ADK.Api.AdkCreateData(6)
+                    blnDataCreated = True
                     Dim txtCustNum As String
                     ' Used as the payment condition when str_paycond is empty or missing.
                     Dim vrdDefaultPaycond = "30"
@@ -215,6 +219,7 @@ Partial Module MelroroVisma
                 Case 3
                     If sync_debug Then log("Entry type is SUPPLIERINVOICE")
                     pData = ADK.Api.AdkCreateData(8)
+                    blnDataCreated = True
                     ' True when str_parameter3 is "1". It decides below whether a supplier invoice
                     ' is saved at all when its status is not "3".
                     Dim vismaVariant = rs1.Item("str_parameter3") = "1"
@@ -487,6 +492,7 @@ Partial Module MelroroVisma
                     ADK.Api.AdkFind2(pDataCheck, -1)
                     Dim strCL As String = ""
                     strCL = getAdkValue(pDataCheck, 0, False, False)
+                    ADK.Api.AdkDeleteStruct(pDataCheck)
                     ' Reads the document number of the supplierinvoice that int_writebackid points
                     ' to. It stays 0 when no row is found, and if several rows match, the last one
                     ' read wins.
@@ -495,14 +501,17 @@ Partial Module MelroroVisma
                     supplierInvoiceDocumentNumberQRY.Parameters.AddWithValue("@writebackid", rs2.Item("int_writebackid"))
                     Dim vrdcustType As SqlDataReader = supplierInvoiceDocumentNumberQRY.ExecuteReader
                     Dim lngintDocumentno As Double = 0
-                    While vrdcustType.Read
-                        lngintDocumentno = vrdcustType.Item("int_documentno")
-                    End While
-                    vrdcustType.Close()
+                    Try
+                        While vrdcustType.Read
+                            lngintDocumentno = vrdcustType.Item("int_documentno")
+                        End While
+                    Finally
+                        vrdcustType.Close()
+                    End Try
 
                     Dim intRownumber As Object = Nothing
+                    Dim pDataSupP As Integer = ADK.Api.AdkCreateData(8)
                     Try
-                        Dim pDataSupP As Integer = ADK.Api.AdkCreateData(8)
                         If rReturn.lRc <> 0 Then handleAdkError(rReturn, CType(0, ADK.Api.ADK_ERROR_TEXT_TYPE), "")
                         rReturn = ADK.Api.AdkSetSortOrder(pDataSupP, CType(14, ADK.Api.ADK_SORT_ORDER))
                         If rReturn.lRc = 0 Then
@@ -528,14 +537,16 @@ Partial Module MelroroVisma
                         End If
                     Catch ex As Exception
                         log("Error on fetching reference supplierinvoice for accrual " & ex.Message)
+                    Finally
+                        ADK.Api.AdkDeleteStruct(pDataSupP)
                     End Try
+                    'Create accrual row
+                    Dim pDataAcc As Integer = ADK.Api.AdkCreateData(80)
                     Try
-                        'Create accrual row
-                        Dim pDataAcc As Integer = ADK.Api.AdkCreateData(80)
                         ' Field 17 gets the Visma document number of the supplier invoice, in the
                         ' same way as the accruals added together with an invoice.
                         invoiceNumber = lngintDocumentno
-                        intRownumber = intAccr_rownumber
+                        If intRownumber Is Nothing Then intRownumber = intAccr_rownumber
 
                         strAudit &= setAdkField(pDataAcc, 80, 6, supplierInvoiceId)
                         strAudit &= setAdkField(pDataAcc, 80, 2, txAccr_defaultcounteraccount)
@@ -551,6 +562,8 @@ Partial Module MelroroVisma
                         ' Any failure here is thrown again with the audit text so far, and the
                         ' outer catch records it on the queue row.
                         Throw New Exception("Error on Accruel insert - externalSyncObjecttypeAccrual: " & strAudit, ex)
+                    Finally
+                        ADK.Api.AdkDeleteStruct(pDataAcc)
                     End Try
                 Case 4
                     If sync_debug Then log("Entry type is SUPPLIER")
@@ -558,6 +571,7 @@ Partial Module MelroroVisma
                     ' Only inserts are handled. Any other task is logged, and the entry is still
                     ' marked completed below because no exception is raised.
                     pData = ADK.Api.AdkCreateData(12)
+                    blnDataCreated = True
                     If rs2.Item("int_task") = 0 Then
                         If sync_debug Then log("Task insert")
                         If sync_debug Then log("Setting fields")
@@ -619,8 +633,11 @@ Partial Module MelroroVisma
             End If
             ' pData is freed only after its document number has been read above. Moving this
             ' earlier would break the writeback.
-            rReturn = ADK.Api.AdkDeleteStruct(pData)
-            If rReturn.lRc <> 0 Then handleAdkError(rReturn, CType(0, ADK.Api.ADK_ERROR_TEXT_TYPE), "")
+            If blnDataCreated Then
+                blnDataCreated = False
+                rReturn = ADK.Api.AdkDeleteStruct(pData)
+                If rReturn.lRc <> 0 Then handleAdkError(rReturn, CType(0, ADK.Api.ADK_ERROR_TEXT_TYPE), "")
+            End If
             log("Completed processing external_sync.id: " & id)
             ' time_completed marks the entry as done, and str_debugdata keeps the audit of every
             ' field that was set.
@@ -633,6 +650,7 @@ Partial Module MelroroVisma
         Catch ex As Exception
             log("Aborted processing external_sync.id: " & id)
             log(ex.ToString)
+            If blnDataCreated Then ADK.Api.AdkDeleteStruct(pData)
             ' A failure while recording the error is only logged, so the routine still finishes
             ' and sets syncStatus.
             Try

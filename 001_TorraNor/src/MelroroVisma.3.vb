@@ -173,7 +173,7 @@ Partial Module MelroroVisma
             Else
                 Dim tsync As DateTime = DateTime.Parse(time_sync)
                 tsync = tsync.AddMinutes(timeOffset)
-                time_sync = tsync.ToString()
+                time_sync = tsync.ToString("yyyy-MM-dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture)
             End If
             ADKERR = AdkDateTimeToLong(time_sync, ltime) : If ADKERR.lRc <> 0 Then handleAdkError(ADKERR, 0)
             ADKERR = AdkSetDate(pData, timestampField, ltime) : If ADKERR.lRc <> 0 Then handleAdkError(ADKERR, 0)

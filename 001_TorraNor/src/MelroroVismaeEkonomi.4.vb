@@ -16,15 +16,21 @@ Partial Module MelroroVismaeEkonomi
                 request.ContentLength = byteArray.Length
                 request.Headers.Add(HttpRequestHeader.Authorization, String.Format("Bearer {0}", Me.accessToken))
 
-                Dim datastream As IO.Stream = request.GetRequestStream()
-                datastream.Write(byteArray, 0, byteArray.Length)
-                datastream.Close()
+                Using datastream As IO.Stream = request.GetRequestStream()
+                    datastream.Write(byteArray, 0, byteArray.Length)
+                    datastream.Close()
+                End Using
 
-                Dim objStream As IO.Stream = request.GetResponse().GetResponseStream()
-                Dim objReader As New IO.StreamReader(objStream)
-                Dim responseFromServer As String = objReader.ReadToEnd()
-                objReader.Close()
-                objStream.Close()
+                Dim responseFromServer As String
+                Using response As WebResponse = request.GetResponse()
+                    Using objStream As IO.Stream = response.GetResponseStream()
+                        Using objReader As New IO.StreamReader(objStream)
+                            responseFromServer = objReader.ReadToEnd()
+                            objReader.Close()
+                            objStream.Close()
+                        End Using
+                    End Using
+                End Using
 
                 Dim settings As New JsonSerializerSettings()
                 settings.NullValueHandling = NullValueHandling.Ignore
@@ -35,9 +41,9 @@ Partial Module MelroroVismaeEkonomi
                 End If
 
             Catch ex As System.Net.WebException
-
+                Throw
             Catch ex As System.Exception
-
+                Throw
             End Try
             Return items.First
         End Function
@@ -192,6 +198,7 @@ Partial Module MelroroVismaeEkonomi
                     rs2.Close()
                 End If
             Catch ex As Exception
+                If rs2 IsNot Nothing AndAlso Not rs2.IsClosed Then rs2.Close()
                 log("ERROR externalSyncImportVismaeEkonomiMelroroArticle: " & ex.Message & ", " & query.CommandText)
                 Throw ex
             End Try

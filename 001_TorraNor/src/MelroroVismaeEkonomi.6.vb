@@ -35,9 +35,9 @@ Partial Module MelroroVismaeEkonomi
         Public Property ArticleNumber As String
         Public Property IsTextRow As Boolean
         Public Property Text As String
-        Public Property UnitPrice As Integer
-        Public Property DiscountPercentage As Integer
-        Public Property Quantity As Integer
+        Public Property UnitPrice As Double
+        Public Property DiscountPercentage As Double
+        Public Property Quantity As Double
         Public Property IsWorkCost As Boolean
         Public Property IsVatFree As Boolean
         Public Property CostCenterItemId1 As Guid

@@ -86,9 +86,15 @@ Module MelroroZipHandler
                 End If
 
             Catch ex As Exception
-                ' The loop continues. A leftover "_out_temp" folder keeps this input from being
-                ' picked again.
+                ' The loop continues. A leftover "_out_temp" folder is removed so this input is
+                ' picked again on a later pass.
                 log("Error zip handler: " & ex.Message)
+                If out_dir_first <> "" AndAlso Directory.Exists(out_dir_first) Then
+                    Try
+                        Directory.Delete(out_dir_first, True)
+                    Catch
+                    End Try
+                End If
                 log("in folder: " & in_dir)
                 log("out folder: " & out_dir)
             End Try

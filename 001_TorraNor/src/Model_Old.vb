@@ -36,6 +36,7 @@ Public Class Model_Old
     End Sub
     Public Sub New(ids As Dictionary(Of Integer, String).KeyCollection, bySupplier As Boolean, reprocessArg As Boolean, inMemory As Boolean)
         conn.Open()
+        conn.Close()
         reprocess = reprocessArg
         trainingIds = ids
         modelBySupplier = New Dictionary(Of String, Dictionary(Of String, Dictionary(Of String, Integer)))
@@ -164,6 +165,9 @@ Public Class Model_Old
 
         Catch e As Exception
             Throw New Exception("Supplierinvoice NER model CreateModelBySupplier Error", e)
+        Finally
+            conn.Close()
+            conn2.Close()
         End Try
         Return processed
     End Function
@@ -247,6 +251,7 @@ Public Class Model_Old
         Dim tmpIndexBySupplier As New Dictionary(Of String, Dictionary(Of String, List(Of KeyValuePair(Of String, Integer))))
         Dim conn As New System.Data.SqlClient.SqlConnection(MelroroCommon.dsn)
         conn.Open()
+        Try
         Dim cmd = New SqlCommand("SELECT * FROM supplierinvoice_model WITH (NOLOCK)", conn)
         Dim reader = cmd.ExecuteReader()
         While reader.Read()
@@ -280,12 +285,15 @@ Public Class Model_Old
         ' the stored index.
         indexBySupplier = tmpIndexBySupplier
         reader.Close()
-        conn.Close()
+        Finally
+            conn.Close()
+        End Try
     End Sub
 
     Public Sub Save()
         ' conn2 must be closed on entry, since Open on an open connection throws.
         conn2.Open()
+        Try
         Dim supplier As String = ""
         For Each supplierModel In indexBySupplier
             supplier = supplierModel.Key
@@ -312,7 +320,9 @@ Public Class Model_Old
             cmd.Parameters.AddWithValue("@indexParam", vectorString)
             cmd.ExecuteNonQuery()
         Next
-        conn2.Close()
+        Finally
+            conn2.Close()
+        End Try
     End Sub
 
     Public Function TestModel(ids As Dictionary(Of Integer, String).KeyCollection, ByRef model As Model_Old) As String

@@ -133,9 +133,10 @@ Partial Module NavIntegration
 								debugData &= text
 							End Using
 						Catch e As Exception
-							' The error is only logged, and processing continues with text as it
-							' stood before the failure.
+							' The error is logged and rethrown, so no request or file is made from
+							' the partial text.
 							log($"Error on serializing xmldata to string")
+							Throw
 						End Try
 
 						If isLive Then
@@ -159,9 +160,10 @@ Partial Module NavIntegration
 						Else
 							' The time part uses H without padding, and FFFF drops trailing zeros.
 							' So 9:05:07.1200 gives 9050712, while 19:05:07.1200 gives 19050712.
-							Dim fileWriter = New StreamWriter(Path.Combine(UPLOAD_FOLDER, $"Project-{rs2("int_writebackid").Trim()}-{dt:yyyyMMddHmmssFFFF}.xml"))
+							Using fileWriter As New StreamWriter(Path.Combine(UPLOAD_FOLDER, $"Project-{rs2("int_writebackid").Trim()}-{dt:yyyyMMddHmmssFFFF}.xml"))
 
-							serializer.Serialize(fileWriter, project, namespaces)
+								serializer.Serialize(fileWriter, project, namespaces)
+							End Using
 						End If
 
 					Catch ex As Exception
@@ -227,8 +229,9 @@ Partial Module NavIntegration
 							Else
 
 
-								Dim fileWriter As New StreamWriter(Path.Combine(UPLOAD_FOLDER, $"TimeReport-Plus-{rs2("int_writebackid").Trim()}-{dt:yyyyMMddHmmssFFFF}.xml"))
-								serializer1.Serialize(fileWriter, xData, namespaces)
+								Using fileWriter As New StreamWriter(Path.Combine(UPLOAD_FOLDER, $"TimeReport-Plus-{rs2("int_writebackid").Trim()}-{dt:yyyyMMddHmmssFFFF}.xml"))
+									serializer1.Serialize(fileWriter, xData, namespaces)
+								End Using
 
 							End If
 
@@ -291,8 +294,9 @@ Partial Module NavIntegration
 
 								Else
 
-									Dim fileWriter As New StreamWriter(Path.Combine(UPLOAD_FOLDER, $"TimeReport-Minus-{rs2("int_writebackid").Trim()}-{dt:yyyyMMddHmmssFFFF}.xml"))
-									serializer1.Serialize(fileWriter, xData, namespaces)
+									Using fileWriter As New StreamWriter(Path.Combine(UPLOAD_FOLDER, $"TimeReport-Minus-{rs2("int_writebackid").Trim()}-{dt:yyyyMMddHmmssFFFF}.xml"))
+										serializer1.Serialize(fileWriter, xData, namespaces)
+									End Using
 
 								End If
 
@@ -334,8 +338,9 @@ Partial Module NavIntegration
 
 								Else
 
-									Dim fileWriter As New StreamWriter(Path.Combine(UPLOAD_FOLDER, $"TimeReport-Plus-{rs2("int_writebackid").Trim()}-{dt:yyyyMMddHmmssFFFF}.xml"))
-									serializer1.Serialize(fileWriter, xData, namespaces)
+									Using fileWriter As New StreamWriter(Path.Combine(UPLOAD_FOLDER, $"TimeReport-Plus-{rs2("int_writebackid").Trim()}-{dt:yyyyMMddHmmssFFFF}.xml"))
+										serializer1.Serialize(fileWriter, xData, namespaces)
+									End Using
 
 								End If
 
@@ -427,9 +432,10 @@ Partial Module NavIntegration
 									End Try
 
 								Else
-									Dim Writer1 As New StreamWriter(Path.Combine(UPLOAD_FOLDER, $"TimeReport-Plus-{rs2("int_writebackid").Trim()}-{dt:yyyyMMddHmmssFFFF}.xml"))
+									Using Writer1 As New StreamWriter(Path.Combine(UPLOAD_FOLDER, $"TimeReport-Plus-{rs2("int_writebackid").Trim()}-{dt:yyyyMMddHmmssFFFF}.xml"))
 
-									serializer1.Serialize(Writer1, xData, namespaces)
+										serializer1.Serialize(Writer1, xData, namespaces)
+									End Using
 								End If
 							End If
 							If minusm Then
@@ -469,9 +475,10 @@ Partial Module NavIntegration
 
 								Else
 
-									Dim Writer1 As TextWriter = New StreamWriter(Path.Combine(UPLOAD_FOLDER, $"TimeReport-Minus-{rs2("int_writebackid").Trim()}-{dt:yyyyMMddHmmssFFFF}.xml"))
+									Using Writer1 As TextWriter = New StreamWriter(Path.Combine(UPLOAD_FOLDER, $"TimeReport-Minus-{rs2("int_writebackid").Trim()}-{dt:yyyyMMddHmmssFFFF}.xml"))
 
-									serializer1.Serialize(Writer1, xData, namespaces)
+										serializer1.Serialize(Writer1, xData, namespaces)
+									End Using
 
 								End If
 
@@ -528,9 +535,10 @@ Partial Module NavIntegration
 							End Try
 
 						Else
-							Dim fileWriter = New StreamWriter(Path.Combine(UPLOAD_FOLDER, $"Invoice-{rs2("int_writebackid").Trim()}-{dt:yyyyMMddHmmssFFFF}.xml"))
+							Using fileWriter As New StreamWriter(Path.Combine(UPLOAD_FOLDER, $"Invoice-{rs2("int_writebackid").Trim()}-{dt:yyyyMMddHmmssFFFF}.xml"))
 
-							serializer.Serialize(fileWriter, xData, namespaces)
+								serializer.Serialize(fileWriter, xData, namespaces)
+							End Using
 
 						End If
 					Catch ex As Exception
@@ -588,8 +596,9 @@ Partial Module NavIntegration
 									Throw
 								End Try
 							Else
-								Dim fileWriter = New StreamWriter(Path.Combine(UPLOAD_FOLDER, $"Supplierinvoice-{rs2("int_writebackid").Trim()}-{dt:yyyyMMddHmmssFFFF}.xml"))
-								serializer.Serialize(fileWriter, xData, namespaces)
+								Using fileWriter As New StreamWriter(Path.Combine(UPLOAD_FOLDER, $"Supplierinvoice-{rs2("int_writebackid").Trim()}-{dt:yyyyMMddHmmssFFFF}.xml"))
+									serializer.Serialize(fileWriter, xData, namespaces)
+								End Using
 
 							End If
 
@@ -650,9 +659,10 @@ Partial Module NavIntegration
 							End Try
 
 						Else
-							Dim fileWriter = New StreamWriter(Path.Combine(UPLOAD_FOLDER, $"Invoice-{rs2("int_writebackid").Trim()}-{dt:yyyyMMddHmmssFFFF}.xml"))
+							Using fileWriter As New StreamWriter(Path.Combine(UPLOAD_FOLDER, $"Invoice-{rs2("int_writebackid").Trim()}-{dt:yyyyMMddHmmssFFFF}.xml"))
 
-							serializer.Serialize(fileWriter, xData, namespaces)
+								serializer.Serialize(fileWriter, xData, namespaces)
+							End Using
 
 						End If
 					Catch ex As Exception

@@ -122,11 +122,23 @@ Public Class ReportHandler
                 If conn.State <> ConnectionState.Open Then conn.Open()
                 command = New SqlCommand("update report set time_completed = getdate(), int_status = " & 3 & " where id = " & local_id, conn)
                 command.ExecuteNonQuery()
+                If (Not IsDBNull(reportScheduleHistoryId)) Then
+                    Dim c As SqlCommand = New SqlCommand("select count(id) as numincomplete from report where int_schedule_history = @schedulehistory and int_deleted = 0 and time_requested is not null and time_completed is null", conn)
+                    c.Parameters.AddWithValue("@schedulehistory", reportScheduleHistoryId)
+                    Dim d As SqlDataReader = c.ExecuteReader()
+                    If d.Read AndAlso d("numincomplete") = 0 Then
+                        d.Close()
+                        SendMail(local_schedule_history)
+                    End If
+                    If Not d.IsClosed Then d.Close()
+                End If
                 ' AppendText creates the file if it is missing. Otherwise it keeps any partial
                 ' output and adds the exception text after it.
                 sw = File.AppendText(MelroroCommon.report_result_path & reportId & ".result")
                 sw.WriteLine(ex.ToString)
                 sw.Close()
+            Finally
+                If conn.State = ConnectionState.Open Then conn.Close()
             End Try
             If conn.State = ConnectionState.Open Then conn.Close()
         Catch ex As Exception
@@ -215,7 +227,7 @@ Public Class ReportHandler
                 {"<nästa tisdag>", DateAdd("d", -((((Weekday(Date.Today, FirstDayOfWeek.Sunday) + 3) Mod 7) + 1) - 7), Date.Today)},
                 {"<nästa onsdag>", DateAdd("d", -((((Weekday(Date.Today, FirstDayOfWeek.Sunday) + 2) Mod 7) + 1) - 7), Date.Today)},
                 {"<nästa torsdag>", DateAdd("d", -((((Weekday(Date.Today, FirstDayOfWeek.Sunday) + 1) Mod 7) + 1) - 7), Date.Today)},
-                {"<nästa fredag>", DateAdd("d", -(((Weekday(Date.Today, FirstDayOfWeek.Sunday) Mod 7) + 1) - 14), Date.Today)},
+                {"<nästa fredag>", DateAdd("d", -(((Weekday(Date.Today, FirstDayOfWeek.Sunday) Mod 7) + 1) - 7), Date.Today)},
                 {"<nästa lördag>", DateAdd("d", -((((Weekday(Date.Today, FirstDayOfWeek.Sunday) + 6) Mod 7) + 1) - 7), Date.Today)},
                 {"<nästa söndag>", DateAdd("d", -((((Weekday(Date.Today, FirstDayOfWeek.Sunday) + 5) Mod 7) + 1) - 7), Date.Today)},
                 {"<måndag förrförra veckan>", DateAdd("d", -(((Weekday(Date.Today, FirstDayOfWeek.Sunday) + 5) Mod 7) + 7), DateAdd("d", -7, Date.Today))},

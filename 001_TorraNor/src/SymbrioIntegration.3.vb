@@ -141,24 +141,26 @@ Partial Public Module SymbrioIntegration
         FtpReq.ReadWriteTimeout = 120 * 60000
         FtpReq.UsePassive = True
         Try
-            Dim response As FtpWebResponse = FtpReq.GetResponse()
-            Dim responseStream As Stream = response.GetResponseStream()
-            Dim reader As New StreamReader(responseStream)
-            Dim file As String = reader.ReadLine
+            Using response As FtpWebResponse = FtpReq.GetResponse()
+                Dim responseStream As Stream = response.GetResponseStream()
+                Using reader As New StreamReader(responseStream)
+                    Dim file As String = reader.ReadLine
 
-            While Not file Is Nothing
-                If IsInsideTempFolder(MelroroCommon.TEMP_FOLDER & file) Then
-                    If IO.File.Exists(MelroroCommon.TEMP_FOLDER & file) Then IO.File.Delete(MelroroCommon.TEMP_FOLDER & file)
-                    DownloadFile(uri & folder & "/" & file, MelroroCommon.TEMP_FOLDER & file, username, password)
-                    list.Add(MelroroCommon.TEMP_FOLDER & file)
-                Else
-                    MelroroCommon.log("Skipping file " & file & " in " & uri & folder)
-                End If
-                file = reader.ReadLine()
-            End While
+                    While Not file Is Nothing
+                        If IsInsideTempFolder(MelroroCommon.TEMP_FOLDER & file) Then
+                            If IO.File.Exists(MelroroCommon.TEMP_FOLDER & file) Then IO.File.Delete(MelroroCommon.TEMP_FOLDER & file)
+                            DownloadFile(uri & folder & "/" & file, MelroroCommon.TEMP_FOLDER & file, username, password)
+                            list.Add(MelroroCommon.TEMP_FOLDER & file)
+                        Else
+                            MelroroCommon.log("Skipping file " & file & " in " & uri & folder)
+                        End If
+                        file = reader.ReadLine()
+                    End While
 
-            reader.Close()
-            response.Close()
+                    reader.Close()
+                End Using
+                response.Close()
+            End Using
         Catch ex As WebException
             Dim info As String = String.Format("Error getting response: {0} {1} {2} {3} {4}", ex.Response, ex.Status, ex.Message, ex.InnerException?.Message, ex.StackTrace)
             MelroroCommon.log(info)
@@ -200,10 +202,12 @@ Partial Public Module SymbrioIntegration
         FtpReq.ReadWriteTimeout = 120 * 60000
         FtpReq.UsePassive = True
         FtpReq.KeepAlive = False
-        Dim response As FtpWebResponse = FtpReq.GetResponse()
-        Dim responseStream As Stream = response.GetResponseStream()
-        Using fs As IO.FileStream = File.Create(savePath)
-            responseStream.CopyTo(fs)
+        Using response As FtpWebResponse = FtpReq.GetResponse()
+            Using responseStream As Stream = response.GetResponseStream()
+                Using fs As IO.FileStream = File.Create(savePath)
+                    responseStream.CopyTo(fs)
+                End Using
+            End Using
         End Using
     End Function
 

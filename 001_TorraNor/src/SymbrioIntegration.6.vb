@@ -43,7 +43,7 @@ Public Class CsvSerializer(Of T As {Class, New})
     Public Sub Serialize(ByRef stream As System.IO.Stream, ByRef data As IList(Of T))
         Dim OutPut As New Text.StringBuilder
         Dim Line As New List(Of String)
-        OutPut.AppendLine(GetHeader)
+        If FileHasHeader Then OutPut.AppendLine(GetHeader)
         For Each instance As T In data
             Line.Clear()
             For Each Prop In Properties
@@ -55,9 +55,9 @@ Public Class CsvSerializer(Of T As {Class, New})
         Next
 
         Using writer As New IO.StreamWriter(stream)
-            ' Trim drops the final line break, so reading it back finds no empty last line, which
+            ' Dropping the final line break means reading it back finds no empty last line, which
             ' Deserialize would reject. Disposing the writer also closes the caller's stream.
-            writer.Write(OutPut.ToString.Trim)
+            writer.Write(OutPut.ToString(0, Math.Max(0, OutPut.Length - Environment.NewLine.Length)))
         End Using
     End Sub
     Public Function Deserialize(stream As System.IO.Stream) As IList(Of T)
@@ -71,7 +71,8 @@ Public Class CsvSerializer(Of T As {Class, New})
                 Else
                     Header = GetHeader.Split(Separator)
                 End If
-                Lines = reader.ReadToEnd.Split({Environment.NewLine}, StringSplitOptions.None)
+                Dim Rest = reader.ReadToEnd
+                Lines = If(Rest.Length = 0, New String() {}, Rest.Split({Environment.NewLine}, StringSplitOptions.None))
             End Using
         Catch ex As Exception
             Throw New InvalidCsvFormatException("The CSV File is Invalid. Se Inner Exception for more information", ex)

@@ -11,7 +11,10 @@ Partial Public Module SymbrioIntegration
     Private Function GetSupplierIdentificationFromArticleFile(fileFullPath As String) As String
         ' Only the first line is read, using the system ANSI code page; an empty file yields
         ' Nothing.
-        Dim firstLine = New StreamReader(fileFullPath, System.Text.Encoding.Default).ReadLine
+        Dim firstLine As String
+        Using reader As New StreamReader(fileFullPath, System.Text.Encoding.Default)
+            firstLine = reader.ReadLine
+        End Using
         Dim article = New SymbrioArticle(firstLine)
         ' The supplier is taken from that one line's "Supplier" field.
         Return article.Field("Supplier")

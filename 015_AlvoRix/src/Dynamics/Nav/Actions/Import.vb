@@ -1,5 +1,6 @@
 Imports System.Net
 Imports System.Net.Http
+Imports System.Text.RegularExpressions
 Imports AlvoRix.Dynamics.Nav.Models
 
 Namespace Dynamics.Nav.Actions
@@ -36,12 +37,12 @@ Namespace Dynamics.Nav.Actions
         End Function
 
         ''' <summary>
-        ''' These are plain substring tests on the raw text, not XML checks. Any "error" anywhere in
-        ''' the body, including inside a data value, makes the page count as failed.
+        ''' These are plain text tests on the raw body, not XML checks. Only an error element tag
+        ''' (for example "&lt;m:error&gt;") makes the page count as failed, not the word inside a data value.
         ''' </summary>
         Private Function ValidateResult(ByVal result As String)
 
-            If result.Contains("error") Then
+            If Regex.IsMatch(result, "<(\w+:)?error[\s/>]") Then
                 _log($"Error in result: {result}")
                 Return False
             ElseIf Not (result.Contains("id") And result.Contains("title") And result.Contains("updated") And result.Contains("link")) Then

@@ -1,3 +1,4 @@
+Imports System.Globalization
 Imports JalraTor
 Imports AlvoRix.Dynamics.Nav.Models
 
@@ -13,14 +14,14 @@ Namespace Dynamics.Nav.Actions
         End Sub
 
         ''' <summary>
-        ''' Amount is parsed after replacing "." with ",", and the posting date is cut to its first
+        ''' Amount is parsed with a point as decimal separator, and the posting date is cut to its first
         ''' ten characters.
         ''' </summary>
         Public Function MapToSupplierinvoicePayment(int_company As Integer, properties As Content) As imported_supplierinvoice_payment
             Return New imported_supplierinvoice_payment() With
             {
                 .int_company = int_company,
-                .dec_sum = Double.Parse(Replace(properties("Amount"), ".", ",")),
+                .dec_sum = Double.Parse(properties("Amount"), CultureInfo.InvariantCulture),
                 .int_documentno = properties("Document_No"),
                 .time_payment_date = Left(properties("Posting_Date"), 10),
                 .int_rownum = properties("Entry_No")
@@ -32,7 +33,7 @@ Namespace Dynamics.Nav.Actions
         ''' company stay as stored.
         ''' </summary>
         Public Function SetDataOnEntryinDb(properties As Content, importedSupplierInvoicePayment As imported_supplierinvoice_payment)
-            importedSupplierInvoicePayment.dec_sum = Double.Parse(Replace(properties("Amount"), ".", ","))
+            importedSupplierInvoicePayment.dec_sum = Double.Parse(properties("Amount"), CultureInfo.InvariantCulture)
             importedSupplierInvoicePayment.time_payment_date = Left(properties("Posting_Date"), 10)
         End Function
     End Class

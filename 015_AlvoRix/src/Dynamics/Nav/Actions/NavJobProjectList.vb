@@ -23,7 +23,7 @@ Namespace Dynamics.Nav.Actions
                 .str_code_of_project = properties("No"),
                 .str_name = properties("Description"),
                 .str_date_of_beginning = Left(properties("Starting_Date"), 10),
-                .str_date_of_end = Left(IIf(properties("Ending_Date") = Date.MinValue.ToString, "", properties("Ending_Date")), 10),
+                .str_date_of_end = Left(IIf(Left(properties("Ending_Date"), 10) = Date.MinValue.ToString("yyyy-MM-dd", System.Globalization.CultureInfo.InvariantCulture), "", properties("Ending_Date")), 10),
                 .str_responsible_of_project = properties("Person_Responsible"),
                 .str_customer_number = properties("Bill_to_Customer_No"),
                 .str_customer_name = properties("Bill_to_Name"),
@@ -41,7 +41,7 @@ Namespace Dynamics.Nav.Actions
         Public Sub SetDataOnEntryInDb(properties As Content, importedProject As imported_project)
             importedProject.str_name = properties("Description")
             importedProject.str_date_of_beginning = Left(properties("Starting_Date"), 10)
-            importedProject.str_date_of_end = Left(IIf(properties("Ending_Date") = Date.MinValue.ToString, "", properties("Ending_Date")), 10)
+            importedProject.str_date_of_end = Left(IIf(Left(properties("Ending_Date"), 10) = Date.MinValue.ToString("yyyy-MM-dd", System.Globalization.CultureInfo.InvariantCulture), "", properties("Ending_Date")), 10)
             importedProject.str_responsible_of_project = properties("Person_Responsible")
             importedProject.str_customer_number = properties("Bill_to_Customer_No")
             importedProject.str_customer_name = properties("Bill_to_Name")

@@ -19,9 +19,11 @@ Namespace Dynamics.Nav.Models
 
         Public Property Item(ByVal key As String) As String
             Get
-                ' A missing key makes SingleOrDefault return Nothing, so reading Value throws; a
+                ' A missing key returns Nothing; a
                 ' key held twice throws InvalidOperationException.
-                Return Me.Properties.SingleOrDefault(Function(p) p.Key = key).Value
+                Dim prop = Me.Properties.SingleOrDefault(Function(p) p.Key = key)
+                If prop Is Nothing Then Return Nothing
+                Return prop.Value
             End Get
             Set(value As String)
                 Try

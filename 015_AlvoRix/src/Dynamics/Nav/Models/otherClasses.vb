@@ -48,7 +48,7 @@ Namespace Dynamics.Nav.Models
             ' a term attribute.
             Me.Category = entry.Descendants(XName.Get("category", "http://www.w3.org/2005/Atom"))?.Attributes("term").First().Value
 
-            Me.Link = New Link() With {.Href = entry.Descendants(XName.Get("link", "http://www.w3.org/2005/Atom")).Attributes("href").First().ToString()}
+            Me.Link = New Link() With {.Href = entry.Descendants(XName.Get("link", "http://www.w3.org/2005/Atom")).Attributes("href").First().Value}
             Me.Title = entry.Descendants(XName.Get("title", "http://www.w3.org/2005/Atom"))?.Value
             ' Parse follows the current culture, converts an offset to local time and throws when
             ' updated is absent.
@@ -64,7 +64,7 @@ Namespace Dynamics.Nav.Models
             Me.Id = entry.Descendants(XName.Get("id", "http://www.w3.org/2005/Atom")).Value
             Me.Category = entry.Descendants(XName.Get("category", "http://www.w3.org/2005/Atom")).Attributes("term").First().Value
 
-            Me.Link = New Link() With {.Href = entry.Descendants(XName.Get("link", "http://www.w3.org/2005/Atom")).Attributes("href").First().ToString()}
+            Me.Link = New Link() With {.Href = entry.Descendants(XName.Get("link", "http://www.w3.org/2005/Atom")).Attributes("href").First().Value}
             Me.Title = entry.Descendants(XName.Get("title", "http://www.w3.org/2005/Atom")).Value
             Me.Updated = DateTime.Parse(entry.Descendants(XName.Get("updated", "http://www.w3.org/2005/Atom")).Value)
             Me.Author = entry.Descendants(XName.Get("author", "http://www.w3.org/2005/Atom")).Descendants(XName.Get("name", "http://www.w3.org/2005/Atom")).Value

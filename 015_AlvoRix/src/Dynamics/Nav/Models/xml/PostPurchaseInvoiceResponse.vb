@@ -71,7 +71,7 @@ Public Class PostPurchaseInvoiceResponseHeader
     ''' </summary>
     Private documentNoField As Integer
 
-    Private rEKYLNOField As Byte
+    Private rEKYLNOField As String
 
     Public Property DocumentNo() As Integer
         Get

@@ -16,10 +16,11 @@ Public Class Utils
             syncData = serializer.Deserialize(reader)
 
         Catch ex As Exception
+            Throw
 
         End Try
 
-        ' If deserialization throws, the default of T is returned (Nothing for reference types).
+        ' If deserialization throws, the exception propagates to the caller.
         Return syncData
 
     End Function

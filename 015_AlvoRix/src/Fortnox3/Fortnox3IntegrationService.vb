@@ -76,12 +76,15 @@ Public Class Fortnox3IntegrationService
                     conn.Open()
                 End If
                 'remove all rows so that no deleted record lingers in db
-                Dim command As SqlCommand = New SqlCommand("DELETE FROM " & table & " WHERE isnull(int_nodelete, 0) = 0 and int_company = " & syncConfig.int_company, conn)
-                command.ExecuteNonQuery()
-                conn.Close()
+                Try
+                    Dim command As SqlCommand = New SqlCommand("DELETE FROM " & table & " WHERE isnull(int_nodelete, 0) = 0 and int_company = " & syncConfig.int_company, conn)
+                    command.ExecuteNonQuery()
+                Finally
+                    conn.Close()
+                End Try
             End If
         Else
-            initSync = If((IsDBNull(syncConfig.time_sync) = False), If(syncConfig.time_lastrun Is Nothing, New DateTime?, syncConfig.time_lastrun.Value.AddMinutes(-30)), New Date(1970, 1, 1, 0, 0, 0, 0).ToLocalTime)
+            initSync = If((IsDBNull(syncConfig.time_sync) = False), If(syncConfig.time_lastrun Is Nothing, New Date(1970, 1, 1, 0, 0, 0, 0).ToLocalTime, syncConfig.time_lastrun.Value.AddMinutes(-30)), New Date(1970, 1, 1, 0, 0, 0, 0).ToLocalTime)
         End If
 
     End Function

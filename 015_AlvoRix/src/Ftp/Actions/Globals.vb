@@ -100,13 +100,12 @@ Public Class Importer
             getRequest.Method = WebRequestMethods.Ftp.DownloadFile
             getRequest.Credentials = New NetworkCredential(username, password)
 
-            Dim getResponse As FtpWebResponse = CType(getRequest.GetResponse(), FtpWebResponse)
+            Using getResponse As FtpWebResponse = CType(getRequest.GetResponse(), FtpWebResponse)
             Dim ftpStream As Stream = getResponse.GetResponseStream()
             Dim reader As StreamReader = New StreamReader(ftpStream)
 
             Dim destinationPath = IO.Path.Combine(Path.GetFullPath(targetFolder), Path.GetFileName(fileName))
-            Dim targetstream As FileStream
-            targetstream = New FileStream(destinationPath, FileMode.Create)
+            Using targetstream As FileStream = New FileStream(destinationPath, FileMode.Create)
             'Save file to disk
             Dim writeBuffer(2048) As Byte
             Dim readByteCount = ftpStream.Read(writeBuffer, 0, 2048)
@@ -118,6 +117,8 @@ Public Class Importer
 
             targetstream.Close()
             ftpStream.Close()
+            End Using
+            End Using
         Catch ex As Exception
 
             Dim message = String.Format("Error in Ftp import: {0} - {1} - {2}", ex.Message, ex.InnerException?.Message, ex.StackTrace)
@@ -134,9 +135,9 @@ Public Class Importer
         ' server includes.
         listDirectoryRequest.Method = WebRequestMethods.Ftp.ListDirectory
         listDirectoryRequest.Credentials = New NetworkCredential(config.Username, config.Password)
-        Dim listDirectoryResponse As FtpWebResponse = CType(listDirectoryRequest.GetResponse(), FtpWebResponse)
+        Using listDirectoryResponse As FtpWebResponse = CType(listDirectoryRequest.GetResponse(), FtpWebResponse)
         Dim listDirectoryStream As Stream = listDirectoryResponse.GetResponseStream()
-        Dim reader As New StreamReader(listDirectoryStream)
+        Using reader As New StreamReader(listDirectoryStream)
 
         'Download files
         Dim fileName As String = reader.ReadLine()
@@ -157,6 +158,8 @@ Public Class Importer
 
         reader.Close()
         listDirectoryResponse.Close()
+        End Using
+        End Using
     End Sub
 
 

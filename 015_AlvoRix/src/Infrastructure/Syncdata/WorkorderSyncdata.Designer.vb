@@ -111,9 +111,9 @@ Namespace Infrastructure.Syncdata
 
         Private str_buyeremailField As Object
 
-        Private dec_latitudeField As Byte
+        Private dec_latitudeField As Decimal
 
-        Private dec_longitudeField As Byte
+        Private dec_longitudeField As Decimal
 
         Private time_timestampField As Object
 
@@ -694,20 +694,20 @@ Namespace Infrastructure.Syncdata
             End Set
         End Property
 
-        Public Property dec_latitude() As Byte
+        Public Property dec_latitude() As Decimal
             Get
                 Return Me.dec_latitudeField
             End Get
-            Set(value As Byte)
+            Set(value As Decimal)
                 Me.dec_latitudeField = value
             End Set
         End Property
 
-        Public Property dec_longitude() As Byte
+        Public Property dec_longitude() As Decimal
             Get
                 Return Me.dec_longitudeField
             End Get
-            Set(value As Byte)
+            Set(value As Decimal)
                 Me.dec_longitudeField = value
             End Set
         End Property

@@ -193,6 +193,7 @@ Public Class AhlsellPriceImportService
             UpdateSyncTime(SyncConfig)
         Next
 
+        Return True
     End Function
 End Class
 End Namespace

@@ -77,18 +77,17 @@ Public Class OnninenArticleDiscount
             Dim multiplier = 1 - curPercentage
             price = curPrice * multiplier
 
-            ' Each further percentage is applied to the base price again, not to the discounted
-            ' price, and replaces the earlier result. With Discount2 15 the result is 170, not
-            ' 153.
+            ' Each further percentage is applied to the already discounted price, so the
+            ' percentages compound. With Discount2 15 the result is 180 × 0.85 = 153.
             If Discount2 IsNot Nothing AndAlso Discount2 > 0 Then
-                Dim curPrice2 = basePrice.Price
+                Dim curPrice2 = price
                 Dim curPercentage2 = Discount2 / 100
                 Dim multiplier2 = 1 - curPercentage2
                 price = curPrice2 * multiplier2
             End If
 
             If Discount3 IsNot Nothing AndAlso Discount3 > 0 Then
-                Dim curPrice3 = basePrice.Price
+                Dim curPrice3 = price
                 Dim curPercentage3 = Discount3 / 100
                 Dim multiplier3 = 1 - curPercentage3
                 price = curPrice3 * multiplier3

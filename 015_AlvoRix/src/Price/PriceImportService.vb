@@ -54,6 +54,7 @@ Public MustInherit Class PriceImportService
             ctx.external_sync_config.Attach(syncConfig)
             syncConfig.time_sync = Now
             ctx.SaveChanges()
+            Return True
         End Using
     End Function
 
@@ -64,6 +65,7 @@ Public MustInherit Class PriceImportService
             syncConfig.int_total_units = totalUnits
             syncConfig.int_processed_units = processedUnits
             ctx.SaveChanges()
+            Return True
         End Using
     End Function
 

@@ -215,7 +215,7 @@ Public Class Analysis
 
                     Dim accountValue = Regex.Replace(supplierFields("str_account"), "\w+:\s", "")
                     supplierFields.Add("str_auto_bgiro", accountValue)
-                ElseIf QRDataResult("str_payment_type") = "PG" Then
+                ElseIf supplierFields("str_payment_type") = "PG" Then
                     Dim accountValue = Regex.Replace(supplierFields("str_account"), "\w+:\s", "")
                     supplierFields.Add("str_auto_pgiro", accountValue)
                 End If

@@ -16,13 +16,13 @@ Namespace SupplierInvoice.Models
         End Sub
         Public Function GetLines(s As String, Optional removeEmpty As Boolean = True) As String()
             Dim r1 = New Regex("\\r\\n")
-            Dim removeWhiteSpaceExceptNewLine = New Regex("^\\W+$")
+            Dim removeWhiteSpaceExceptNewLine = New Regex("^\W+$")
             Dim whitespace = New Regex(" +")
 
             Dim [short] = r1.Split(s)
             ' Tabs become spaces before runs of spaces are collapsed, so tab-separated columns
             ' later split into separate words.
-            Dim content = Replace(Me.Ocr, Chr(9), " ")
+            Dim content = Replace(s, Chr(9), " ")
             content = whitespace.Replace(content, " ")
 
             ' Lines of one character or fewer are always dropped, whatever removeEmpty says.

@@ -120,6 +120,7 @@ Public Class Data
         Dim command_SRC As SqlCommand
 
         conn.Open()
+        Try
 
         ' we loop through the invoices selected and put the data in to the data dictionaries ids, texts and targets
         command_SRC = New SqlCommand(strSQL, conn)
@@ -152,7 +153,9 @@ Public Class Data
 
         rdr.Close()
 
-        conn.Close()
+        Finally
+            conn.Close()
+        End Try
     End Sub
 
     ''' <summary>
@@ -207,7 +210,7 @@ Public Class Data
                             Case "o"c
                                 str_regexp_char = "[0|O|o]"
                             Case Else
-                                str_regexp_char = str_regexp(i)
+                                str_regexp_char = Regex.Escape(str_regexp(i))
                         End Select
                         str_regexp_arr(i) = str_regexp_char
                     Next
@@ -247,6 +250,7 @@ Public Class Data
 
         Console.WriteLine("ProcessOCRData")
         conn.Open()
+        Try
 
 
         ' Create list of static fields
@@ -264,14 +268,15 @@ Public Class Data
         staticFields.Add("str_www")
         staticFields.Add("str_email")
 
-        ' if we do reprocess we first have to delete all of the grams
+        ' if we do reprocess we first have to delete the grams of this supplier
         If reprocess Then
             ' delete the grammatical data
-            sqlString = "delete from supplierinvoice_gram"
+            sqlString = "delete from supplierinvoice_gram where str_supplier_number = @supplierNumber"
 
-            ' Deletes the gram rows of every supplier, not only the one being processed.
+            ' Deletes the gram rows of the supplier being processed only.
             Dim command As SqlCommand
             command = New SqlCommand(sqlString, conn)
+            command.Parameters.AddWithValue("@supplierNumber", If(strsupplierNumbr, String.Empty))
             command.ExecuteNonQuery()
         End If
 
@@ -652,7 +657,9 @@ Public Class Data
         ' Logged whenever the loops finish. Individual write failures above are only logged and do
         ' not stop the run.
         log("ProcessOCRData completed with no errors")
-        conn.Close()
+        Finally
+            conn.Close()
+        End Try
 
 
     End Sub
@@ -748,7 +755,7 @@ Public Class Data
                         End If
                     End If
 
-                    Dim found_fields_old As MatchCollection = Regex.Matches(text, "\s" & token & "\s")
+                    Dim found_fields_old As MatchCollection = Regex.Matches(text, "\s" & Regex.Escape(token) & "\s")
 
                 Next
 
@@ -805,10 +812,13 @@ Public Class Data
             ' needle must have at least two characters, because the scan compares against
             ' needle(idxNeedle + 1). TagOCR only passes longer ones.
             index = haystack.IndexOf(needle(idxNeedle), idxHaystack)
+            If index = -1 Then Exit Do
+            ' Stays at the end when the scan reaches the last character without a result.
+            idxHaystack = haystack.Length
 
             ' Only the space character is skipped. A tab or line break between two characters ends
             ' the attempt.
-            For j As Integer = index + 1 To haystack.Length
+            For j As Integer = index + 1 To haystack.Length - 1
 
                 ' if the current character is whitespace we just move on and wait for the next character..
                 If Not haystack(j) = " " Then
@@ -855,6 +865,7 @@ Public Class Data
         Dim targets As New Dictionary(Of Integer, Dictionary(Of String, String))
 
         conn.Open()
+        Try
 
         ' At most 20 invoices, newest first, and only those already flagged as processed.
         ' str_ocrdata is used raw, without preProcessOCRData.
@@ -904,7 +915,9 @@ Public Class Data
             i += 1
         Next
 
-        conn.Close()
+        Finally
+            conn.Close()
+        End Try
     End Sub
 
     ''' <summary>
@@ -1034,15 +1047,15 @@ Public Class Data
                            match.Groups(1).Value
                            })
                 End If
-            ElseIf type = "date" Then
+            ElseIf type = "date" AndAlso Regex.IsMatch(num, "(\d{2})(\d{2})-(\d{2})-(\d{2})") Then
                 ' The groups are the century, the two-digit year, the month and the day of a
                 ' CCYY-MM-DD value. Variants that use only group 2 carry a two-digit year.
                 Dim match = Regex.Match(num, "(\d{2})(\d{2})-(\d{2})-(\d{2})")
 
                 Dim month As String = match.Groups(3).Value
                 ' MonthName converts the month text to Integer and returns the current culture's
-                ' month name. When the value is not in that form, the month is empty, the
-                ' conversion throws, and the exception leaves ProcessOCRData.
+                ' month name. Values not in that form take the last branch and keep only their
+                ' raw value.
                 Dim monthLongEn As String = MonthName(month, False)
                 Dim monthShortEn As String = MonthName(month, True)
 

@@ -132,7 +132,7 @@ Public Class Invoice
             ' The constructors leave InvoiceId at 1, so tokens reach the database only after the
             ' caller sets another id, and never when InMemory is set.
             If InvoiceId <> 1 And (Not InMemory) Then
-                Dim sqlCon As New SqlConnection(dsn)
+                Using sqlCon As New SqlConnection(dsn)
                 sqlCon.Open()
                 Dim stringwriter As New StringWriter()
                 Dim reader As New XmlSerializer(GetType(List(Of String)))
@@ -144,7 +144,7 @@ Public Class Invoice
                 sqlCmd.Parameters.AddWithValue("@tokens", xmlResult)
                 sqlCmd.Parameters.AddWithValue("@id", toSQLint(CStr(InvoiceId)))
                 sqlCmd.ExecuteNonQuery()
-                sqlCon.Close()
+                End Using
             End If
         Catch ex As Exception
             Dim msg = "Error in Tokenize"
@@ -653,10 +653,8 @@ Public Class Invoice
                 Dim winner = New List(Of String) From {}
                 Dim highScore = 0
                 Dim res = New Dictionary(Of String, Integer)
-                ' index(field) throws KeyNotFoundException when no model key produced this field.
-                ' The outer catch then skips every remaining field, both sanity checks and the
-                ' debug text, and leaves result partial.
-                For Each item In index(field)
+                ' A field that no model key produced has no candidates and ends up "".
+                For Each item In If(index.ContainsKey(field), index(field), New Dictionary(Of String, Long))
                     Try
                         Dim itemKey As String = item.Key
                         Dim itemValue As Long = item.Value
@@ -910,15 +908,18 @@ Public Class Invoice
 
         'set debug data
         Try
-            ' Unlike the token write in Tokenize, this write is not gated on InMemory or
+            ' Like the token write in Tokenize, this write is gated on InMemory and
             ' InvoiceId. A failure here is only logged.
-            Dim sqlCon As New SqlConnection(dsn)
-            sqlCon.Open()
-            Dim sqlcmd = New SqlCommand("UPDATE supplierinvoice SET str_debug_data = @debugData WHERE id = @id", sqlCon)
-            sqlcmd.Parameters.AddWithValue("@debugData", debugData)
-            sqlcmd.Parameters.AddWithValue("@id", toSQLint(CStr(InvoiceId)))
-            sqlcmd.ExecuteNonQuery()
-            sqlCon.Close()
+            If InvoiceId <> 1 And (Not InMemory) Then
+                Using sqlCon As New SqlConnection(dsn)
+                    sqlCon.Open()
+                    Using sqlcmd = New SqlCommand("UPDATE supplierinvoice SET str_debug_data = @debugData WHERE id = @id", sqlCon)
+                        sqlcmd.Parameters.AddWithValue("@debugData", debugData)
+                        sqlcmd.Parameters.AddWithValue("@id", toSQLint(CStr(InvoiceId)))
+                        sqlcmd.ExecuteNonQuery()
+                    End Using
+                End Using
+            End If
         Catch ex As Exception
             log("Supplier invoice(invoice id = " & InvoiceId & "), Post process - Set debug data: " & ex.ToString())
         End Try

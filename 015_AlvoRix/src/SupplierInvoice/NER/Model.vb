@@ -77,7 +77,7 @@ Public Class Model
     Public Function TriGram(tokens() As String) As List(Of String())
         Dim trigramList As New List(Of String())
         ' for n-3, so that gen3 rem nth element is less than n
-        For i = 0 To tokens.GetUpperBound(0) - 3
+        For i = 0 To tokens.GetUpperBound(0) - 2
             trigramList.Add({tokens(i), tokens(i + 1), tokens(i + 2)})
         Next
         Return trigramList
@@ -96,7 +96,7 @@ Public Class Model
             While rdr.Read
                 Dim field = rdr("str_field")
                 Dim sql2 As String = "SELECT int_supplierinvoice, str_supplier_number, str_ngram, int_n, int_step FROM supplierinvoice_gram WITH (NOLOCK)" _
-                                        & " WHERE str_field=@field AND str_supplier_number = @supplierNumber and int_supplierinvoice in (" & String.Join(",", trainingIds) & ")"
+                                        & " WHERE str_field=@field AND str_supplier_number = @supplierNumber and int_supplierinvoice in (" & If(trainingIds.Count = 0, "NULL", String.Join(",", trainingIds)) & ")"
                 ' A second connection is needed because rdr still holds c open. Without MARS a
                 ' SqlConnection allows only one open reader, so the per-field query cannot run on
                 ' c.
@@ -151,6 +151,9 @@ Public Class Model
             c2.Close()
         Catch ex As Exception
             Throw New Exception("Supplierinvoice NER model CreateModelBySupplier Error", ex)
+        Finally
+            c.Close()
+            c2.Close()
         End Try
         Return crudeListOfIds
 
@@ -254,6 +257,7 @@ Public Class Model
     End Sub
     Public Sub Save()
         conn2.Open()
+        Try
         Dim supplier As String = ""
         For Each kvp As KeyValuePair(Of String, Dictionary(Of String, List(Of KeyValuePair(Of String, Integer)))) In indexBySupplier
             supplier = kvp.Key
@@ -276,11 +280,13 @@ Public Class Model
             command.Parameters.AddWithValue("@indexParam", sindex)
             command.ExecuteNonQuery()
         Next
-        conn2.Close()
+        Finally
+            conn2.Close()
+        End Try
     End Sub
     Public Function TestModel(ids As Dictionary(Of Integer, String).KeyCollection, ByRef model As Model) As String
         Dim dict As New Dictionary(Of Integer, Invoice)
-        conn.Open()
+        If conn.State <> System.Data.ConnectionState.Open Then conn.Open()
         Dim q As String = "SELECT * FROM supplierinvoice WITH (NOLOCK) WHERE id IN ('" & String.Join("','", ids.ToArray.Select(Function(x) x.ToString).ToArray) & "')"
         Dim cmd1 As New SqlCommand(q, conn)
         Dim rdr1 As SqlDataReader = cmd1.ExecuteReader

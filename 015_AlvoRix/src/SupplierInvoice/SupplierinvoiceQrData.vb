@@ -353,7 +353,7 @@ Public Class SupplierinvoiceQrData
         Dim keys = (From match As Match In Regex.Matches(qrString, """(\w+)"":") Select match.Groups(1).Value).ToArray()
         ' A value is a number with optional decimals, a quoted string, or a bare colon, which
         ' yields an empty value.
-        Dim values = (From match As Match In Regex.Matches(qrString, "(:\d+(\.\d+)?|:""[^""]*""|:)") Select match.Groups(0).Value).ToArray()
+        Dim values = (From match As Match In Regex.Matches(qrString, "(:-?\d+(\.\d+)?|:""[^""]*""|:)") Select match.Groups(0).Value).ToArray()
 
         If keys.Length <> values.Length Then
             Throw New ArgumentException(String.Format("Parameter string must contain equally many keys as values, {0}", qrString))

@@ -367,6 +367,7 @@ Public Class SupplierinvoiceService
                             fraud_score_val += 1
                             fraud_log_list.Add("org_num: " & Trim(DigitsOnlyRegEx.Replace(str_item, "")))
                             orgnr_found_bln = True
+                            Exit For
                         End If
                     End If
                 Next
@@ -389,6 +390,7 @@ Public Class SupplierinvoiceService
                             fraud_score_val += 1
                             fraud_log_list.Add("bgiro: " & Trim(DigitsOnlyRegEx.Replace(str_item, "")))
                             bgiro_found_bln = True
+                            Exit For
                         End If
                     End If
                 Next
@@ -410,6 +412,7 @@ Public Class SupplierinvoiceService
                             fraud_score_val += 1
                             fraud_log_list.Add("pgiro: " & Trim(DigitsOnlyRegEx.Replace(str_item, "")))
                             pgiro_found_bln = True
+                            Exit For
                         End If
                     End If
                 Next
@@ -429,7 +432,7 @@ Public Class SupplierinvoiceService
 
     Public Function ExtractProject(ByVal dsn As String, ByVal project_format_without_dash As Integer, ByVal project_format_0_length As Integer, ByVal project_format_1_length As Integer, ByVal str_ocrdata_values As String, ByVal CleanNumericRegEx As System.Text.RegularExpressions.Regex, ByVal int_company As Integer, ByVal toSQLint As Func(Of Object, Integer), ByVal workorderMode As Boolean) As ProjectExtracted
 
-        Dim sqlConn = New SqlClient.SqlConnection(dsn)
+        Using sqlConn = New SqlClient.SqlConnection(dsn)
         sqlConn.Open()
         Dim strSQL As String
 
@@ -445,7 +448,7 @@ Public Class SupplierinvoiceService
 
             strSQL = "select max(id) as maxid, min(id) as minid from workorder with(nolock) where int_company = " & int_company
             sqlReader = New SqlClient.SqlCommand(strSQL, sqlConn).ExecuteReader
-            If sqlReader.Read() Then
+            If sqlReader.Read() AndAlso Not IsDBNull(sqlReader("maxid")) Then
                 ' The pattern allows as many digits as the largest work order id and as few as the
                 ' smallest. For example, maxid 12345 with minid 987 gives "\d\d\d\d?\d?", matching
                 ' 3 to 5 digits.
@@ -570,6 +573,7 @@ Public Class SupplierinvoiceService
         sqlConn.Close()
 
         Return proj
+        End Using
 
     End Function
     Public Function ExtractOcrNumber(ByVal str_ocrdata_values As String, ByVal supplierOrgnr As String, ByVal DigitsOnlyRegEx As System.Text.RegularExpressions.Regex, ByVal luhn10 As Func(Of String, Boolean)) As String

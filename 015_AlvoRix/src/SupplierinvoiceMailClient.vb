@@ -116,7 +116,7 @@ Public Class SupplierinvoiceMailClient
         client.QueryString.Add("id", id)
         client.QueryString.Add("hash", apiHash)
         Dim res As String = client.DownloadString("")
-
+        Return res
     End Function
 
     Private Function SendRequest(queryDictionary As Dictionary(Of String, String))
@@ -272,7 +272,7 @@ Public Class SupplierinvoiceMailClient
     Public Function GetRejectMessages(resourceType As Integer) As Dictionary(Of String, String)
         Dim messageDict As Dictionary(Of String, String)
 
-        Select Case resourceType
+        Select Case CStr(resourceType)
             Case ""
                 messageDict = New Dictionary(Of String, String) From {
                     {"sender", ""},
@@ -382,21 +382,21 @@ Public Class SupplierinvoiceMailClient
 
                     Dim filedata As Byte() = part.Body
                     Dim attach As Net.Mail.Attachment
-                    attach = New Net.Mail.Attachment(New MemoryStream(filedata), emailFileName)
+                    attach = New Net.Mail.Attachment(New MemoryStream(filedata), part.FileName)
 
-                    attach.ContentDisposition.FileName = emailFileName
+                    attach.ContentDisposition.FileName = part.FileName
                     senderMail.Attachments.Add(attach)
 
                     Dim attach2 As Net.Mail.Attachment
-                    attach2 = New Net.Mail.Attachment(New MemoryStream(filedata), emailFileName)
-                    attach2.ContentDisposition.FileName = emailFileName
+                    attach2 = New Net.Mail.Attachment(New MemoryStream(filedata), part.FileName)
+                    attach2.ContentDisposition.FileName = part.FileName
                     mail.Attachments.Add(attach2)
 
 
                 Next
             End If
 
-            Dim smtpserv As New System.Net.Mail.SmtpClient(smtpserver)
+            Using smtpserv As New System.Net.Mail.SmtpClient(smtpserver)
             ' Credentials are set only when a username or password is not blank. Otherwise the
             ' SmtpClient defaults apply.
             If Trim(smtpserver_username) <> "" Or Trim(smtpserver_password) <> "" Then
@@ -413,6 +413,7 @@ Public Class SupplierinvoiceMailClient
             If Trim(adminEmailSystemManager) <> "" Then
                 smtpserv.Send(systemManagerMail)
             End If
+            End Using
 
         Catch ex As Exception
             log.Invoke("Rejection mail error - " & ex.Message)

@@ -668,6 +668,7 @@ Public Class Data_Old
 
         Do
             pos_start = haystack.IndexOf(needle(counter), start)
+            If pos_start = -1 Then Exit Do
             ' Stays at the end of the text when the scan below reaches it, which ends the search.
             start = haystack.Length
 

@@ -58,10 +58,9 @@ Public Class Model_Old
     End Function
     Public Function TriGram(tokens As String()) As List(Of String())
         Dim trigrams As New List(Of String())
-        ' The last start index is the upper bound minus 3. Six tokens (upper bound 5) therefore
-        ' give trigrams starting at 0, 1 and 2 only, and fewer than four tokens give an empty
-        ' list.
-        For i As Integer = 0 To tokens.GetUpperBound(0) - 3
+        ' The last start index is the upper bound minus 2. Six tokens (upper bound 5) therefore
+        ' give trigrams starting at 0 to 3, and fewer than three tokens give an empty list.
+        For i As Integer = 0 To tokens.GetUpperBound(0) - 2
             trigrams.Add({tokens(i), tokens(i + 1), tokens(i + 2)})
         Next
         Return trigrams
@@ -93,10 +92,10 @@ Public Class Model_Old
             readerEvaluator = cmdEvaluator.ExecuteReader()
             While readerEvaluator.Read()
                 Dim strField = readerEvaluator("str_field")
-                ' trainingIds is inlined as a comma list. An empty collection gives "in ()", which
-                ' SQL Server rejects. The four-argument constructor is the only shown code that
+                ' trainingIds is inlined as a comma list; an empty collection gives "in (NULL)",
+                ' which matches no row. The four-argument constructor is the only shown code that
                 ' sets it.
-                querytrainer = "SELECT int_supplierinvoice, str_supplier_number, str_ngram, int_n, int_step FROM supplierinvoice_gram WITH (NOLOCK) WHERE str_field=@fieldParam AND str_supplier_number = @supplierNumberParam and int_supplierinvoice in (" & String.Join(",", trainingIds) & ")"
+                querytrainer = "SELECT int_supplierinvoice, str_supplier_number, str_ngram, int_n, int_step FROM supplierinvoice_gram WITH (NOLOCK) WHERE str_field=@fieldParam AND str_supplier_number = @supplierNumberParam and int_supplierinvoice in (" & If(trainingIds.Count = 0, "NULL", String.Join(",", trainingIds)) & ")"
                 ' conn still holds the open field reader while the per-field queries and updates
                 ' run, so those go over conn2. Without MARS a connection allows only one open
                 ' reader.

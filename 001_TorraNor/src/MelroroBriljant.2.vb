@@ -207,7 +207,7 @@ Partial Module MelroroBriljant
                             ' is written.
                             Dim fileName As String = String.Format("project-{0}-{1}.temp", nodeContent(rs2("str_data"), "id", "xxx"), Guid.NewGuid.ToString())
                             Dim tempFileName As Object = exportpath & "\" & fileName
-                            Dim fil As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(tempFileName, True)
+                            Using fil As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(tempFileName, True)
 
                             Dim dataList As New List(Of String)
 
@@ -298,6 +298,7 @@ Partial Module MelroroBriljant
                                 fileCreated = 1
                             End If
                             myString = myString & Join(dataList.ToArray, vbNewLine)
+                            End Using
                         End If
                     Else
                         myString = myString & "Ignorerar statusupdatering"

@@ -192,8 +192,8 @@ Public Module MelroroEdiImport
                 If ValidateEdiFile(filename, paramCustomerNumber, name, header, True) Then
                     header.ArticleSupplierNumber = IIf(paramSupplierNumber < 0, Nothing, paramSupplierNumber)
                     header.Suppliername = name
-                    header.Insert(conn)
                     Dim ediLines = ReadEdiLines(filename, EdiSupplier.Elektroskandia, True)
+                    header.Insert(conn)
                     For Each ediLine In ediLines
                         ediLine.Head = header.Id
                         ediLine.Insert(conn)
@@ -227,9 +227,9 @@ Public Module MelroroEdiImport
                 If ValidateEdiFile(filename, paramCustomerNumber, name, header, True) Then
                     header.ArticleSupplierNumber = IIf(paramSupplierNumber < 0, Nothing, paramSupplierNumber)
                     header.Suppliername = name
-                    header.Insert(conn)
                     ' Selga rows are the tbl_OrderLine elements.
                     Dim ediLines = ReadEdiLines(filename, EdiSupplier.Selga, True, "tbl_OrderLine")
+                    header.Insert(conn)
                     For Each ediLine In ediLines
                         ediLine.Head = header.Id
                         ediLine.Insert(conn)
@@ -274,9 +274,9 @@ Public Module MelroroEdiImport
                 If ValidateEdiFile(filename, paramCustomerNumber, "7332432000000", header) Then
                     header.ArticleSupplierNumber = IIf(paramSupplierNumber < 0, Nothing, paramSupplierNumber)
                     header.Suppliername = name
-                    header.Insert(conn)
 
                     Dim ediLines = ReadEdiLines(filename, EdiSupplier.Solar)
+                    header.Insert(conn)
                     For Each ediLine In ediLines
                         ediLine.Head = header.Id
                         ediLine.Insert(conn)
@@ -310,9 +310,9 @@ Public Module MelroroEdiImport
                 If ValidateEdiFile(filename, paramCustomerNumber, name, header) Then
                     header.ArticleSupplierNumber = IIf(paramSupplierNumber < 0, Nothing, paramSupplierNumber)
                     header.Suppliername = name
-                    header.Insert(conn)
 
                     Dim ediLines = ReadEdiLines(filename, EdiSupplier.Onninen)
+                    header.Insert(conn)
                     For Each ediLine In ediLines
                         ediLine.Head = header.Id
                         ediLine.Insert(conn)
@@ -346,9 +346,9 @@ Public Module MelroroEdiImport
                 If ValidateEdiFile(filename, paramCustomerNumber, name, header) Then
                     header.ArticleSupplierNumber = IIf(paramSupplierNumber < 0, Nothing, paramSupplierNumber)
                     ' Suppliername is not set again; ValidateEdiFile has already set it to name.
-                    header.Insert(conn)
 
                     Dim ediLines = ReadEdiLines(filename, EdiSupplier.Copiax, False)
+                    header.Insert(conn)
                     For Each ediLine In ediLines
                         ediLine.Head = header.Id
                         ediLine.Insert(conn)
@@ -382,9 +382,9 @@ Public Module MelroroEdiImport
                 If ValidateEdiFile(filename, paramCustomerNumber, name, header, True) Then
                     header.ArticleSupplierNumber = IIf(paramSupplierNumber < 0, Nothing, paramSupplierNumber)
                     header.Suppliername = name
-                    header.Insert(conn)
                     ' Lundagrossiten rows are the OrderRader elements.
                     Dim ediLines = ReadEdiLines(filename, EdiSupplier.Lundagrossiten, True, "OrderRader")
+                    header.Insert(conn)
                     For Each ediLine In ediLines
                         ediLine.Head = header.Id
                         ediLine.Insert(conn)
@@ -419,9 +419,9 @@ Public Module MelroroEdiImport
                 If ValidateEdiFile(filename, paramCustomerNumber, name, header, True) Then
                     header.ArticleSupplierNumber = IIf(paramSupplierNumber < 0, Nothing, paramSupplierNumber)
                     header.Suppliername = name
-                    header.Insert(conn)
                     ' Beijer rows are the OrdrspLine elements.
                     Dim ediLines = ReadEdiLines(filename, EdiSupplier.BeijerByggmaterial, True, "OrdrspLine")
+                    header.Insert(conn)
                     For Each ediLine In ediLines
                         ediLine.Head = header.Id
                         ediLine.Insert(conn)
@@ -576,9 +576,9 @@ Public Module MelroroEdiImport
                 If ValidateEdiFile(filename, paramCustomerNumber, name, header) Then
                     header.ArticleSupplierNumber = IIf(paramSupplierNumber < 0, Nothing, paramSupplierNumber)
                     ' Suppliername was already set to name in ValidateEdiFile.
-                    header.Insert(conn)
 
                     Dim ediLines = ReadEdiLines(filename, EdiSupplier.Dhal)
+                    header.Insert(conn)
                     For Each ediLine In ediLines
                         ediLine.Head = header.Id
                         ediLine.Insert(conn)
@@ -615,8 +615,8 @@ Public Module MelroroEdiImport
                 Dim header = New AhlsellEdiHeader
                 If ValidateEdiFile(filename, paramCustomerNumber, name, header) Then
                     header.ArticleSupplierNumber = IIf(paramSupplierNumber < 0, Nothing, paramSupplierNumber)
-                    header.Insert(conn)
                     Dim ediLines = ReadEdiLines(filename, EdiSupplier.Ahlsell)
+                    header.Insert(conn)
                     For Each ediLine In ediLines
                         ediLine.Head = header.Id
                         ediLine.Insert(conn)

@@ -390,7 +390,7 @@ Module DeDuIntegration
                             Dim st = System.Diagnostics.Stopwatch.StartNew
 
                             'create sync key to avoid two exportservices with same key working on same entries
-                            Dim sqlIns_sync_key As Object = CObj("update external_sync set time_executed = getdate(), int_attempts = int_attempts + 1 where id = " & id)
+                            Dim sqlIns_sync_key As Object = CObj("update external_sync set time_executed = getdate(), int_attempts = isnull(int_attempts, 0) + 1 where id = " & id)
                             query = New SqlCommand(sqlIns_sync_key, conn3)
                             query.ExecuteNonQuery()
 

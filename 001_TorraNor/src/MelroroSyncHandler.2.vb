@@ -25,7 +25,7 @@ Partial Module MelroroSyncHandler
             int_attempts = rs2.Item("int_attempts")
             Try
                 syncStatus = False
-                query = New SqlCommand("update external_sync set time_executed = getdate(), int_attempts = int_attempts + 1 where id = @id", conn3)
+                query = New SqlCommand("update external_sync set time_executed = getdate(), int_attempts = isnull(int_attempts, 0) + 1 where id = @id", conn3)
                 query.Parameters.AddWithValue("@id", id)
                 query.ExecuteNonQuery()
                 processEntry()

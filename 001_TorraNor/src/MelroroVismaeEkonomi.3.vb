@@ -120,7 +120,7 @@ Partial Module MelroroVismaeEkonomi
                             ' The attempt is counted and stamped before processing, so an entry
                             ' that throws still moves on to the next wait step. The update runs on
                             ' conn3 because rs2 keeps conn2 busy until it is closed.
-                            str = "update external_sync set time_executed = getdate(), int_attempts = int_attempts + 1 where id = @id"
+                            str = "update external_sync set time_executed = getdate(), int_attempts = isnull(int_attempts, 0) + 1 where id = @id"
                             query = New SqlClient.SqlCommand(str, conn3)
                             query.Parameters.AddWithValue("@id", id)
                             query.ExecuteNonQuery()

@@ -681,6 +681,7 @@ Module MelroroPriceImport
 				UpdateSyncTime(rs1("id"))
 			End If
 		Next
+		UpdateSyncStatistics(total, counter, rs1("id"))
 
 	End Sub
 
@@ -759,6 +760,7 @@ Module MelroroPriceImport
 			counter = counter + 1
 			UpdateSyncTime(rs1("id"))
 		Next
+		UpdateSyncStatistics(total, counter, rs1("id"))
 
 	End Sub
 	''' <summary>
@@ -868,6 +870,7 @@ Module MelroroPriceImport
 			UpdateSyncTime(rs1("id"))
 
 		Next
+		UpdateSyncStatistics(total, counter, rs1("id"))
 
 	End Sub
 	''' <summary>
@@ -998,6 +1001,7 @@ Module MelroroPriceImport
 
 			counter2 = counter2 + 1
 		Next
+		UpdateSyncStatistics(total, counter, rs1("id"))
 
 	End Sub
 	''' <summary>
@@ -1104,6 +1108,7 @@ Module MelroroPriceImport
 
 
 		Next
+		UpdateSyncStatistics(total, counter, rs1("id"))
 
 	End Sub
 
@@ -1192,6 +1197,7 @@ Module MelroroPriceImport
 			currentRow = currentRow + 1
 			UpdateSyncTime(rs1("id"))
 		Next
+		UpdateSyncStatistics(total, currentRow, rs1("id"))
 	End Sub
 	''' <summary>
 	''' Carpings: list and net prices are in hundredths, and group discounts are in tenths of a
@@ -1289,6 +1295,7 @@ Module MelroroPriceImport
 				UpdateSyncTime(rs1("id"))
 			End If
 		Next
+		UpdateSyncStatistics(total, currentRow, rs1("id"))
 	End Sub
 
 	''' <summary>
@@ -1399,6 +1406,7 @@ Module MelroroPriceImport
 			UpdateSyncTime(rs1("id"))
 
 		Next
+		UpdateSyncStatistics(total, counter, rs1("id"))
 
 	End Sub
 
@@ -1500,6 +1508,7 @@ Module MelroroPriceImport
 
 			UpdateSyncTime(rs1("id"))
 		Next
+		UpdateSyncStatistics(total, counter, rs1("id"))
 	End Sub
 
 	''' <summary>
@@ -1610,6 +1619,7 @@ Module MelroroPriceImport
 
 			UpdateSyncTime(rs1("id"))
 		Next
+		UpdateSyncStatistics(total, counter, rs1("id"))
 	End Sub
 
 	''' <summary>

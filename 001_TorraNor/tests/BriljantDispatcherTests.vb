@@ -1,6 +1,7 @@
-' Hosted Briljant over SOAP (the BriljantASP client): the article import (224) and the invoice-number
-' readback (239). The service's address is the config row's (str_parameter2 for 224, str_parameter3 for
-' 239); a LocalServer answers GetData with a DataTable as the service serializes it.
+' Hosted Briljant over SOAP (the BriljantASP client): the article import (224), the supplier invoice
+' import (229) and the invoice-number readback (239). The service's address is the config row's
+' (str_parameter2 for 224 and 229, str_parameter3 for 239); a LocalServer answers GetData with a DataTable
+' as the service serializes it.
 Partial Public Class DispatcherTests
 
     Private Shared Function GetDataResponse(columns As String(), ParamArray rows As Object()()) As String
@@ -54,6 +55,21 @@ Partial Public Class DispatcherTests
         End Using
         Assert.Equal(5012, CInt(Execute("select int_documentno from preinvoice where id = @p0", preinvoice)))
         Assert.Equal(0, CInt(Execute("select int_readback from external_sync where id = @p0", entry)))
+    End Sub
+
+    <Fact>
+    Public Sub BriljantSupplierInvoiceImportStoresTheSumWithoutVat()
+        Dim group = New Random().Next(100000, 900000)
+        Dim company = CInt(Execute("insert into company (str_name) values ('Briljant supplier invoice test'); select scope_identity()"))
+        Using server As New LocalServer("briljant/")
+            Dim config = InsertConfigRow(company, group, 229, Nothing, "", server.Url, "user", "secret", "7")
+            Dim requests = Serve(server, GetDataResponse({"fnr", "dat", "namn", "bel", "moms", "rest", "rlf.ref"}, {"501", "20260301", "Grossist AB", "1250", "250", "0", "F-77"}),
+                                 GetDataResponse({"proj"}, {"1234"}))
+            RunDispatcherUntilCompleted(group, config, 60)
+            Assert.True(requests.Wait(5000))
+        End Using
+        Assert.Equal(1000D, CDec(Execute("select dec_sum from imported_supplierinvoice where int_company = @p0", company)))
+        Assert.Equal(1250D, CDec(Execute("select dec_invoice_total from imported_supplierinvoice where int_company = @p0", company)))
     End Sub
 
 End Class

@@ -37,6 +37,18 @@ Partial Public Class DispatcherTests
     End Sub
 
     <Fact>
+    Public Sub OcabProjectExportPutsProjectsPerFileProjectsInEachFile()
+        Dim group = New Random().Next(100000, 900000)
+        Dim company = CInt(Execute("insert into company (str_name) values ('Ocab per file test'); select scope_identity()"))
+        Execute("insert into projectview (int_company, int_project0, int_project1, int_project2, int_status, str_project) values (@p0, 1, 2, 3, 1, @p1), (@p0, 1, 2, 4, 1, @p2)", company, "A" & group, "B" & group)
+        Dim root = RunOcab(company, group, 10, "1", "SYS", "", "//order/AoNr=str_project", "<e name=""order""><e name=""AoNr""/></e>")
+
+        Dim files = Directory.GetFiles(root, "dormelor_SYS_*.xml").Select(Function(f) Latin1Xml(f)).ToArray()
+        Assert.Equal(2, files.Length)
+        Assert.Single(files, Function(xml) xml.Contains($"<AoNr>A{group}</AoNr>") AndAlso Not xml.Contains($"<AoNr>B{group}</AoNr>"))
+    End Sub
+
+    <Fact>
     Public Sub OcabFullFileExportSendsEachProjectDocumentWithItsXml()
         Dim group = New Random().Next(100000, 900000)
         Dim company = CInt(Execute("insert into company (str_name) values ('Ocab file test'); select scope_identity()"))

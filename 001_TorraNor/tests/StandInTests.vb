@@ -149,6 +149,23 @@ Public Class StandInTests
     End Sub
 
     <Fact>
+    Public Sub JalnevexExportCountsAFailedFirstAttemptOfAnEntryQueuedWithoutACount()
+        Dim folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())).FullName
+        Try
+            Dim entry = CInt(Execute($"insert into external_sync (int_company, int_objecttype, int_task, str_data) values ({company}, 4, 0, '<no>1'); select scope_identity()"))
+            UseConfigRow(112, folder)
+            Threading.Thread.Sleep(2100) ' the queue's company list is cached for two seconds
+            MelroroJalnevex.syncHandlerJalnevex()
+
+            Assert.Empty(Directory.GetFiles(folder))
+            Assert.True(IsDBNull(Execute($"select time_completed from external_sync where id = {entry}")))
+            Assert.Equal(1, CInt(Execute($"select int_attempts from external_sync where id = {entry}")))
+        Finally
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub VismaExportAddsQueuedCustomersToTheCompany()
         Dim folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())).FullName
         Try

@@ -763,7 +763,9 @@ Module MelroroBriljantASP
                         End If
 
                         Dim suppInvRowSqlString As String = "select * from rtr where vtyp = 33 and ver = " & supplierinvoiceno
-                        Dim suppInvRowDt As DataTable = GetBriljantSoapClient(briljantsSyncEndpoint, briljantsSyncUsername, briljantsSyncPassword).GetData("dr", briljantsSyncSeatId, suppInvRowSqlString)
+                        Dim suppInvRowClient As BriljantASP.BriljantASPSoap = GetBriljantSoapClient(briljantsSyncEndpoint, briljantsSyncUsername, briljantsSyncPassword)
+                        Dim suppInvRowDt As DataTable = suppInvRowClient.GetData("dr", briljantsSyncSeatId, suppInvRowSqlString)
+                        TryCast(suppInvRowClient, ICommunicationObject)?.Close()
                         For Each rowSuppInvRow In suppInvRowDt.Rows
                             If rowSuppInvRow("proj") <> "" And rowSuppInvRow("proj") <> "0" Then
                                 projectString = rowSuppInvRow("proj")

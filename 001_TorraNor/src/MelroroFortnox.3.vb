@@ -978,7 +978,7 @@ Partial Module MelroroFortnox
                                 Dim name As String = xml.Root.Element("descr").Value
                                 Dim intunit As Integer = 0
                                 Dim unitname As String = xml.Root.Element("unit").Value
-                                Dim unitQuery As New SqlCommand("select int_no from object_value where int_property = (select id from object_property where str_name = 'article_unit') and str_name like @unitname", conn2)
+                                Dim unitQuery As New SqlCommand("select int_no from object_value where int_property = (select id from object_property where str_name = 'article_unit') and str_name = @unitname", conn2)
                                 unitQuery.Parameters.AddWithValue("@unitname", unitname)
                                 rs2 = unitQuery.ExecuteReader
 
@@ -991,7 +991,7 @@ Partial Module MelroroFortnox
                                                     "values ((select id from object_property where str_name = 'article_unit'), (select isnull(max(int_no), 0) + 1 from object_value where int_property = (select id from object_property where str_name = 'article_unit')), @unitname, '', 0, '0,1', '', getdate(), '')", conn2)
                                     c.Parameters.AddWithValue("@unitname", unitname)
                                     c.ExecuteNonQuery()
-                                    Dim unitcmd As New SqlCommand("select int_no from object_value where int_property = (select id from object_property where str_name = 'article_unit') and str_name like @unitname", conn2)
+                                    Dim unitcmd As New SqlCommand("select int_no from object_value where int_property = (select id from object_property where str_name = 'article_unit') and str_name = @unitname", conn2)
                                     unitcmd.Parameters.AddWithValue("@unitname", unitname)
                                     rs2 = unitcmd.ExecuteReader()
 

@@ -51,6 +51,7 @@ Partial Module MelroroFortnox3
 
             If c.HasError Then
                 log("ERROR externalSyncImportFortnox3Supplierinvoice: " & c.Error.Message)
+                Return
             End If
 
             Dim totalInvoiceCount As Integer = resultSet.TotalResources

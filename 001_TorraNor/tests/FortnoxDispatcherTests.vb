@@ -42,6 +42,17 @@ Partial Public Class DispatcherTests
     End Sub
 
     <Fact>
+    Public Sub Fortnox3MelroroArticleImportStoresAndLinksAnArticleWithoutANote()
+        Dim company = CInt(Execute("insert into company (str_name) values ('Fortnox 3 test'); select scope_identity()"))
+        Dim number = New Random().Next(100000, 900000)
+        If CInt(Execute("select count(*) from object_property where str_name = 'article_unit'")) = 0 Then Execute("insert into object_property (str_name) values ('article_unit')")
+        RunFortnox3(company, MelroroCommon.externalSyncImportFortnox3MelroroArticle, $"<Articles TotalResources=""1"" TotalPages=""1""><ArticleSubset><ArticleNumber>F{number}</ArticleNumber></ArticleSubset></Articles>",
+                    $"<Article><ArticleNumber>F{number}</ArticleNumber><Description>Kabel</Description><Unit>u{number}</Unit><Active>true</Active><PurchasePrice>12.50</PurchasePrice></Article>") ' a unit of its own
+        ' No filter (str_parameter3) and no note: the article is stored and the company's link names it.
+        Assert.Equal(1, CInt(Execute("select count(*) from article_imported_link l join article a on a.id = l.int_article and a.str_no = l.str_imported_articleno where l.int_company = @p0", company)))
+    End Sub
+
+    <Fact>
     Public Sub Fortnox3ExportSendsACustomerAndAnInvoiceWrittenBack()
         Dim company = CInt(Execute("insert into company (str_name) values ('Fortnox 3 test'); select scope_identity()"))
         Dim preinvoice = CInt(Execute("insert into preinvoice (str_assigner) values (@p0); select scope_identity()", "Kund AB"))

@@ -74,6 +74,19 @@ Partial Public Class DispatcherTests
     End Sub
 
     <Fact>
+    Public Sub Fortnox3ExportUpdatesASupplierInvoiceWithoutAVatAmount()
+        Dim company = CInt(Execute("insert into company (str_name) values ('Fortnox 3 test'); select scope_identity()"))
+        Dim entry = CInt(Execute("insert into external_sync (int_company, int_objecttype, int_task, str_data, int_attempts, str_updateid) values (@p0, 3, 1, @p1, 0, '77'); select scope_identity()", company,
+                "<str_invoice_number>F77</str_invoice_number><dec_total>1000</dec_total><str_supplier_number>L1</str_supplier_number><str_invoice_date>2026-03-01</str_invoice_date>"))
+        Threading.Thread.Sleep(2100) ' the queue's company list is cached for two seconds
+        Dim served = RunFortnox3(company, MelroroCommon.externalSyncExportFortnox3, "<SupplierInvoice><GivenNumber>77</GivenNumber></SupplierInvoice>")
+        ' No VAT amount is a VAT of 0.
+        Assert.Equal("/3/supplierinvoices/77", served.Single().PathAndQuery)
+        Assert.Equal("0", XElement.Parse(served.Single().Body).Element("VAT").Value)
+        Assert.Equal(1, CInt(Execute("select count(*) from external_sync where id = @p0 and time_completed is not null and str_error is null", entry)))
+    End Sub
+
+    <Fact>
     Public Sub Fortnox3CustomerImportStoresTheCustomers()
         Dim company = CInt(Execute("insert into company (str_name) values ('Fortnox 3 test'); select scope_identity()"))
         Dim served = RunFortnox3(company, MelroroCommon.externalSyncImportFortnox3Customer, "<Customers TotalResources=""1"" TotalPages=""1""><CustomerSubset><CustomerNumber>501</CustomerNumber></CustomerSubset></Customers>",

@@ -31,4 +31,48 @@ Partial Public Class DispatcherTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub VismaExportAddsAnAccrualAfterAnotherEntryAndCompletesIt()
+        Dim folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())).FullName
+        Try
+            Dim group = New Random().Next(100000, 900000)
+            Dim company = CInt(Execute("insert into company (str_name) values ('Visma accrual test'); select scope_identity()"))
+            Dim supplierinvoice = CInt(Execute("insert into supplierinvoice (int_company) values (@p0); select scope_identity()", company))
+            Const queue = "insert into external_sync (int_company, int_objecttype, int_task, str_data, int_writebackid, int_attempts) values (@p0, @p1, 0, @p2, @p3, 0); select scope_identity()"
+            Execute(queue, company, 3, "<str_supplier_number>2001</str_supplier_number><str_invoice_number>F1</str_invoice_number>", supplierinvoice)
+            Dim accrual = CInt(Execute(queue, company, 6, "<time_accrual_start_date>2026-01-01</time_accrual_start_date><int_accrual_months>12</int_accrual_months>" &
+                                       "<str_accrual_counter_account>1790</str_accrual_counter_account><int_rownumber>0</int_rownumber>", supplierinvoice))
+            Threading.Thread.Sleep(2100) ' the queue's company list is cached for two seconds
+            RunDispatcherUntilCompleted(group, InsertConfigRow(company, group, MelroroCommon.externalSyncExportVisma, Nothing, "adk", folder, "0"), 60)
+
+            ' The accrual makes no data record of its own; the entry before it had freed its record already.
+            Assert.True(IsDBNull(Execute("select str_error from external_sync where id = @p0", accrual)))
+            Assert.False(IsDBNull(Execute("select time_completed from external_sync where id = @p0", accrual)))
+        Finally
+            AdkNetWrapper.Api.AdkClose()
+            MelroroCommon.open_visma_path = ""
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub VismaExportRefusesANewProjectWithoutAProjectNumber()
+        Dim folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())).FullName
+        Try
+            Dim group = New Random().Next(100000, 900000)
+            Dim company = CInt(Execute("insert into company (str_name) values ('Visma project test'); select scope_identity()"))
+            Dim project = CInt(Execute("insert into external_sync (int_company, int_objecttype, int_task, str_data, int_attempts) values (@p0, 1, 0, @p1, 0); select scope_identity()",
+                                       company, "<str_workingsite>Kiruna</str_workingsite><time_start>2026-03-01</time_start>"))
+            Threading.Thread.Sleep(2100) ' the queue's company list is cached for two seconds
+            RunDispatcherUntilCompleted(group, InsertConfigRow(company, group, MelroroCommon.externalSyncExportVisma, Nothing, "adk", folder, "0"), 60)
+
+            Assert.Contains("projectnummer", CStr(Execute("select str_error from external_sync where id = @p0", project)))
+            Assert.True(IsDBNull(Execute("select time_completed from external_sync where id = @p0", project)))
+        Finally
+            AdkNetWrapper.Api.AdkClose()
+            MelroroCommon.open_visma_path = ""
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
+
 End Class

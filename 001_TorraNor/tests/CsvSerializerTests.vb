@@ -30,6 +30,16 @@ Public Class CsvSerializerTests
     End Sub
 
     <Fact>
+    Public Sub WithoutAHeaderWritesOnlyTheLinesAndReadsThemBack()
+        Dim serializer = New CsvSerializer(Of Line)(False) With {.Separator = ";"c, .Replacement = ","}
+        Dim stream As IO.Stream = New MemoryStream()
+        serializer.Serialize(stream, New List(Of Line) From {New Line With {.Name = "a", .Qty = 1}})
+        Dim back = serializer.Deserialize(New MemoryStream(DirectCast(stream, MemoryStream).ToArray()))
+        Assert.Equal(1, back.Count)
+        Assert.Equal(1, back(0).Qty)
+    End Sub
+
+    <Fact>
     Public Sub AnEmptyLineIsAFormatError()
         Dim csv = "Name;Qty" & Environment.NewLine & "a;1" & Environment.NewLine & Environment.NewLine & "b;2"
         Dim ex = Assert.Throws(Of InvalidCsvFormatException)(Function() NewSerializer().Deserialize(New MemoryStream(System.Text.Encoding.UTF8.GetBytes(csv))))

@@ -56,6 +56,28 @@ Partial Public Class DispatcherTests
     End Sub
 
     <Fact>
+    Public Sub VismaExportRecordsTheErrorOfAnAccrualWhoseSupplierInvoiceHasNoDocumentNumberAndGoesOn()
+        Dim folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())).FullName
+        Try
+            Dim group = New Random().Next(100000, 900000)
+            Dim company = CInt(Execute("insert into company (str_name) values ('Visma accrual error test'); select scope_identity()"))
+            Dim supplierinvoice = CInt(Execute("insert into supplierinvoice (int_company) values (@p0); select scope_identity()", company))
+            Const queue = "insert into external_sync (int_company, int_objecttype, int_task, str_data, int_writebackid, int_attempts) values (@p0, @p1, 0, @p2, @p3, 0); select scope_identity()"
+            Dim accrual = CInt(Execute(queue, company, 6, "<time_accrual_start_date>2026-01-01</time_accrual_start_date><int_accrual_months>12</int_accrual_months>", supplierinvoice))
+            Dim supplier = CInt(Execute(queue, company, 4, "<str_number>2001</str_number><str_name>Grossist AB</str_name>", DBNull.Value))
+            Threading.Thread.Sleep(2100) ' the queue's company list is cached for two seconds
+            RunDispatcherUntilCompleted(group, InsertConfigRow(company, group, MelroroCommon.externalSyncExportVisma, Nothing, "adk", folder, "0"), 60)
+
+            Assert.False(IsDBNull(Execute("select str_error from external_sync where id = @p0", accrual)))
+            Assert.Equal(2001, CInt(Execute("select int_writebackid from external_sync where id = @p0", supplier)))
+        Finally
+            AdkNetWrapper.Api.AdkClose()
+            MelroroCommon.open_visma_path = ""
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub VismaExportRefusesANewProjectWithoutAProjectNumber()
         Dim folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())).FullName
         Try

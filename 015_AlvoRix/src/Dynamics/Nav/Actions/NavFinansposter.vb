@@ -1,3 +1,4 @@
+Imports System.Globalization
 Imports JalraTor
 Imports AlvoRix.Dynamics.Nav.Models
 
@@ -26,7 +27,7 @@ Namespace Dynamics.Nav.Actions
                 .int_documentno = properties("Document_No"),
                 .time_date = Left(properties("Posting_Date"), 10),
                 .str_info = properties("Description"),
-                .dec_sum = Double.Parse(Replace(properties("Amount"), ".", ",")),
+                .dec_sum = Double.Parse(properties("Amount"), CultureInfo.InvariantCulture),
                 .int_project0 = int_project0,
                 .int_project1 = int_project1,
                 .int_project2 = int_project2,
@@ -43,7 +44,7 @@ Namespace Dynamics.Nav.Actions
         Public Function SetDataOnEntryInDb(properties As Content, importedVoucher As imported_voucher, int_project0 As Integer, int_project1 As Integer, int_project2 As Integer, str_project As String) As String
             importedVoucher.time_date = Left(properties("Posting_Date"), 10)
             importedVoucher.str_info = properties("Description")
-            importedVoucher.dec_sum = Double.Parse(Replace(properties("Amount"), ".", ","))
+            importedVoucher.dec_sum = Double.Parse(properties("Amount"), CultureInfo.InvariantCulture)
             importedVoucher.int_project0 = int_project0
             importedVoucher.int_project1 = int_project1
             importedVoucher.int_project2 = int_project2

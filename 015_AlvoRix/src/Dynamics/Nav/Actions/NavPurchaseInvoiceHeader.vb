@@ -1,3 +1,4 @@
+Imports System.Globalization
 Imports JalraTor
 Imports AlvoRix.Dynamics.Nav.Models
 
@@ -16,9 +17,8 @@ Namespace Dynamics.Nav.Actions
         Public Function MapToSupplierinvoice(int_company As Integer, properties As Content) As imported_supplierinvoice
             Dim importedSupplierinvoice As imported_supplierinvoice = Nothing
             Try
-                ' Project fields always start at 0 and "". The amounts swap "." for "," before
-                ' parsing, so parsing assumes the current culture uses a comma decimal separator,
-                ' e.g. "1234.50" becomes 1234,50.
+                ' Project fields always start at 0 and "". The amounts are parsed with a point as
+                ' decimal separator, e.g. "1234.50" becomes 1234,50.
                 importedSupplierinvoice = New imported_supplierinvoice() With
                 {
                     .int_project0 = 0,
@@ -30,10 +30,10 @@ Namespace Dynamics.Nav.Actions
                     .int_documentno = properties("No"),
                     .time_supplierinvoicedate = Left(properties("Document_Date"), 10),
                     .str_suppliername = properties("Buy_from_Vendor_Name"),
-                    .dec_sum = Double.Parse(Replace(properties("Amount"), ".", ",")),
+                    .dec_sum = Double.Parse(properties("Amount"), CultureInfo.InvariantCulture),
                     .str_supplierinvoiceno = properties("Vendor_Invoice_No"),
-                    .dec_total = Double.Parse(Replace(properties("Amount_Including_VAT"), ".", ",")),
-                    .dec_invoice_total = Double.Parse(Replace(properties("Amount_Including_VAT"), ".", ","))
+                    .dec_total = Double.Parse(properties("Amount_Including_VAT"), CultureInfo.InvariantCulture),
+                    .dec_invoice_total = Double.Parse(properties("Amount_Including_VAT"), CultureInfo.InvariantCulture)
                 }
             Catch ex As Exception
                 ' The original exception stays attached as the inner exception, and its message is
@@ -55,10 +55,10 @@ Namespace Dynamics.Nav.Actions
             entityInDb.str_supplierinvoicetype = "F"
             entityInDb.time_supplierinvoicedate = Left(properties("Document_Date"), 10)
             entityInDb.str_suppliername = properties("Buy_from_Vendor_Name")
-            entityInDb.dec_sum = Double.Parse(Replace(properties("Amount"), ".", ","))
+            entityInDb.dec_sum = Double.Parse(properties("Amount"), CultureInfo.InvariantCulture)
             entityInDb.str_supplierinvoiceno = properties("Vendor_Invoice_No")
-            entityInDb.dec_total = Double.Parse(Replace(properties("Amount_Including_VAT"), ".", ","))
-            entityInDb.dec_invoice_total = Double.Parse(Replace(properties("Amount_Including_VAT"), ".", ","))
+            entityInDb.dec_total = Double.Parse(properties("Amount_Including_VAT"), CultureInfo.InvariantCulture)
+            entityInDb.dec_invoice_total = Double.Parse(properties("Amount_Including_VAT"), CultureInfo.InvariantCulture)
         End Sub
     End Class
 End Namespace

@@ -126,7 +126,7 @@ Public Class Analysis
         Dim QRKeys As String() = (From match As Match In Regex.Matches(QRString, """(\w+)"":") Select match.Groups(1).Value).ToArray
         ' Values are numbers, quoted strings or a bare colon. They pair with keys by index, and
         ' fewer values than keys throws out of this function.
-        Dim QRValues As String() = (From match As Match In Regex.Matches(QRString, "(:\d+(\.\d+)?|:""[^""]*""|:)") Select match.Groups(0).Value).ToArray
+        Dim QRValues As String() = (From match As Match In Regex.Matches(QRString, "(:-?\d+(\.\d+)?|:""[^""]*""|:)") Select match.Groups(0).Value).ToArray
         Dim QRDataResult As New Dictionary(Of String, String)
 
         If QRString = "" Then Return QRDataResult

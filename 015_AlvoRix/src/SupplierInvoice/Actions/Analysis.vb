@@ -25,8 +25,8 @@ Public Class Analysis
 
             Dim fraudScore = 0
 
-            ' Each flag stops later rows from scoring that field again. Several matching parts of
-            ' one value can each add a point, so Score can exceed 3.
+            ' Each flag stops further parts and later rows from scoring that field again, so Score
+            ' is at most 3.
             Dim supplierOCR_organisationNumberMatch As Boolean = False
             Dim supplierOCR_bgiroMatch As Boolean = False
             Dim supplierOCR_pgiroMatch As Boolean = False
@@ -56,7 +56,7 @@ Public Class Analysis
                             If DigitsOnlyRegex.Replace(supplier_ornr_part, "").Length > 6 And Regex.IsMatch(str_ocrdata_numbers_fraud, Trim(DigitsOnlyRegex.Replace(supplier_ornr_part, ""))) Then
                                 fraudScore = fraudScore + 1
                                 supplierOCR_organisationNumberMatch = True
-
+                                Exit For
                             End If
                         End If
                     Next
@@ -78,7 +78,7 @@ Public Class Analysis
                             If DigitsOnlyRegex.Replace(supplier_bgiro_part, "").Length > 6 And Regex.IsMatch(str_ocrdata_numbers_fraud, Trim(DigitsOnlyRegex.Replace(supplier_bgiro_part, ""))) Then
                                 fraudScore = fraudScore + 1
                                 supplierOCR_bgiroMatch = True
-
+                                Exit For
                             End If
                         End If
                     Next
@@ -98,7 +98,7 @@ Public Class Analysis
                             If DigitsOnlyRegex.Replace(supplier_pgiro_part, "").Length > 6 And Regex.IsMatch(str_ocrdata_numbers_fraud, Trim(DigitsOnlyRegex.Replace(supplier_pgiro_part, ""))) Then
                                 fraudScore = fraudScore + 1
                                 supplierOCR_pgiroMatch = True
-
+                                Exit For
                             End If
                         End If
                     Next

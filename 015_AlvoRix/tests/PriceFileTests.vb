@@ -114,8 +114,8 @@ Public Class PriceFileTests
         Dim discounts = DataLines("onninen_rabatt.txt").Select(Function(l) New Onninen.OnninenArticleDiscount(l)).ToList()
         ' An article line gives its net price.
         Assert.Equal(150.0, discounts(0).CalculateDiscount(basePrices(0)))
-        ' A group line: the second percentage is taken from the base price, 200 less 15 %.
-        Assert.Equal(170.0, discounts(1).CalculateDiscount(basePrices(0)), 6)
+        ' A group line: the percentages compound, 200 less 10 % less 15 %.
+        Assert.Equal(153.0, discounts(1).CalculateDiscount(basePrices(0)), 6)
         ' A line for another group leaves the base price.
         Assert.Equal(50.0, discounts(1).CalculateDiscount(basePrices(1)))
         ' A group line with no percentage: 0 % off.

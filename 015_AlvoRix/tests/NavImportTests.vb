@@ -65,6 +65,11 @@ Public Class NavImportTests
             Assert.Equal("/NAV/OData/ItemList?", (Await served).PathAndQuery)
             Assert.Empty(failed.Entries)
             Assert.Contains(logged, Function(l) l.StartsWith("Error in result"))
+
+            ' The word error inside a value leaves the page whole.
+            served = server.ServeOnce(200, Page.Replace("Kabel EKK", "Kabel EKK, error-free"))
+            Assert.Equal(2, (Await reader.GetResources(New NavItemList(), New PaginationInfo())).Entries.Count)
+            Await served
         End Using
     End Function
 

@@ -17,6 +17,8 @@ Partial Public Class DispatcherTests
             RunDispatcherUntilCompleted(group, configId, 30)
         End Using
         Assert.Equal(2, CInt(Execute("select count(*) from imported_project where int_company = @p0 and int_closed = case str_code_of_project when 'P1' then 0 else 1 end", company)))
+        ' NAV sends a missing ending date as the least date, which is stored as no date.
+        Assert.Equal(2, CInt(Execute("select count(*) from imported_project where int_company = @p0 and str_date_of_end = ''", company)))
     End Sub
 
 End Class

@@ -27,7 +27,10 @@ namespace ValbeTra.IntegrationHelper.Extensions.Webclient
             // and credential settings on the WebClient are not carried over.
             foreach (var key in webclient.Headers.AllKeys)
             {
-                request.Headers.Add(key, webclient.Headers[key]);
+                if (request is HttpWebRequest && WebHeaderCollection.IsRestricted(key))
+                    SetRestrictedHeader((HttpWebRequest)request, key, webclient.Headers[key]);
+                else
+                    request.Headers.Add(key, webclient.Headers[key]);
             }
 
             // The boundary comes from the current clock ticks in hex, so it differs on every call.
@@ -68,6 +71,18 @@ namespace ValbeTra.IntegrationHelper.Extensions.Webclient
                 stream.CopyTo(ms);
                 return ms.ToArray();
             }
+        }
+
+        private static void SetRestrictedHeader(HttpWebRequest request, string name, string value)
+        {
+            if (string.Equals(name, "User-Agent", StringComparison.OrdinalIgnoreCase))
+                request.UserAgent = value;
+            else if (string.Equals(name, "Content-Type", StringComparison.OrdinalIgnoreCase))
+                request.ContentType = value;
+            else if (string.Equals(name, "Accept", StringComparison.OrdinalIgnoreCase))
+                request.Accept = value;
+            else if (string.Equals(name, "Referer", StringComparison.OrdinalIgnoreCase))
+                request.Referer = value;
         }
     }
 }

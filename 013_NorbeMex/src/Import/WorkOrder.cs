@@ -142,6 +142,7 @@ namespace NorbeMex.Import
             {
                 Log.Write("Start workOrder import from Cityworks", "rekylservice", true, true);
                 InitAPIInstance();
+                var dtmRunStart = DateTime.Now;
                 InitData();
                 ImportWorkorder();
                 ImportAttachments();
@@ -150,8 +151,9 @@ namespace NorbeMex.Import
                 {
                     // The sync time is written only when something was added. A run that finds
                     // nothing new leaves the previous time_sync in place, so the attachment cutoff
-                    // does not move forward.
-                    db.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id).time_sync = DateTime.Now;
+                    // does not move forward. It is the time before Cityworks was read, so an
+                    // attachment added while the run goes on is not left behind the cutoff.
+                    db.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id).time_sync = dtmRunStart;
                     db.SaveChanges();
                 }
             }

@@ -29,11 +29,13 @@ namespace NorbeMex.Tests
         };
         public readonly List<string> UpdatedFiles = new List<string>();
         private readonly LocalHttpServer server;
+        private Action<LocalHttpServer.Request> during;
 
         public WorkOrderJobTests()
         {
             server = new LocalHttpServer(r =>
             {
+                during?.Invoke(r);
                 switch (r.Path)
                 {
                     case "/Ams/Attachments/DownloadWorkOrderAttachment": return new byte[] { 1, 2 };
@@ -170,6 +172,31 @@ namespace NorbeMex.Tests
             Assert.Contains("filename=\"ny.pdf\"", upload.Body);
             Assert.Equal("tok", System.Web.HttpUtility.ParseQueryString(upload.Query)["token"]);
             Assert.True(config.time_sync > DateTime.Now.AddMinutes(-1));
+        }
+
+        [Fact]
+        public void ExportSendsAWorkOrderChangedWhileItRanOnTheNextRun()
+        {
+            var config = Config(212);
+            config.time_sync = DateTime.Now.AddDays(-1);
+            db.workorder.Add(new workorder { str_external_reference = "E1", str_external_system = "Cityworks", int_status = 0, time_modified = DateTime.Now });
+            var later = db.workorder.Add(new workorder { str_external_reference = "E2", str_external_system = "Cityworks", int_status = 0, time_modified = DateTime.Now.AddDays(-2) });
+            answers["/Ams/WorkOrder/ByIds"] = new[] { new { WorkOrderId = "E1" }, new { WorkOrderId = "E2" } };
+            answers["/Ams/WorkOrder/Update"] = new { };
+            during = r =>
+            {
+                if (r.Path != "/Ams/WorkOrder/Update") return;
+                during = null;
+                later.time_modified = DateTime.Now;
+                db.SaveChanges();
+            };
+
+            Run(typeof(NorbeMex.Export.WorkOrder), config);
+            Run(typeof(NorbeMex.Export.WorkOrder), config);
+
+            var updates = server.Requests.Where(r => r.Path == "/Ams/WorkOrder/Update")
+                .Select(r => JsonConvert.DeserializeObject<NorbeMex.Models.Request.Ams.WorkOrder.UpdateStatus>(r.Form["data"]).WorkOrderId);
+            Assert.Equal(new[] { "E1", "E2" }, updates);
         }
     }
 }

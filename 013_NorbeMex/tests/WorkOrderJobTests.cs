@@ -198,5 +198,24 @@ namespace NorbeMex.Tests
                 .Select(r => JsonConvert.DeserializeObject<NorbeMex.Models.Request.Ams.WorkOrder.UpdateStatus>(r.Form["data"]).WorkOrderId);
             Assert.Equal(new[] { "E1", "E2" }, updates);
         }
+
+        [Fact]
+        public void ExportDoesNotSendACommentCityworksAlreadyHas()
+        {
+            var config = Config(212);
+            var order = db.workorder.Add(new workorder { str_external_reference = "E1", str_external_system = "Cityworks", int_status = 0 });
+            db.SaveChanges();
+            db.comment.Add(new comment { int_reference = order.id, int_type = 8, str_comment = "Klart", time_date = new DateTime(2024, 6, 10, 12, 0, 0) });
+            answers["/Ams/WorkOrder/ByIds"] = new[] { new { WorkOrderId = "E1" } };
+            answers["/Ams/Comment/ByActivityIds"] = new Dictionary<string, object>
+            {
+                ["E1"] = new[] { new { CommentId = 9, ActivityId = "E1", Comments = "Klart", DateCreated = new DateTime(2024, 6, 10, 12, 0, 0) } },
+            };
+            answers["/Ams/Comment/Add"] = new { CommentId = 10, DateCreated = DateTime.Now };
+
+            Run(typeof(NorbeMex.Export.WorkOrder), config);
+
+            Assert.DoesNotContain(server.Requests, r => r.Path == "/Ams/Comment/Add");
+        }
     }
 }

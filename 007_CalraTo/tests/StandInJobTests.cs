@@ -139,6 +139,15 @@ namespace CalraTo.Tests
                 next = reserve.id + 1;
                 for (int id = next; id < next + 20; id++)
                     db.Database.ExecuteSqlCommand("insert into projectview (id, int_company) values (@p0, @p1)", id, company);
+                // Product 77 is linked to an article with a unit of its own, not the fallback "st".
+                if (!db.object_property.Any(x => x.str_name == "article_unit"))
+                    db.object_property.Add(new object_property { str_name = "article_unit" });
+                db.SaveChanges();
+                db.object_value.Add(new object_value { int_property = db.object_property.First(x => x.str_name == "article_unit").id, int_no = company, str_name = "m" });
+                var article = db.article.Add(new article { str_no = "p" + company, int_unit = company });
+                db.SaveChanges();
+                db.article_imported_link.Add(new article_imported_link { int_company = company, str_imported_articleno = "77", int_article = article.id });
+                db.SaveChanges();
             }
             try
             {
@@ -157,6 +166,7 @@ namespace CalraTo.Tests
                 Assert.Equal(("Upsales", 6, 3, "Storgatan 1", "Anna Ek", "040-1"), (wo.str_external_system, wo.int_status.Value, wo.int_ordertype.Value, wo.str_workingsite, wo.str_contactperson, wo.str_buyerphone));
                 var line = db.preinvoice_line_manual.Single(x => x.int_workorder == wo.id);
                 Assert.Equal(("77", "Pump", 2m, 100m, 10m), (line.str_article_no, line.str_name, line.dec_quantity.Value, line.dec_price.Value, line.dec_discount.Value));
+                Assert.Equal((company, "m"), (line.int_unit.Value, line.str_unit));
                 var writeBack = db.external_sync.Single(x => x.int_company == company);
                 Assert.Equal((1, 0, project.id.ToString()), (writeBack.int_objecttype.Value, writeBack.int_task.Value, writeBack.int_writebackid));
                 Assert.Contains($"<int_company>{company}</int_company>", writeBack.str_data);

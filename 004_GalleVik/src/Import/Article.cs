@@ -84,8 +84,11 @@ namespace GalleVik.Import
                 }
                 catch (Exception ex)
                 {
-                    db.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id).str_syncerror = ex.Message;
-                    db.SaveChanges();
+                    using (Entities errorDb = Entities.ConnectToSqlServer(dsn))
+                    {
+                        errorDb.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id).str_syncerror = ex.Message;
+                        errorDb.SaveChanges();
+                    }
                     return;
                 }
             }

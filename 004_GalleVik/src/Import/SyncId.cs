@@ -97,8 +97,11 @@ namespace GalleVik.Import
                 {
                     Log.Error(e, "rekylservice", true, true);
                     // Only the message is kept; the full exception goes to the log.
-                    datacontext.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id).str_syncerror = e.Message;
-                    datacontext.SaveChanges();
+                    using (var errorDb = Entities.ConnectToSqlServer(dsn))
+                    {
+                        errorDb.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id).str_syncerror = e.Message;
+                        errorDb.SaveChanges();
+                    }
                 }
             }
         }

@@ -37,6 +37,7 @@ namespace GalleVik.Import
                     }
 
                     DateTime dtmFetchFrom = (syncConfig.time_sync == null) ? DateTime.MinValue : syncConfig.time_sync.Value;
+                    DateTime dtmRunStart = DateTime.Now;
 
                     bool done = false;
                     bool addedOk = false;
@@ -74,7 +75,7 @@ namespace GalleVik.Import
                     {
                         // This is reached only when the batch held everything pending. Otherwise
                         // the old time is kept so the leftover rows are fetched again.
-                        db.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id).time_sync = DateTime.Now;
+                        db.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id).time_sync = dtmRunStart;
                         db.SaveChanges();
                     }
 

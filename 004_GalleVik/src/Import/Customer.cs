@@ -35,6 +35,7 @@ namespace GalleVik.Import
                     }
 
                     DateTime dtmFetchFrom = (syncConfig.time_sync == null) ? DateTime.MinValue : syncConfig.time_sync.Value;
+                    DateTime dtmRunStart = DateTime.Now;
 
                     bool done = false;
                     bool addedOk = false;
@@ -95,7 +96,7 @@ namespace GalleVik.Import
                     // Update the sync time if we are 100% OK..
                     if (addedOk && done)
                     {
-                        db.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id).time_sync = DateTime.Now;
+                        db.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id).time_sync = dtmRunStart;
                         db.SaveChanges();
                     }
 

@@ -38,6 +38,7 @@ namespace GalleVik.Import
                         syncConfig.time_sync = null;
                     }
                     DateTime dtmFetchFrom = syncConfig.time_sync.HasValue ? syncConfig.time_sync.Value : DateTime.MinValue;
+                    DateTime dtmRunStart = DateTime.Now;
 
                     bool hasChanges = false;
                     bool fetchIsComplete = false;
@@ -92,7 +93,7 @@ namespace GalleVik.Import
                     // fetch is repeated from the same point next run.
                     if (hasChanges && fetchIsComplete)
                     {
-                        db.external_sync_config.FirstOrDefault((x) => x.id == syncConfig.id).time_sync = DateTime.Now;
+                        db.external_sync_config.FirstOrDefault((x) => x.id == syncConfig.id).time_sync = dtmRunStart;
                         db.SaveChanges();
                     }
                     items = null;

@@ -313,5 +313,28 @@ namespace GalleVik.Tests
             Assert.Equal(new[] { ("4010", 250m, "7"), ("2990", -250m, "") }, lines);
             Assert.NotNull(Queued(queued.id).time_completed);
         }
+
+        [Fact]
+        public void ExportTimereport_reverses_a_report_taken_out_of_approved_status_with_the_approvals_lines_negated()
+        {
+            var order = Add(new workorder { int_custom5 = 7 });
+            string data = $"<id>9002</id><int_workorder>{order.id}</int_workorder><time_date>2024-01-15</time_date><int_status>0</int_status><int_status_previous>1</int_status_previous><str_project>P-9</str_project><int_salesman_category>3</int_salesman_category>"
+                        + "<row><str_name>Montage</str_name><str_article_no>TIM</str_article_no><dec_quantity>2,5</dec_quantity><dec_price>500</dec_price><dec_pricebuy>100</dec_pricebuy><int_unit>1</int_unit><str_voucher_account>4010</str_voucher_account><str_voucher_counteraccount>2990</str_voucher_counteraccount></row>";
+            Add(new external_sync { int_company = company, int_objecttype = 8, int_task = 1, int_writebackid = "9002", str_data = data, time_created = DateTime.Now });
+
+            Run(new external_sync_config
+            {
+                int_company = company, int_resourcetype = (int)ResourceType.ExportTimereport, str_parameter1 = "EN", str_parameter2 = "N", str_parameter4 = folder, str_parameter11 = "'GL07_'yyMMdd'##'",
+                str_parameter12 = "BI", str_parameter13 = "GL", str_parameter14 = "TR", str_parameter15 = "7010", str_parameter16 = "1790",
+                str_parameter7 = "Dim1=workorder.str_project,Dim2=WorkorderCustom5OrSalesmanCategory", str_parameter8 = "Dim1=workorder.str_project",
+            });
+
+            XElement voucher = XDocument.Load(Directory.GetFiles(folder, "GL07_*.xml").Single()).Root.Element(Trn + "Voucher");
+            var lines = voucher.Elements(Trn + "Transaction").Select(t => (
+                t.Element(Trn + "GLAnalysis").Element(Lib + "Account").Value,
+                decimal.Parse(t.Element(Trn + "Amounts").Element(Lib + "Amount").Value, CultureInfo.InvariantCulture),
+                t.Element(Trn + "GLAnalysis").Element(Trn + "Dim2").Value)).ToList();
+            Assert.Equal(new[] { ("4010", -250m, "7"), ("2990", 250m, "") }, lines);
+        }
     }
 }

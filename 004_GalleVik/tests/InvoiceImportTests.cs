@@ -129,5 +129,28 @@ namespace GalleVik.Tests
                 Assert.Empty(db.supplierinvoice_line);
             }
         }
+
+        [Fact]
+        public void InvoiceImport_files_only_this_companys_stored_invoices_that_lack_a_file_and_keeps_its_sync_time_while_a_voucher_is_left_out()
+        {
+            using (var db = new Entities(Effort.DbConnectionFactory.CreateTransient()))
+            {
+                var order = new workorder { str_project = "P-9" };
+                db.workorder.Add(order);
+                var own = db.supplierinvoice.Add(new supplierinvoice { int_company = 7, int_documentno = 300120 });
+                var other = db.supplierinvoice.Add(new supplierinvoice { int_company = 8, int_documentno = 300121 });
+                db.SaveChanges();
+                typeof(Import.Invoice).GetField("fixMissingPDFDocuments", BindingFlags.NonPublic | BindingFlags.Static).SetValue(null, true);
+                string files = "<AgressoQE><doc_index_2>300123</doc_index_2><doc_type>LEVFAKTURA</doc_type><doc_guid>g-docx</doc_guid><file_name>offert</file_name><file_suffix>docx</file_suffix><title>Offert</title></AgressoQE>"
+                             + "<AgressoQE><doc_index_2>300120</doc_index_2><doc_type>LEVFAKTURA</doc_type><doc_guid>g-120</doc_guid><file_name>faktura</file_name><file_suffix>pdf</file_suffix><title>Faktura</title></AgressoQE>"
+                             + "<AgressoQE><doc_index_2>300121</doc_index_2><doc_type>LEVFAKTURA</doc_type><doc_guid>g-121</doc_guid><file_name>faktura</file_name><file_suffix>pdf</file_suffix><title>Faktura</title></AgressoQE>";
+
+                using (var erp = Erp(string.Format(Lines, order.id), files))
+                    Assert.Null(Run(db, erp).time_sync);
+
+                Assert.NotNull(own.bin_invoice);
+                Assert.Null(other.bin_invoice);
+            }
+        }
     }
 }

@@ -268,6 +268,21 @@ namespace GalleVik.Tests
         }
 
         [Fact]
+        public void Export_writes_a_preinvoice_whose_rows_name_a_work_order_that_is_gone()
+        {
+            var preinvoice = Add(new preinvoice { str_assigner = "Bygg AB" });
+            string data = $"<str_no>K{company}</str_no><str_assigner>Bygg AB</str_assigner><int_manager>0</int_manager><int_buildservice>0</int_buildservice><int_office>1</int_office><time_date>2024-05-15</time_date>"
+                        + "<row><str_type_of_row>A</str_type_of_row><str_name>Skruv</str_name><str_imported_articleno>SK-10</str_imported_articleno><int_workorder>-1</int_workorder><dec_quantity>2</dec_quantity><str_unit>ST</str_unit><dec_price>12,50</dec_price><dec_pricesum>25,00</dec_pricesum></row>";
+            var queued = Add(new external_sync { int_company = company, int_objecttype = 2, int_task = 1, int_writebackid = preinvoice.id.ToString(), str_data = data, time_created = DateTime.Now });
+
+            Run(new external_sync_config { int_company = company, int_resourcetype = (int)ResourceType.Export, str_parameter1 = "EN", str_parameter2 = "N", str_parameter4 = folder, str_parameter9 = "'LG04_'yyMMdd'##'" });
+
+            XElement o = XDocument.Load(Directory.GetFiles(folder, "LG04_*.xml").Single()).Root.Element(Ord + "Order");
+            Assert.Equal("SK-10", o.Element(Ord + "Details").Elements(Ord + "Detail").Single().Element(Ord + "BuyerProductCode").Value);
+            Assert.NotNull(Queued(queued.id).time_completed);
+        }
+
+        [Fact]
         public void Export_writes_the_preinvoices_included_supplier_invoice_files_beside_the_order_with_their_DS05_index()
         {
             var preinvoice = Add(new preinvoice { str_assigner = "Bygg AB" });

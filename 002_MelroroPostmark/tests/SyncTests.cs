@@ -110,6 +110,25 @@ namespace Melroro.Postmark.Tests
         }
 
         [Fact]
+        public void SendEmailSync_KeepsTheSentStatusOfEarlierEmailsWhenALaterSendFails()
+        {
+            var subjects = new[] { "Faktura " + Guid.NewGuid().ToString("N"), "Faktura " + Guid.NewGuid().ToString("N") };
+            var sends = 0;
+            reply = r =>
+            {
+                if (!subjects.Contains((string)JObject.Parse(r.Body)["Subject"])) return "{\"ErrorCode\":0}";
+                // The second of the two sends gets a reply that cannot be read, so the send throws.
+                if (++sends == 2) r.Response.ContentType = "application/json; charset=no-such-charset";
+                return $"{{\"SubmittedAt\":\"2026-03-01T10:00:00\",\"MessageID\":\"{Guid.NewGuid()}\",\"ErrorCode\":0}}";
+            };
+            var emailIds = subjects.Select(s => AddEmail(s, null, 0, "a@kund.se")).ToList();
+
+            new SendEmailSync(Dsn).Run();
+
+            Assert.Equal(new[] { 0, 2 }, emailIds.Select(id => Receivers(id).Single().int_status).OrderBy(x => x));
+        }
+
+        [Fact]
         public void ReadEmailStatusSync_MarksOpenedAndBouncedReceivers()
         {
             var messageId = "msg-" + Guid.NewGuid().ToString("N");
@@ -129,6 +148,25 @@ namespace Melroro.Postmark.Tests
             Assert.Contains($"GET /messages/outbound/opens/{messageId}?offset=0&count=3", Postmark.Requests.Select(r => r.ToString()));
             Assert.Equal(new[] { "a@kund.se 3  ", "b@kund.se 1 Mailbox unknown 1", "c@kund.se 2  " },
                 Receivers(emailId).Select(r => $"{r.str_receiver} {r.int_status} {r.str_error} {r.int_error_code}"));
+        }
+
+        [Fact]
+        public void ReadEmailStatusSync_ReadsFurtherOpensWhenOneReceiverOpensSeveralTimes()
+        {
+            var messageId = "msg-" + Guid.NewGuid().ToString("N");
+            var opens = new[] { "a@kund.se", "a@kund.se", "a@kund.se", "b@kund.se" };
+            reply = r =>
+            {
+                if (r.Path.StartsWith("/bounces") || !r.Path.Contains(messageId)) return "{\"TotalCount\":0,\"Bounces\":[],\"Opens\":[]}";
+                var query = r.Query.Split('=', '&'); // ?offset=N&count=M
+                var page = opens.Skip(int.Parse(query[1])).Take(int.Parse(query[3]));
+                return "{\"TotalCount\":4,\"Opens\":[" + string.Join(",", page.Select(o => $"{{\"Recipient\":\"{o}\"}}")) + "]}";
+            };
+            var emailId = AddEmail("Faktura", messageId, 2, "a@kund.se", "b@kund.se", "c@kund.se");
+
+            new ReadEmailStatusSync(Dsn).Run();
+
+            Assert.Equal(new[] { 3, 3, 2 }, Receivers(emailId).Select(r => r.int_status));
         }
     }
 }

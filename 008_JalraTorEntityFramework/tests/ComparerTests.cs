@@ -90,6 +90,23 @@ namespace JalraTor.EntityFramework.Tests
         }
 
         [Fact]
+        public void CompareList_sees_an_address_moved_to_the_next_mapped_field_as_a_change()
+        {
+            var mapping = new List<PropertyMap>
+            {
+                new PropertyMap { DbObjectProperty = "str_no", ExternalObjectPropery = "str_no", IsIdentity = true },
+                new PropertyMap { DbObjectProperty = "str_invoice_address1", ExternalObjectPropery = "str_invoice_address1" },
+                new PropertyMap { DbObjectProperty = "str_invoice_address2", ExternalObjectPropery = "str_invoice_address2" },
+            };
+            var stored = new imported_customer { str_no = "1", str_invoice_address1 = "Storgatan 1" };
+            var imported = new imported_customer { str_no = "1", str_invoice_address2 = "Storgatan 1" };
+
+            var result = Comparer.CompareList(new List<imported_customer> { stored }, new List<imported_customer> { imported }, mapping);
+
+            Assert.Single(result.Changes);
+        }
+
+        [Fact]
         public void CompareList_drops_models_without_identity_and_returns_nothing_for_an_empty_import()
         {
             var db = new List<imported_customer> { Customer("1", "x") };

@@ -45,6 +45,7 @@ namespace ValbeTra.IntegrationHelper.Tests
                 var token = server.Requests[0];
                 Assert.Equal("POST", token.Method);
                 Assert.Equal("Username=user&Password=p%26ss&Grant_Type=password", token.Body);
+                Assert.Equal("application/x-www-form-urlencoded", token.ContentType);
                 Assert.Single(server.Requests, r => r.Path.EndsWith("/token"));
                 Assert.All(server.Requests.Skip(1), r => Assert.Equal("bearer t-1", r.Headers["Authorization"]));
 

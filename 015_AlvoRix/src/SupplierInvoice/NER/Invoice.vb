@@ -203,7 +203,7 @@ Public Class Invoice
         Try
             ' Everything downstream works on uppercase text. Model tokens are uppercased before
             ' lookup in the gram maps.
-            text = Regex.Replace(ocr_data.ToUpper, "\\n", "")
+            text = Regex.Replace(ocr_data, "\\n", "").ToUpper
 
             Dim monthsDict As New Dictionary(Of String, Integer) From {
                 {"jan", 1},

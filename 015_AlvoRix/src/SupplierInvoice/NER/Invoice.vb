@@ -239,9 +239,8 @@ Public Class Invoice
                 Dim s = status.Groups()
                 Dim d = Integer.Parse(s(1).Value)
                 Dim m = Integer.Parse(CStr(monthsDict(s(2).Value)))
-                ' A two-digit year is kept as parsed: "5 okt 23" becomes "23-10-05", and a year
-                ' like "07" loses its zero.
-                Dim y = Integer.Parse(s(3).Value)
+                ' A two-digit year is expanded to four digits: "5 okt 23" becomes "2023-10-05".
+                Dim y = System.Globalization.CultureInfo.InvariantCulture.Calendar.ToFourDigitYear(Integer.Parse(s(3).Value))
                 Dim convertedDate As String = CStr(y)
                 If m < 10 Then
                     convertedDate &= "-0" & m

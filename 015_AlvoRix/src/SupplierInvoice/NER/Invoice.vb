@@ -158,12 +158,11 @@ Public Class Invoice
             tokenTrigramMap = New Dictionary(Of String, List(Of String()))()
 
             ' Iterate through each token
-            For Each token As String In tokens
+            For Each token As String In tokens.Distinct()
                 ' Iterate through each trigram
                 For Each trigram As String() In trigrams
-                    ' Contains compares whole tokens. A token occurring k times in tokens is
-                    ' visited k times, so each of its grams appears k times in its list and is
-                    ' scored k times downstream.
+                    ' Contains compares whole tokens. Each distinct token is visited once, so
+                    ' each of its grams appears once in its list.
                     If trigram.Contains(token) Then
                         ' If token is not already a key in the dictionary, add it with an empty list
                         If (Not tokenTrigramMap.ContainsKey(token)) Then
@@ -178,7 +177,7 @@ Public Class Invoice
 
             '' Iterate through each token
             tokenPentagramMap = New Dictionary(Of String, List(Of String()))()
-            For Each token In tokens
+            For Each token In tokens.Distinct()
                 ' Iterate through each pentagram
                 For Each pentagram As String() In pentagrams
                     If pentagram.Contains(token) Then

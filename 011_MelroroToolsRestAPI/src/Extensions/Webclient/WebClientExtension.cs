@@ -26,7 +26,10 @@ namespace Melroro.Tools.RestAPI.Extensions.Webclient
             request.Method = "POST";
             foreach (var header in webclient.Headers.AllKeys)
             {
-                request.Headers.Add(header, webclient.Headers[header]);
+                if (request is HttpWebRequest && WebHeaderCollection.IsRestricted(header))
+                    SetRestrictedHeader((HttpWebRequest)request, header, webclient.Headers[header]);
+                else
+                    request.Headers.Add(header, webclient.Headers[header]);
             }
 
             // The tick count in hex makes the boundary differ between calls. It must not appear
@@ -65,6 +68,18 @@ namespace Melroro.Tools.RestAPI.Extensions.Webclient
                 responseStream.CopyTo(stream);
                 return stream.ToArray();
             }
+        }
+
+        private static void SetRestrictedHeader(HttpWebRequest request, string name, string value)
+        {
+            if (string.Equals(name, "User-Agent", StringComparison.OrdinalIgnoreCase))
+                request.UserAgent = value;
+            else if (string.Equals(name, "Content-Type", StringComparison.OrdinalIgnoreCase))
+                request.ContentType = value;
+            else if (string.Equals(name, "Accept", StringComparison.OrdinalIgnoreCase))
+                request.Accept = value;
+            else if (string.Equals(name, "Referer", StringComparison.OrdinalIgnoreCase))
+                request.Referer = value;
         }
     }
 }

@@ -840,8 +840,9 @@ Public Class Data
                         ' hmmm, they are not equal, reset all variables and start from the beginning again..
 
                         idxNeedle = 0
-                        ' After a mismatch the search resumes after the mismatching character.
-                        idxHaystack = j + 1
+                        ' After a mismatch the search resumes one character after where the
+                        ' attempt began.
+                        idxHaystack = index + 1
                         Exit For
                     End If
 

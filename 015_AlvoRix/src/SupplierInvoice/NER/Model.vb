@@ -57,8 +57,9 @@ Public Class Model
         logNoNewline = lognonewlinearg
         conn = New SqlConnection(dsn)
         conn2 = New SqlConnection(dsn)
-        ' Only conn is opened here. conn2 is opened by Save.
+        ' conn is only tried here; TestModel opens it, and Save opens conn2.
         conn.Open()
+        conn.Close()
         reprocess = reprocessArg
         trainingIds = ids
         modelBySupplier = New Dictionary(Of String, Dictionary(Of String, Dictionary(Of String, Integer)))
@@ -226,6 +227,7 @@ Public Class Model
         Dim indexBySupplier As New Dictionary(Of String, Dictionary(Of String, List(Of KeyValuePair(Of String, Integer))))
         Dim c As New SqlConnection(dsn)
         c.Open()
+        Try
         Dim cmd As New SqlCommand("SELECT * FROM supplierinvoice_model WITH (NOLOCK)", c)
         Dim rdr As SqlDataReader = cmd.ExecuteReader()
         While rdr.Read
@@ -253,7 +255,9 @@ Public Class Model
         End While
         Me.indexBySupplier = indexBySupplier
         rdr.Close()
-        c.Close()
+        Finally
+            c.Close()
+        End Try
     End Sub
     Public Sub Save()
         conn2.Open()

@@ -108,6 +108,7 @@ Public Class Data_Old
         End If
 
         conn.Open()
+        Try
         Dim cmd2 = New SqlClient.SqlCommand(sql, conn)
         Dim reader = cmd2.ExecuteReader()
 
@@ -134,7 +135,9 @@ Public Class Data_Old
 
         reader.Close()
 
-        conn.Close()
+        Finally
+            conn.Close()
+        End Try
 
     End Sub
 
@@ -717,6 +720,7 @@ Public Class Data_Old
     Public Sub CreateTrainingAndTestData(distribution As Decimal)
 
         conn.Open()
+        Try
 
         Dim sql = "select str_supplier_number, COUNT(*) as c from supplierinvoice WITH (nolock) group by str_supplier_number order by c desc"
         Dim cmd = New SqlClient.SqlCommand(sql, conn)
@@ -791,7 +795,9 @@ Public Class Data_Old
             ti = ti + 1
         Next
 
-        conn.Close()
+        Finally
+            conn.Close()
+        End Try
     End Sub
 
     ''' <summary>

@@ -606,8 +606,8 @@ Public Class Invoice_old
         ' This local hides the tokens field; inside the attribute loop it is the per-value tally.
         Dim tokens = New Dictionary(Of String, Integer)
 
-        ' Counts the number of valid tokens
-        For Each entry As KeyValuePair(Of String, Long) In supportedRes(attr)
+        ' Counts the number of valid tokens; an attribute that no model key produced has none.
+        For Each entry As KeyValuePair(Of String, Long) In If(supportedRes.ContainsKey(attr), supportedRes(attr), New Dictionary(Of String, Long))
           Dim value As String = entry.Key
           Dim valueCount As Long = entry.Value
           Dim testItem = True

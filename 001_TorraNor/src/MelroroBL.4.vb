@@ -34,14 +34,14 @@ Partial Module MelroroBL
                     If int_status <> 2 Then
 
                         rows = New SqlCommand("update imported_article set dec_pricebuy = '" & toSQLdec(rs3.Item("InPris")) & "', " & _
-                        "str_name = '" & Left(toSQLstr(rs3.Item("Beskr")), 50) & "' " & _
-                        "where str_no = '" & Left(toSQLstr(rs3.Item("ProdNr")), 16) & "' " & _
+                        "str_name = '" & toSQLstr(Left(rs3.Item("Beskr") & "", 50)) & "' " & _
+                        "where str_no = '" & toSQLstr(Left(rs3.Item("ProdNr") & "", 16)) & "' " & _
                         "and int_company = " & rs1.Item("int_company"), conn2).ExecuteNonQuery
                     End If
 
                     If rows = 0 Then
-                        Call New SqlCommand("insert into imported_article (str_no, dec_pricebuy, str_name, int_company) values ('" & Left(toSQLstr(rs3.Item("ProdNr")), 16) & "', '" & toSQLdec(rs3.Item("InPris")) & "', " & _
-                        "'" & Left(toSQLstr(rs3.Item("Beskr")), 50) & "', " & rs1.Item("int_company") & ")", conn2).ExecuteNonQuery()
+                        Call New SqlCommand("insert into imported_article (str_no, dec_pricebuy, str_name, int_company) values ('" & toSQLstr(Left(rs3.Item("ProdNr") & "", 16)) & "', '" & toSQLdec(rs3.Item("InPris")) & "', " & _
+                        "'" & toSQLstr(Left(rs3.Item("Beskr") & "", 50)) & "', " & rs1.Item("int_company") & ")", conn2).ExecuteNonQuery()
                     End If
 
                     counter += 1
@@ -80,22 +80,22 @@ Partial Module MelroroBL
                     'Update
                     If int_status <> 2 Then
                         rows = New SqlCommand("update imported_customer set " & _
-                            "str_corporateno = '" & Left(toSQLstr(rs.Item("Orgnr")), 15) & "', " & _
-                            "str_assigner = '" & Left(toSQLstr(rs.Item("Name")), 50) & "', " & _
-                            "str_invoice_name = '" & Left(toSQLstr(rs.Item("YourRef")), 100) & "', " & _
-                            "str_invoice_address1 = '" & Left(toSQLstr(rs.Item("Box")), 50) & "', " & _
+                            "str_corporateno = '" & toSQLstr(Left(rs.Item("Orgnr") & "", 15)) & "', " & _
+                            "str_assigner = '" & toSQLstr(Left(rs.Item("Name") & "", 50)) & "', " & _
+                            "str_invoice_name = '" & toSQLstr(Left(rs.Item("YourRef") & "", 100)) & "', " & _
+                            "str_invoice_address1 = '" & toSQLstr(Left(rs.Item("Box") & "", 50)) & "', " & _
                             "str_invoice_address2 = '', " & _
-                            "str_invoice_postcode = '" & Left(toSQLstr(rs.Item("Zip")), 20) & "', " & _
-                            "str_invoice_city = '" & Left(toSQLstr(rs.Item("City")), 50) & "', " & _
-                            "str_invoice_phone = '" & Left(toSQLstr(rs.Item("Telephone")), 50) & "', " & _
-                            "str_pricelist = '" & Left(toSQLstr(rs.Item("Prislista")), 50) & "', " & _
-                            "str_invoice_mobile = '" & Left(toSQLstr(rs.Item("Mobil")), 50) & "', " & _
-                            "str_invoice_fax = '" & Left(toSQLstr(rs.Item("Telefax")), 50) & "', " & _
-                            "str_invoice_email = '" & Left(toSQLstr(rs.Item("Email")), 80) & "', " & _
+                            "str_invoice_postcode = '" & toSQLstr(Left(rs.Item("Zip") & "", 20)) & "', " & _
+                            "str_invoice_city = '" & toSQLstr(Left(rs.Item("City") & "", 50)) & "', " & _
+                            "str_invoice_phone = '" & toSQLstr(Left(rs.Item("Telephone") & "", 50)) & "', " & _
+                            "str_pricelist = '" & toSQLstr(Left(rs.Item("Prislista") & "", 50)) & "', " & _
+                            "str_invoice_mobile = '" & toSQLstr(Left(rs.Item("Mobil") & "", 50)) & "', " & _
+                            "str_invoice_fax = '" & toSQLstr(Left(rs.Item("Telefax") & "", 50)) & "', " & _
+                            "str_invoice_email = '" & toSQLstr(Left(rs.Item("Email") & "", 80)) & "', " & _
                             "int_buildservice = '0', " & _
                             "str_discount_agreement = '', " & _
-                            "str_paycond = '" & Left(toSQLstr(rs.Item("BetVillkor")), 50) & "' " & _
-                            "where str_no = '" & Left(toSQLstr(rs.Item("Id")), 50) & "' " & _
+                            "str_paycond = '" & toSQLstr(Left(rs.Item("BetVillkor") & "", 50)) & "' " & _
+                            "where str_no = '" & toSQLstr(Left(rs.Item("Id") & "", 50)) & "' " & _
                             "and int_company = " & rs1.Item("int_company"), conn2).ExecuteNonQuery
                     End If
 
@@ -109,21 +109,21 @@ Partial Module MelroroBL
                             "str_paycond " & _
                             ") values (" & _
                             "" & rs1.Item("int_company") & ", " & _
-                            "'" & Left(toSQLstr(rs.Item("Id")), 50) & "', " & _
-                            "'" & Left(toSQLstr(rs.Item("Orgnr")), 15) & "', " & _
-                            "'" & Left(toSQLstr(rs.Item("Name")), 50) & "', " & _
-                            "'" & Left(toSQLstr(rs.Item("YourRef")), 100) & "', " & _
-                            "'" & Left(toSQLstr(rs.Item("Box")), 50) & "', " & _
+                            "'" & toSQLstr(Left(rs.Item("Id") & "", 50)) & "', " & _
+                            "'" & toSQLstr(Left(rs.Item("Orgnr") & "", 15)) & "', " & _
+                            "'" & toSQLstr(Left(rs.Item("Name") & "", 50)) & "', " & _
+                            "'" & toSQLstr(Left(rs.Item("YourRef") & "", 100)) & "', " & _
+                            "'" & toSQLstr(Left(rs.Item("Box") & "", 50)) & "', " & _
                             "'', " & _
-                            "'" & Left(toSQLstr(rs.Item("Zip")), 20) & "', " & _
-                            "'" & Left(toSQLstr(rs.Item("City")), 50) & "', " & _
-                            "'" & Left(toSQLstr(rs.Item("Telephone")), 50) & "', " & _
-                            "'" & Left(toSQLstr(rs.Item("Prislista")), 50) & "', " & _
-                            "'" & Left(toSQLstr(rs.Item("Mobil")), 50) & "', " & _
-                            "'" & Left(toSQLstr(rs.Item("Telefax")), 50) & "', " & _
-                            "'" & Left(toSQLstr(rs.Item("Email")), 80) & "', " & _
+                            "'" & toSQLstr(Left(rs.Item("Zip") & "", 20)) & "', " & _
+                            "'" & toSQLstr(Left(rs.Item("City") & "", 50)) & "', " & _
+                            "'" & toSQLstr(Left(rs.Item("Telephone") & "", 50)) & "', " & _
+                            "'" & toSQLstr(Left(rs.Item("Prislista") & "", 50)) & "', " & _
+                            "'" & toSQLstr(Left(rs.Item("Mobil") & "", 50)) & "', " & _
+                            "'" & toSQLstr(Left(rs.Item("Telefax") & "", 50)) & "', " & _
+                            "'" & toSQLstr(Left(rs.Item("Email") & "", 80)) & "', " & _
                             "'0', '', " & _
-                            "'" & Left(toSQLstr(rs.Item("BetVillkor")), 50) & "'" & _
+                            "'" & toSQLstr(Left(rs.Item("BetVillkor") & "", 50)) & "'" & _
                             ")", conn2).ExecuteNonQuery()
                     End If
 
@@ -251,9 +251,9 @@ Partial Module MelroroBL
                             If int_status <> 2 Then
 
                                 sqlCode = "update imported_invoice set " & _
-                                    "time_invoicedate = '" & Left(toSQLstr(rs.Item("KundFaktFaktDatum")), 20) & "', " & _
-                                    "str_customername = '" & Left(toSQLstr(rs.Item("Name")), 50) & "', " & _
-                                    "str_invoicetype = '" & Left(toSQLstr(invoiceType), 10) & "', " & _
+                                    "time_invoicedate = '" & toSQLstr(Left(rs.Item("KundFaktFaktDatum") & "", 20)) & "', " & _
+                                    "str_customername = '" & toSQLstr(Left(rs.Item("Name") & "", 50)) & "', " & _
+                                    "str_invoicetype = '" & toSQLstr(Left(invoiceType, 10)) & "', " & _
                                     "dec_sum = '" & toSQLdec(priceNetto) & "', " & _
                                     "dec_invoice_total = '" & beloppSek & "' " & _
                                     "where int_documentno = '" & toSQLstr(rs.Item("KundFaktId")) & "' " & _
@@ -277,9 +277,9 @@ Partial Module MelroroBL
                                     ") values ('" & _
                                     toSQLstr(rs.Item("KundFaktId")) & "', " & _
                                     rs1.Item("int_company") & ", " & _
-                                    "'" & Left(toSQLstr(rs.Item("KundFaktFaktDatum")), 20) & "', " & _
-                                    "'" & Left(toSQLstr(rs.Item("Name")), 50) & "', " & _
-                                    "'" & Left(toSQLstr(invoiceType), 10) & "', " & _
+                                    "'" & toSQLstr(Left(rs.Item("KundFaktFaktDatum") & "", 20)) & "', " & _
+                                    "'" & toSQLstr(Left(rs.Item("Name") & "", 50)) & "', " & _
+                                    "'" & toSQLstr(Left(invoiceType, 10)) & "', " & _
                                     "'" & toSQLdec(priceNetto) & "', " & _
                                     "'" & beloppSek & "', " & _
                                     toSQLint(getProjectSegments(pt, 0)) & ", " & _
@@ -351,7 +351,7 @@ Partial Module MelroroBL
 
                         Dim InvoiceNum As String = toSQLstr(rs.Item("KundFaktId"))
 
-                        lastPayDate = Left(toSQLstr(lastPayDate), 20)
+                        lastPayDate = toSQLstr(Left(lastPayDate, 20))
 
                         Dim sqlCode As String
 
@@ -428,13 +428,13 @@ Partial Module MelroroBL
                         If int_status <> 2 Then
                             rows = New SqlCommand("update imported_price set dec_price = '" & toSQLdec(rs.Item("UtPris" & i)) & "' " & _
                                 "where str_pricelist = '" & i & "' " & _
-                                "and str_no = '" & Left(toSQLstr(rs.Item("ProdNr")), 50) & "' " & _
+                                "and str_no = '" & toSQLstr(Left(rs.Item("ProdNr") & "", 50)) & "' " & _
                                 "and int_company = " & rs1.Item("int_company"), conn2).ExecuteNonQuery
                         End If
 
                         If rows = 0 Then
                             Call New SqlCommand("insert into imported_price (str_pricelist, str_no, dec_price, int_company) " & _
-                                "values ('" & i & "', '" & Left(toSQLstr(rs.Item("ProdNr")), 50) & "', " & _
+                                "values ('" & i & "', '" & toSQLstr(Left(rs.Item("ProdNr") & "", 50)) & "', " & _
                                 "'" & toSQLdec(rs.Item("UtPris" & i)) & "', " & rs1.Item("int_company") & ")", conn2).ExecuteNonQuery()
                         End If
                     Next
@@ -525,13 +525,13 @@ Partial Module MelroroBL
                             If int_status <> 2 Then
                                 rows = New SqlCommand("update imported_price set dec_price = '" & toSQLdec(correctDiscount) & "' " & _
                                     "where str_pricelist = '0" & toSQLstr(cusnr) & "' " & _
-                                    "and str_no = '" & Left(toSQLstr(price.ProdNr), 50) & "' " & _
+                                    "and str_no = '" & toSQLstr(Left(price.ProdNr & "", 50)) & "' " & _
                                     "and int_company = " & rs1.Item("int_company"), conn2).ExecuteNonQuery
                             End If
 
                             If rows = 0 Then
                                 Call New SqlCommand("insert into imported_price (str_pricelist, str_no, dec_price, int_company) " & _
-                                    "values ('0" & toSQLstr(cusnr) & "', '" & Left(toSQLstr(price.ProdNr), 50) & "', " & _
+                                    "values ('0" & toSQLstr(cusnr) & "', '" & toSQLstr(Left(price.ProdNr & "", 50)) & "', " & _
                                     "'" & toSQLdec(correctDiscount) & "', " & rs1.Item("int_company") & ")", conn2).ExecuteNonQuery()
                             End If
                             counter += 1
@@ -588,7 +588,7 @@ Partial Module MelroroBL
                     Dim rows As Integer = 0
                     If int_status <> 2 Then
                         rows = New SqlCommand("update imported_pricelist set " & _
-                            "str_name = '" & Left(toSQLstr(rs.Item("Name")), 50) & "' " & _
+                            "str_name = '" & toSQLstr(Left(rs.Item("Name") & "", 50)) & "' " & _
                             "where str_no = '0" & toSQLstr(rs.Item("KundId")) & "' " & _
                             "and int_company = " & rs1.Item("int_company"), conn2).ExecuteNonQuery
                     End If
@@ -596,7 +596,7 @@ Partial Module MelroroBL
                     If rows = 0 Then
                         Call New SqlCommand("insert into imported_pricelist (str_no, str_name, int_company) " & _
                             "values ('0" & toSQLstr(rs.Item("KundId")) & "', " & _
-                            "'" & Left(toSQLstr(rs.Item("Name")), 50) & "', " & rs1.Item("int_company") & ")", conn2).ExecuteNonQuery()
+                            "'" & toSQLstr(Left(rs.Item("Name") & "", 50)) & "', " & rs1.Item("int_company") & ")", conn2).ExecuteNonQuery()
                     End If
                     counter += 1
 
@@ -670,13 +670,13 @@ Partial Module MelroroBL
                     If int_status <> 2 Then
 
                         rows = New SqlCommand("update imported_supplierinvoice set " & _
-                            "time_supplierinvoicedate = '" & Left(toSQLstr(rs.Item("FaktDatum")), 20) & "', " & _
-                            "str_suppliername = '" & Left(toSQLstr(rs.Item("Name")), 50) & "', " & _
-                            "str_supplierinvoicetype = '" & Left(toSQLstr(invoiceType), 10) & "', " & _
+                            "time_supplierinvoicedate = '" & toSQLstr(Left(rs.Item("FaktDatum") & "", 20)) & "', " & _
+                            "str_suppliername = '" & toSQLstr(Left(rs.Item("Name") & "", 50)) & "', " & _
+                            "str_supplierinvoicetype = '" & toSQLstr(Left(invoiceType, 10)) & "', " & _
                             "dec_sum = '" & toSQLdec(rs.Item("BeloppSek")) & "', " & _
-                            "str_supplierinvoiceno = '" & Left(toSQLstr(rs.Item("FaktNr")), 50) & "', " & _
+                            "str_supplierinvoiceno = '" & toSQLstr(Left(rs.Item("FaktNr") & "", 50)) & "', " & _
                             "dec_invoice_total = '" & toSQLdec(rs.Item("BeloppSekIncMoms")) & "' " & _
-                            "where int_documentno = '" & Left(toSQLstr(rs.Item("LopNr")), 50) & "' " & _
+                            "where int_documentno = '" & toSQLstr(Left(rs.Item("LopNr") & "", 50)) & "' " & _
                             "and int_company = " & rs1.Item("int_company") & " " & _
                             "and int_project0 = " & toSQLint(getProjectSegments(rs.Item("Pt"), 0)) & " " & _
                             "and int_project1 = " & toSQLint(getProjectSegments(rs.Item("Pt"), 1)) & "  " & _
@@ -694,13 +694,13 @@ Partial Module MelroroBL
                             toSQLint(getProjectSegments(rs.Item("Pt"), 1)) & ", " & _
                             toSQLint(getProjectSegments(rs.Item("Pt"), 2)) & ", " & _
                             "'" & toSQLstr(rs.Item("Pt")) & "', " & _
-                            "'" & Left(toSQLstr(rs.Item("LopNr")), 50) & "', " & _
+                            "'" & toSQLstr(Left(rs.Item("LopNr") & "", 50)) & "', " & _
                             rs1.Item("int_company") & ", " & _
-                            "'" & Left(toSQLstr(rs.Item("FaktDatum")), 20) & "', " & _
-                            "'" & Left(toSQLstr(rs.Item("Name")), 50) & "', " & _
-                            "'" & Left(toSQLstr(invoiceType), 10) & "', " & _
+                            "'" & toSQLstr(Left(rs.Item("FaktDatum") & "", 20)) & "', " & _
+                            "'" & toSQLstr(Left(rs.Item("Name") & "", 50)) & "', " & _
+                            "'" & toSQLstr(Left(invoiceType, 10)) & "', " & _
                             "'" & toSQLdec(rs.Item("BeloppSek")) & "', " & _
-                            "'" & Left(toSQLstr(rs.Item("FaktNr")), 50) & "', " & _
+                            "'" & toSQLstr(Left(rs.Item("FaktNr") & "", 50)) & "', " & _
                             "'" & toSQLdec(rs.Item("BeloppSekIncMoms")) & "' " & _
                             ")", conn2).ExecuteNonQuery()
                     End If
@@ -757,10 +757,10 @@ Partial Module MelroroBL
                 Dim rs As OleDb.OleDbDataReader = New OleDb.OleDbCommand(sqlstring, connbl).ExecuteReader
                 Do While rs.Read
 
-                    Dim invoiceNum As String = Left(toSQLstr(rs.Item("LopNr")), 50)
+                    Dim invoiceNum As String = toSQLstr(Left(rs.Item("LopNr") & "", 50))
                     Dim sum As Decimal = toSQLdec(rs.Item("BeloppSek"))
                     Dim paid As Boolean = rs.Item("Betald")
-                    Dim lastPayDate As String = Left(toSQLstr(rs.Item("LastBetDatum")), 20)
+                    Dim lastPayDate As String = toSQLstr(Left(rs.Item("LastBetDatum") & "", 20))
 
                     If Not paid Then
                         Continue Do
@@ -887,8 +887,8 @@ Partial Module MelroroBL
 
                         'make an update
                         If int_status <> 2 Then
-                            rows = New SqlCommand("update imported_voucher set time_date = '" & Left(toSQLstr(rs.Item("Datum")), 50) & "', " & _
-                                "str_info = '" & Left(toSQLstr(text), 500) & "', " & _
+                            rows = New SqlCommand("update imported_voucher set time_date = '" & toSQLstr(Left(rs.Item("Datum") & "", 50)) & "', " & _
+                                "str_info = '" & toSQLstr(Left(text & "", 500)) & "', " & _
                                 "dec_sum = '" & toSQLdec(rs.Item("sumbelopp")) & "', " & _
                                 "int_project0 = '" & toSQLint(getProjectSegments(rs.Item("Pt"), 0)) & "', " & _
                                 "int_project1 = '" & toSQLint(getProjectSegments(rs.Item("Pt"), 1)) & "', " & _
@@ -897,7 +897,7 @@ Partial Module MelroroBL
                                 "str_yearid = '" & "" & "', " & _
                                 "int_deleted = '" & "0" & "' " & _
                                 "where int_documentno " & inlineIf(invoiceNumber = "null", "is", "=") & " " & invoiceNumber & " " & _
-                                "and str_type = '" & Left(toSQLstr(rs.Item("VerTrUrsprung")), 60) & "' " & _
+                                "and str_type = '" & toSQLstr(Left(rs.Item("VerTrUrsprung") & "", 60)) & "' " & _
                                 "and str_account_number = '" & toSQLstr(rs.Item("VerTrKto")) & "' " & _
                                 "and int_row = " & toSQLint(rs.Item("VerTrLine")) & " " & _
                                 "and int_company = " & rs1.Item("int_company") & " " & _
@@ -910,10 +910,10 @@ Partial Module MelroroBL
                                 "str_info, dec_sum, int_row, int_project0, int_project1, int_project2, str_project, str_yearid, " & _
                                             "str_account_number, int_deleted, int_verification) " & _
                                 "values (" & invoiceNumber & ", " & _
-                                "'" & Left(toSQLstr(rs.Item("VerTrUrsprung")), 60) & "', " & _
+                                "'" & toSQLstr(Left(rs.Item("VerTrUrsprung") & "", 60)) & "', " & _
                                 rs1.Item("int_company") & ", " & _
-                                "'" & Left(toSQLstr(rs.Item("Datum")), 50) & "', " & _
-                                "'" & Left(toSQLstr(text), 500) & "', " & _
+                                "'" & toSQLstr(Left(rs.Item("Datum") & "", 50)) & "', " & _
+                                "'" & toSQLstr(Left(text & "", 500)) & "', " & _
                                 "'" & toSQLdec(rs.Item("sumbelopp")) & "', " & _
                                 "" & toSQLint(rs.Item("VerTrLine")) & ", " & _
                                 "" & toSQLint(getProjectSegments(rs.Item("Pt"), 0)) & ", " & _
@@ -1055,9 +1055,9 @@ Partial Module MelroroBL
                             rs2.Close()
                         End If
 
-                        Dim rows As Integer = New SqlCommand("update article set str_name = '" & Left(toSQLstr(rs3.Item("Beskr")), 50) & "', " & _
+                        Dim rows As Integer = New SqlCommand("update article set str_name = '" & toSQLstr(Left(rs3.Item("Beskr") & "", 50)) & "', " & _
                             "int_unit = " & unitno & " " & _
-                            "where str_no = '" & Left(toSQLstr(rs3.Item("ProdNr")), 50) & "'", conn2).ExecuteNonQuery
+                            "where str_no = '" & toSQLstr(Left(rs3.Item("ProdNr") & "", 50)) & "'", conn2).ExecuteNonQuery
 
                         Dim articleid As Integer = 0
 
@@ -1065,7 +1065,7 @@ Partial Module MelroroBL
 
                             'Find id
 
-                            rs2 = New SqlCommand("select top 1 id from article with(nolock) where str_no = '" & Left(toSQLstr(rs3.Item("ProdNr")), 50) & "'", conn2).ExecuteReader
+                            rs2 = New SqlCommand("select top 1 id from article with(nolock) where str_no = '" & toSQLstr(Left(rs3.Item("ProdNr") & "", 50)) & "'", conn2).ExecuteReader
                             If rs2.Read Then
                                 articleid = rs2.Item("id")
                             End If
@@ -1089,8 +1089,8 @@ Partial Module MelroroBL
                             'Insert article and read its id in the same batch
                             rs2 = New SqlCommand("insert into article (str_no, str_name, int_unit, dec_pricebuy, dec_price, int_no, int_category, int_producttype, time_created, int_deleted, int_type, int_flags) " & _
                                 "values (" & _
-                                "'" & Left(toSQLstr(rs3.Item("ProdNr")), 50) & "', " & _
-                                "'" & Left(toSQLstr(rs3.Item("Beskr")), 50) & "', " & _
+                                "'" & toSQLstr(Left(rs3.Item("ProdNr") & "", 50)) & "', " & _
+                                "'" & toSQLstr(Left(rs3.Item("Beskr") & "", 50)) & "', " & _
                                 "" & unitno & ", " & _
                                 "'" & toSQLdec(rs3.Item("InPris")) & "', " & _
                                 "0, 0, " & defaultArticleCategory & ", 2, getdate(), 0, " & defaultArticleType & ", 0" & _
@@ -1106,7 +1106,7 @@ Partial Module MelroroBL
                         If articleid > 0 Then
                             'Check if imported article link exist
                             rs2 = New SqlCommand("select top 1 id from article_imported_link with(nolock) where int_company = " & rs1.Item("int_company") & " and str_imported_articleno = '" & _
-                                Left(toSQLstr(rs3.Item("ProdNr")), 16) & "' and int_article = " & toSQLint(articleid), conn2).ExecuteReader()
+                                toSQLstr(Left(rs3.Item("ProdNr") & "", 16)) & "' and int_article = " & toSQLint(articleid), conn2).ExecuteReader()
                             Dim linkExists = rs2.Read()
                             rs2.Close()
 
@@ -1114,7 +1114,7 @@ Partial Module MelroroBL
                                 'add article link
                                 Call New SqlCommand("insert into article_imported_link (int_company, str_imported_articleno, int_article) " & _
                                     "values (" & rs1.Item("int_company") & ", " & _
-                                    "'" & Left(toSQLstr(rs3.Item("ProdNr")), 16) & "', " & _
+                                    "'" & toSQLstr(Left(rs3.Item("ProdNr") & "", 16)) & "', " & _
                                     toSQLint(articleid) & _
                                     ")", conn2).ExecuteNonQuery()
                             End If
@@ -1154,14 +1154,14 @@ Partial Module MelroroBL
 
                     Dim rows As Integer = 0
                     If int_status <> 2 Then
-                        rows = New SqlCommand("update imported_contact set str_name = '" & Left(toSQLstr(rs3.Item("YourRef")), 50) & "', " & _
-                            "str_telephone = '" & Left(toSQLstr(rs3.Item("Telephone")), 20) & "', " & _
+                        rows = New SqlCommand("update imported_contact set str_name = '" & toSQLstr(Left(rs3.Item("YourRef") & "", 50)) & "', " & _
+                            "str_telephone = '" & toSQLstr(Left(rs3.Item("Telephone") & "", 20)) & "', " & _
                             "str_telephone2 = '', " & _
-                            "str_mobilephone ='" & Left(toSQLstr(rs3.Item("Mobil")), 20) & "', " & _
-                            "str_email = '" & Left(toSQLstr(rs3.Item("Email")), 70) & "', " & _
+                            "str_mobilephone ='" & toSQLstr(Left(rs3.Item("Mobil") & "", 20)) & "', " & _
+                            "str_email = '" & toSQLstr(Left(rs3.Item("Email") & "", 70)) & "', " & _
                             "str_notes = '' " & _
                             "where int_contactid = " & toSQLint(rs3.Item("Id")) & " " & _
-                            "and str_customer_number = '" & Left(toSQLstr(rs3.Item("KundId")), 16) & "' " & _
+                            "and str_customer_number = '" & toSQLstr(Left(rs3.Item("KundId") & "", 16)) & "' " & _
                             "and int_company = " & rs1.Item("int_company"), conn2).ExecuteNonQuery
                     End If
                     If rows = 0 Then
@@ -1172,12 +1172,12 @@ Partial Module MelroroBL
                             ") values (" & _
                             rs1.Item("int_company") & ", " & _
                             toSQLint(rs3.Item("Id")) & ", " & _
-                            "'" & Left(toSQLstr(rs3.Item("KundId")), 16) & "', " & _
-                            "'" & Left(toSQLstr(rs3.Item("YourRef")), 50) & "', " & _
-                            "'" & Left(toSQLstr(rs3.Item("Telephone")), 20) & "', " & _
+                            "'" & toSQLstr(Left(rs3.Item("KundId") & "", 16)) & "', " & _
+                            "'" & toSQLstr(Left(rs3.Item("YourRef") & "", 50)) & "', " & _
+                            "'" & toSQLstr(Left(rs3.Item("Telephone") & "", 20)) & "', " & _
                             "'', " & _
-                            "'" & Left(toSQLstr(rs3.Item("Mobil")), 20) & "', " & _
-                            "'" & Left(toSQLstr(rs3.Item("Email")), 70) & "', " & _
+                            "'" & toSQLstr(Left(rs3.Item("Mobil") & "", 20)) & "', " & _
+                            "'" & toSQLstr(Left(rs3.Item("Email") & "", 70)) & "', " & _
                             "''" & _
                             ")", conn2).ExecuteNonQuery()
                     End If
@@ -1221,16 +1221,16 @@ Partial Module MelroroBL
                     End If
 
                     If int_status <> 2 Then
-                        rows = New SqlCommand("update imported_supplier set str_organisation_number = '" & Left(toSQLstr(eu), 14) & "', " & _
-                            "str_bgiro = '" & Left(toSQLstr(rs3.Item("Bg")), 34) & "', " & _
-                            "str_pgiro = '" & Left(toSQLstr(rs3.Item("Pg")), 13) & "', " & _
-                            "str_telephone = '" & Left(toSQLstr(rs3.Item("Telephone")), 20) & "', " & _
-                            "str_telephone2 = '" & Left(toSQLstr(rs3.Item("Telefax")), 20) & "', " & _
-                            "str_name = '" & Left(toSQLstr(rs3.Item("Name")), 50) & "', " & _
-                            "str_preacct = '" & Left(toSQLstr(rs3.Item("KostKonto")), 6) & "', " & _
-                            "str_our_customer_number = '" & Left(toSQLstr(rs3.Item("CustIdAtLev")), 20) & "', " & _
-                            "str_code_of_terms_of_payment = '" & Left(toSQLstr(rs3.Item("BetVillkor")), 50) & "' " & _
-                            "where str_number = '" & Left(toSQLstr(rs3.Item("Id")), 16) & "' " & _
+                        rows = New SqlCommand("update imported_supplier set str_organisation_number = '" & toSQLstr(Left(eu & "", 14)) & "', " & _
+                            "str_bgiro = '" & toSQLstr(Left(rs3.Item("Bg") & "", 34)) & "', " & _
+                            "str_pgiro = '" & toSQLstr(Left(rs3.Item("Pg") & "", 13)) & "', " & _
+                            "str_telephone = '" & toSQLstr(Left(rs3.Item("Telephone") & "", 20)) & "', " & _
+                            "str_telephone2 = '" & toSQLstr(Left(rs3.Item("Telefax") & "", 20)) & "', " & _
+                            "str_name = '" & toSQLstr(Left(rs3.Item("Name") & "", 50)) & "', " & _
+                            "str_preacct = '" & toSQLstr(Left(rs3.Item("KostKonto") & "", 6)) & "', " & _
+                            "str_our_customer_number = '" & toSQLstr(Left(rs3.Item("CustIdAtLev") & "", 20)) & "', " & _
+                            "str_code_of_terms_of_payment = '" & toSQLstr(Left(rs3.Item("BetVillkor") & "", 50)) & "' " & _
+                            "where str_number = '" & toSQLstr(Left(rs3.Item("Id") & "", 16)) & "' " & _
                             "and int_company = " & rs1.Item("int_company"), conn2).ExecuteNonQuery
                     End If
                     If rows = 0 Then
@@ -1238,16 +1238,16 @@ Partial Module MelroroBL
                             "str_pgiro, str_telephone, str_telephone2, str_name, " & _
                             "str_our_customer_number, str_preacct, str_code_of_terms_of_payment, int_company) " & _
                             "values (" & _
-                            "'" & Left(toSQLstr(rs3.Item("Id")), 16) & "', " & _
-                            "'" & Left(toSQLstr(eu), 14) & "', " & _
-                            "'" & Left(toSQLstr(rs3.Item("Bg")), 34) & "', " & _
-                            "'" & Left(toSQLstr(rs3.Item("Pg")), 13) & "', " & _
-                            "'" & Left(toSQLstr(rs3.Item("Telephone")), 20) & "', " & _
-                            "'" & Left(toSQLstr(rs3.Item("Telefax")), 20) & "', " & _
-                            "'" & Left(toSQLstr(rs3.Item("Name")), 50) & "', " & _
-                            "'" & Left(toSQLstr(rs3.Item("CustIdAtLev")), 20) & "', " & _
-                            "'" & Left(toSQLstr(rs3.Item("KostKonto")), 6) & "', " & _
-                            "'" & Left(toSQLstr(rs3.Item("BetVillkor")), 50) & "', " & _
+                            "'" & toSQLstr(Left(rs3.Item("Id") & "", 16)) & "', " & _
+                            "'" & toSQLstr(Left(eu & "", 14)) & "', " & _
+                            "'" & toSQLstr(Left(rs3.Item("Bg") & "", 34)) & "', " & _
+                            "'" & toSQLstr(Left(rs3.Item("Pg") & "", 13)) & "', " & _
+                            "'" & toSQLstr(Left(rs3.Item("Telephone") & "", 20)) & "', " & _
+                            "'" & toSQLstr(Left(rs3.Item("Telefax") & "", 20)) & "', " & _
+                            "'" & toSQLstr(Left(rs3.Item("Name") & "", 50)) & "', " & _
+                            "'" & toSQLstr(Left(rs3.Item("CustIdAtLev") & "", 20)) & "', " & _
+                            "'" & toSQLstr(Left(rs3.Item("KostKonto") & "", 6)) & "', " & _
+                            "'" & toSQLstr(Left(rs3.Item("BetVillkor") & "", 50)) & "', " & _
                             "" & rs1.Item("int_company") & _
                             ")", conn2).ExecuteNonQuery()
 
@@ -1287,14 +1287,14 @@ Partial Module MelroroBL
                     Dim rows As Integer = 0
 
                     If int_status <> 2 Then
-                        rows = New SqlCommand("update imported_profitcentre set str_name = '" & Left(toSQLstr(rs3.Item("Name")), 255) & "' " & _
-                            "where str_code = '" & Left(toSQLstr(rs3.Item("Id")), 6) & "' " & _
+                        rows = New SqlCommand("update imported_profitcentre set str_name = '" & toSQLstr(Left(rs3.Item("Name") & "", 255)) & "' " & _
+                            "where str_code = '" & toSQLstr(Left(rs3.Item("Id") & "", 6)) & "' " & _
                             "and int_company = " & rs1.Item("int_company"), conn2).ExecuteNonQuery
                     End If
 
                     If rows = 0 Then
                         Call New SqlCommand("insert into imported_profitcentre (str_code, str_name, int_company) " & _
-                            "values ('" & Left(toSQLstr(rs3.Item("Id")), 6) & "', '" & Left(toSQLstr(rs3.Item("Name")), 255) & "', " & rs1.Item("int_company") & ")", conn2).ExecuteNonQuery()
+                            "values ('" & toSQLstr(Left(rs3.Item("Id") & "", 6)) & "', '" & toSQLstr(Left(rs3.Item("Name") & "", 255)) & "', " & rs1.Item("int_company") & ")", conn2).ExecuteNonQuery()
                     End If
                     counter += 1
 
@@ -1330,14 +1330,14 @@ Partial Module MelroroBL
                     Dim rows As Integer = 0
 
                     If int_status <> 2 Then
-                        rows = New SqlCommand("update imported_profitcentre set str_name = '" & Left(toSQLstr(rs3.Item("Name")), 255) & "' " & _
-                            "where str_code = '" & Left(toSQLstr(rs3.Item("Id")), 6) & "' " & _
+                        rows = New SqlCommand("update imported_profitcentre set str_name = '" & toSQLstr(Left(rs3.Item("Name") & "", 255)) & "' " & _
+                            "where str_code = '" & toSQLstr(Left(rs3.Item("Id") & "", 6)) & "' " & _
                             "and int_company = " & rs1.Item("int_company"), conn2).ExecuteNonQuery
                     End If
 
                     If rows = 0 Then
                         Call New SqlCommand("insert into imported_profitcentre (str_code, str_name, int_company) " & _
-                            "values ('" & Left(toSQLstr(rs3.Item("Id")), 6) & "', '" & Left(toSQLstr(rs3.Item("Name")), 255) & "', " & rs1.Item("int_company") & ")", conn2).ExecuteNonQuery()
+                            "values ('" & toSQLstr(Left(rs3.Item("Id") & "", 6)) & "', '" & toSQLstr(Left(rs3.Item("Name") & "", 255)) & "', " & rs1.Item("int_company") & ")", conn2).ExecuteNonQuery()
                     End If
                     counter += 1
 
@@ -1373,15 +1373,15 @@ Partial Module MelroroBL
                     Dim rows As Integer = 0
 
                     If int_status <> 2 Then
-                        rows = New SqlCommand("update imported_account set str_text = '" & Left(toSQLstr(rs3.Item("Name")), 59) & "', " & _
+                        rows = New SqlCommand("update imported_account set str_text = '" & toSQLstr(Left(rs3.Item("Name") & "", 59)) & "', " & _
                             "int_projectallowed = 1, int_profitcentreallowed = 1 " & _
-                            "where str_number = '" & Left(toSQLstr(rs3.Item("Id")), 6) & "' " & _
+                            "where str_number = '" & toSQLstr(Left(rs3.Item("Id") & "", 6)) & "' " & _
                             "and int_company = " & rs1.Item("int_company"), conn2).ExecuteNonQuery
                     End If
 
                     If rows = 0 Then
                         Call New SqlCommand("insert into imported_account (str_number, str_text, int_projectallowed, int_profitcentreallowed, int_company) " & _
-                            "values ('" & Left(toSQLstr(rs3.Item("Id")), 6) & "', '" & Left(toSQLstr(rs3.Item("Name")), 59) & "', 1, 1, " & rs1.Item("int_company") & ")", conn2).ExecuteNonQuery()
+                            "values ('" & toSQLstr(Left(rs3.Item("Id") & "", 6)) & "', '" & toSQLstr(Left(rs3.Item("Name") & "", 59)) & "', 1, 1, " & rs1.Item("int_company") & ")", conn2).ExecuteNonQuery()
                     End If
                     counter += 1
 
@@ -1417,14 +1417,14 @@ Partial Module MelroroBL
                     Dim rows As Integer = 0
 
                     If int_status <> 2 Then
-                        rows = New SqlCommand("update imported_currency set str_code = '" & Left(toSQLstr(rs3.Item("Id")), 4) & "' " & _
-                            "where str_code = '" & Left(toSQLstr(rs3.Item("Id")), 4) & "' " & _
+                        rows = New SqlCommand("update imported_currency set str_code = '" & toSQLstr(Left(rs3.Item("Id") & "", 4)) & "' " & _
+                            "where str_code = '" & toSQLstr(Left(rs3.Item("Id") & "", 4)) & "' " & _
                             "and int_company = " & rs1.Item("int_company"), conn2).ExecuteNonQuery
                     End If
 
                     If rows = 0 Then
                         Call New SqlCommand("insert into imported_currency (str_code, int_company) " & _
-                            "values ('" & Left(toSQLstr(rs3.Item("Id")), 4) & "', " & rs1.Item("int_company") & ")", conn2).ExecuteNonQuery()
+                            "values ('" & toSQLstr(Left(rs3.Item("Id") & "", 4)) & "', " & rs1.Item("int_company") & ")", conn2).ExecuteNonQuery()
                     End If
                     counter += 1
 
@@ -1460,16 +1460,16 @@ Partial Module MelroroBL
                 Dim rs3 As OleDb.OleDbDataReader = New OleDb.OleDbCommand(strSelect, connbl).ExecuteReader
                 Do While rs3.Read
                     Dim respOfPrj As String = IIf(IsDBNull(rs3.Item("Ansv")), "", rs3.Item("Ansv"))
-                    Dim dateOfBeginning As String = IIf(IsDBNull(rs3.Item("StartDatum")), "", Left(toSQLstr(rs3.Item("StartDatum")), 20))
-                    Dim dateOfEnd As String = IIf(IsDBNull(rs3.Item("SlutDatum")), "", Left(toSQLstr(rs3.Item("SlutDatum")), 20))
-                    Dim projID As String = IIf(IsDBNull(rs3.Item("PtId")), "", Left(toSQLstr(rs3.Item("PtId")), 10))
-                    Dim projName As String = IIf(IsDBNull(rs3.Item("PtName")), "", Left(toSQLstr(rs3.Item("PtName")), 50))
-                    Dim custId As String = IIf(IsDBNull(rs3.Item("KundId")), "", Left(toSQLstr(rs3.Item("KundId")), 16))
-                    Dim custName As String = IIf(IsDBNull(rs3.Item("KundName")), "", Left(toSQLstr(rs3.Item("KundName")), 50))
-                    Dim contactPerson As String = IIf(IsDBNull(rs3.Item("Kontaktperson")), "", Left(toSQLstr(rs3.Item("Kontaktperson")), 20))
-                    Dim telephone As String = IIf(IsDBNull(rs3.Item("Telephone")), "", Left(toSQLstr(rs3.Item("Telephone")), 20))
-                    Dim fax As String = IIf(IsDBNull(rs3.Item("Telefax")), "", Left(toSQLstr(rs3.Item("Telefax")), 20))
-                    Dim note1 As String = IIf(IsDBNull(rs3.Item("Remarks")), "", Left(toSQLstr(rs3.Item("Remarks")), 60))
+                    Dim dateOfBeginning As String = IIf(IsDBNull(rs3.Item("StartDatum")), "", toSQLstr(Left(rs3.Item("StartDatum") & "", 20)))
+                    Dim dateOfEnd As String = IIf(IsDBNull(rs3.Item("SlutDatum")), "", toSQLstr(Left(rs3.Item("SlutDatum") & "", 20)))
+                    Dim projID As String = IIf(IsDBNull(rs3.Item("PtId")), "", toSQLstr(Left(rs3.Item("PtId") & "", 10)))
+                    Dim projName As String = IIf(IsDBNull(rs3.Item("PtName")), "", toSQLstr(Left(rs3.Item("PtName") & "", 50)))
+                    Dim custId As String = IIf(IsDBNull(rs3.Item("KundId")), "", toSQLstr(Left(rs3.Item("KundId") & "", 16)))
+                    Dim custName As String = IIf(IsDBNull(rs3.Item("KundName")), "", toSQLstr(Left(rs3.Item("KundName") & "", 50)))
+                    Dim contactPerson As String = IIf(IsDBNull(rs3.Item("Kontaktperson")), "", toSQLstr(Left(rs3.Item("Kontaktperson") & "", 20)))
+                    Dim telephone As String = IIf(IsDBNull(rs3.Item("Telephone")), "", toSQLstr(Left(rs3.Item("Telephone") & "", 20)))
+                    Dim fax As String = IIf(IsDBNull(rs3.Item("Telefax")), "", toSQLstr(Left(rs3.Item("Telefax") & "", 20)))
+                    Dim note1 As String = IIf(IsDBNull(rs3.Item("Remarks")), "", toSQLstr(Left(rs3.Item("Remarks") & "", 60)))
 
 
                     Dim rows As Integer = 0
@@ -1479,7 +1479,7 @@ Partial Module MelroroBL
                             "str_date_of_beginning = '" & dateOfBeginning & "', " & _
                             "str_date_of_end = '" & dateOfEnd & "', " & _
                             "str_date_of_closure = '" & dateOfEnd & "', " & _
-                            "str_responsible_of_project = '" & Left(toSQLstr(respOfPrj), 20) & "', " & _
+                            "str_responsible_of_project = '" & toSQLstr(Left(respOfPrj, 20)) & "', " & _
                             "str_customer_number = '" & custId & "', " & _
                             "str_customer_name = '" & custName & "', " & _
                             "str_our_order_number = '', " & _
@@ -1513,7 +1513,7 @@ Partial Module MelroroBL
                             "'" & dateOfBeginning & "', " & _
                             "'" & dateOfEnd & "', " & _
                             "'" & dateOfEnd & "', " & _
-                            "'" & Left(toSQLstr(respOfPrj), 20) & "', " & _
+                            "'" & toSQLstr(Left(respOfPrj, 20)) & "', " & _
                             "'" & custId & "', " & _
                             "'" & custName & "', " & _
                             "'', " & _
@@ -1567,15 +1567,15 @@ Partial Module MelroroBL
                         rows = New SqlCommand("update imported_discount set dec_price = '" & toSQLdec(rs3.Item("Pris")) & "', " & _
                             "dec_discount = '" & toSQLdec(rs3.Item("Rabatt")) & "', " & _
                             "dec_coverage = '" & toSQLdec(rs3.Item("TG")) & "' " & _
-                            "where str_customer_no = '" & Left(toSQLstr(rs3.Item("KundId")), 50) & "' " & _
-                            "and str_article_no = '" & Left(toSQLstr(rs3.Item("Id")), 20) & "' " & _
+                            "where str_customer_no = '" & toSQLstr(Left(rs3.Item("KundId") & "", 50)) & "' " & _
+                            "and str_article_no = '" & toSQLstr(Left(rs3.Item("Id") & "", 20)) & "' " & _
                             "and int_company = " & rs1.Item("int_company"), conn2).ExecuteNonQuery
                     End If
 
                     If rows = 0 Then
                         Call New SqlCommand("insert into imported_discount (str_customer_no, str_article_no, dec_price, dec_discount, dec_coverage, int_company) " & _
-                                "values ('" & Left(toSQLstr(rs3.Item("KundId")), 50) & "', " & _
-                                "'" & Left(toSQLstr(rs3.Item("Id")), 20) & "', " & _
+                                "values ('" & toSQLstr(Left(rs3.Item("KundId") & "", 50)) & "', " & _
+                                "'" & toSQLstr(Left(rs3.Item("Id") & "", 20)) & "', " & _
                                 "'" & toSQLdec(rs3.Item("Pris")) & "', " & _
                                 "'" & toSQLdec(rs3.Item("Rabatt")) & "', " & _
                                 "'" & toSQLdec(rs3.Item("TG")) & "', " & _

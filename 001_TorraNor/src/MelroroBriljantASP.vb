@@ -192,8 +192,8 @@ Module MelroroBriljantASP
                         If int_status <> 2 Then
 
                             sqlString = "update imported_article set dec_pricebuy = '" & toSQLdec(row1("inpris")) & "', " _
-                     & "str_name = '" & Left(toSQLstr(row1("namn")), 50) & "' " _
-                     & "where str_no = '" & Left(toSQLstr(Microsoft.VisualBasic.Right(articleno, 16)), 50) & "' " _
+                     & "str_name = '" & toSQLstr(Left(row1("namn") & "", 50)) & "' " _
+                     & "where str_no = '" & toSQLstr(Left(Microsoft.VisualBasic.Right(articleno, 16), 50)) & "' " _
                      & "and int_company = " & rs1("int_company")
 
                             updatedRows = New SqlCommand(sqlString, conn2).ExecuteNonQuery()
@@ -202,8 +202,8 @@ Module MelroroBriljantASP
 
                         If updatedRows = 0 Then
 
-                            sqlString = "insert into imported_article (str_no, dec_pricebuy, str_name, int_company) values ('" & Left(toSQLstr(Microsoft.VisualBasic.Right(articleno, 16)), 50) & "', '" & toSQLdec(row1("inpris")) & "', " _
-                                & "'" & Left(toSQLstr(row1("namn")), 50) & "', " & rs1("int_company") & ")"
+                            sqlString = "insert into imported_article (str_no, dec_pricebuy, str_name, int_company) values ('" & toSQLstr(Left(Microsoft.VisualBasic.Right(articleno, 16), 50)) & "', '" & toSQLdec(row1("inpris")) & "', " _
+                                & "'" & toSQLstr(Left(row1("namn") & "", 50)) & "', " & rs1("int_company") & ")"
 
                             updatedRows = New SqlCommand(sqlString, conn2).ExecuteNonQuery()
 
@@ -274,20 +274,20 @@ Module MelroroBriljantASP
                         If int_status <> 2 Then
 
                             sqlString = "update imported_customer set " _
-                            & "str_corporateno = '" & Left(toSQLstr(row1("orgnr")), 15) & "', " _
-                            & "str_assigner = '" & Left(toSQLstr(row1("knamn")), 50) & "', " _
-                            & "str_invoice_name = '" & Left(toSQLstr(row1("ref1")), 100) & "', " _
-                            & "str_invoice_address1 = '" & Left(toSQLstr(row1("kadr1")), 50) & "', " _
-                            & "str_invoice_address2 = '" & Left(toSQLstr(row1("kadr2")), 50) & "', " _
-                            & "str_invoice_postcode = '" & Left(toSQLstr(zipcodeMatch), 20) & "', " _
-                            & "str_invoice_city = '" & Left(toSQLstr(city), 50) & "', " _
-                            & "str_invoice_phone = '" & Left(toSQLstr(row1("tel")), 50) & "', " _
-                            & "str_pricelist = '" & Left(toSQLstr(customerid), 50) & "', " _
-                            & "str_invoice_mobile = '" & Left(toSQLstr(row1("mobil")), 50) & "', " _
-                            & "str_invoice_fax = '" & Left(toSQLstr(row1("fax")), 50) & "', " _
-                            & "str_invoice_email = '" & Left(toSQLstr(row1("email")), 80) & "', " _
-                            & "int_buildservice = '0', str_discount_agreement = '', str_paycond = '" & Left(toSQLstr(row1("bvkod")), 50) & "' " _
-                            & "where str_no = '" & Left(toSQLstr(row1("knr")), 50) & "' " _
+                            & "str_corporateno = '" & toSQLstr(Left(row1("orgnr") & "", 15)) & "', " _
+                            & "str_assigner = '" & toSQLstr(Left(row1("knamn") & "", 50)) & "', " _
+                            & "str_invoice_name = '" & toSQLstr(Left(row1("ref1") & "", 100)) & "', " _
+                            & "str_invoice_address1 = '" & toSQLstr(Left(row1("kadr1") & "", 50)) & "', " _
+                            & "str_invoice_address2 = '" & toSQLstr(Left(row1("kadr2") & "", 50)) & "', " _
+                            & "str_invoice_postcode = '" & toSQLstr(Left(zipcodeMatch, 20)) & "', " _
+                            & "str_invoice_city = '" & toSQLstr(Left(city, 50)) & "', " _
+                            & "str_invoice_phone = '" & toSQLstr(Left(row1("tel") & "", 50)) & "', " _
+                            & "str_pricelist = '" & toSQLstr(Left(customerid, 50)) & "', " _
+                            & "str_invoice_mobile = '" & toSQLstr(Left(row1("mobil") & "", 50)) & "', " _
+                            & "str_invoice_fax = '" & toSQLstr(Left(row1("fax") & "", 50)) & "', " _
+                            & "str_invoice_email = '" & toSQLstr(Left(row1("email") & "", 80)) & "', " _
+                            & "int_buildservice = '0', str_discount_agreement = '', str_paycond = '" & toSQLstr(Left(row1("bvkod") & "", 50)) & "' " _
+                            & "where str_no = '" & toSQLstr(Left(row1("knr") & "", 50)) & "' " _
                             & "and int_company = " & rs1("int_company")
 
                             updatedRows = New SqlCommand(sqlString, conn2).ExecuteNonQuery()
@@ -299,22 +299,22 @@ Module MelroroBriljantASP
                             sqlString = "insert into imported_customer (int_company, str_no, str_corporateno, str_assigner, str_invoice_name, str_invoice_address1, str_invoice_address2, " _
                             & "str_invoice_postcode, str_invoice_city, str_invoice_phone, str_pricelist, str_invoice_mobile, str_invoice_fax, " _
                             & "str_invoice_email, int_buildservice, str_discount_agreement, str_paycond ) values (" & rs1("int_company") & ", " _
-                            & "'" & Left(toSQLstr(row1("knr")), 50) & "', " _
-                            & "'" & Left(toSQLstr(row1("orgnr")), 15) & "', " _
-                            & "'" & Left(toSQLstr(row1("knamn")), 50) & "', " _
-                            & "'" & Left(toSQLstr(row1("ref1")), 100) & "', " _
-                            & "'" & Left(toSQLstr(row1("kadr1")), 50) & "', " _
-                            & "'" & Left(toSQLstr(row1("kadr2")), 50) & "', " _
-                            & "'" & Left(toSQLstr(zipcodeMatch), 20) & "', " _
-                            & "'" & Left(toSQLstr(city), 50) & "', " _
-                            & "'" & Left(toSQLstr(row1("tel")), 50) & "', " _
-                            & "'" & Left(toSQLstr(customerid), 50) & "', " _
-                            & "'" & Left(toSQLstr(row1("mobil")), 50) & "', " _
-                            & "'" & Left(toSQLstr(row1("fax")), 50) & "', " _
-                            & "'" & Left(toSQLstr(row1("email")), 80) & "', " _
+                            & "'" & toSQLstr(Left(row1("knr") & "", 50)) & "', " _
+                            & "'" & toSQLstr(Left(row1("orgnr") & "", 15)) & "', " _
+                            & "'" & toSQLstr(Left(row1("knamn") & "", 50)) & "', " _
+                            & "'" & toSQLstr(Left(row1("ref1") & "", 100)) & "', " _
+                            & "'" & toSQLstr(Left(row1("kadr1") & "", 50)) & "', " _
+                            & "'" & toSQLstr(Left(row1("kadr2") & "", 50)) & "', " _
+                            & "'" & toSQLstr(Left(zipcodeMatch, 20)) & "', " _
+                            & "'" & toSQLstr(Left(city, 50)) & "', " _
+                            & "'" & toSQLstr(Left(row1("tel") & "", 50)) & "', " _
+                            & "'" & toSQLstr(Left(customerid, 50)) & "', " _
+                            & "'" & toSQLstr(Left(row1("mobil") & "", 50)) & "', " _
+                            & "'" & toSQLstr(Left(row1("fax") & "", 50)) & "', " _
+                            & "'" & toSQLstr(Left(row1("email") & "", 80)) & "', " _
                             & "'0', " _
                             & "'', " _
-                            & "'" & Left(toSQLstr(row1("bvkod")), 50) & "'" _
+                            & "'" & toSQLstr(Left(row1("bvkod") & "", 50)) & "'" _
                             & ")"
 
                             updatedRows = New SqlCommand(sqlString, conn2).ExecuteNonQuery()
@@ -424,9 +424,9 @@ Module MelroroBriljantASP
                             If int_status <> 2 Then
 
                                 sqlString = "update imported_invoice set " _
-                                & "time_invoicedate = '" & Left(toSQLstr(invdate), 20) & "', " _
-                                & "str_customername = '" & Left(toSQLstr(customername), 50) & "', " _
-                                & "str_invoicetype = '" & Left(toSQLstr(invoicetype), 10) & "', " _
+                                & "time_invoicedate = '" & toSQLstr(Left(invdate, 20)) & "', " _
+                                & "str_customername = '" & toSQLstr(Left(customername, 50)) & "', " _
+                                & "str_invoicetype = '" & toSQLstr(Left(invoicetype, 10)) & "', " _
                                 & "dec_sum = '" & toSQLdec(Math.Abs(invxmoms)) & "', " _
                                 & "int_canceled = '" & toSQLint(canceled) & "', " _
                                 & "dec_invoice_total = '" & toSQLdec(Math.Abs(sum)) & "' " _
@@ -446,9 +446,9 @@ Module MelroroBriljantASP
                                 sqlString = "insert into imported_invoice (int_documentno, int_company, time_invoicedate, str_customername, str_invoicetype, " _
                                 & "dec_sum, dec_invoice_total, int_canceled, int_project0, int_project1, int_project2, str_project) values ('" & toSQLstr(invoiceno) & "', " _
                                 & "" & rs1("int_company") & ", " _
-                                & "'" & Left(toSQLstr(invdate), 20) & "', " _
-                                & "'" & Left(toSQLstr(customername), 50) & "', " _
-                                & "'" & Left(toSQLstr(invoicetype), 10) & "', " _
+                                & "'" & toSQLstr(Left(invdate, 20)) & "', " _
+                                & "'" & toSQLstr(Left(customername, 50)) & "', " _
+                                & "'" & toSQLstr(Left(invoicetype, 10)) & "', " _
                                 & "'" & toSQLdec(Math.Abs(invxmoms)) & "', " _
                                 & "'" & toSQLdec(Math.Abs(sum)) & "', " _
                                 & "'" & toSQLint(canceled) & "', " _
@@ -596,7 +596,7 @@ Module MelroroBriljantASP
 
                                 sqlString = "update imported_price set dec_price = '" & toSQLdec(row("pris1")) & "' " _
                                 & "where str_pricelist = @str_pricelist " _
-                                & "and str_no = '" & Left(toSQLstr(articleno), 50) & "' " _
+                                & "and str_no = '" & toSQLstr(Left(articleno, 50)) & "' " _
                                 & "and int_company = " & rs1("int_company")
 
                                 Dim cmdPriceUpdate As New SqlCommand(sqlString, conn2)
@@ -608,7 +608,7 @@ Module MelroroBriljantASP
                             If updatedRows = 0 Then
 
                                 sqlString = "insert into imported_price (str_pricelist, str_no, dec_price, int_company) values (@str_pricelist, " _
-                                    & "'" & Left(toSQLstr(articleno), 50) & "', " _
+                                    & "'" & toSQLstr(Left(articleno, 50)) & "', " _
                                     & "'" & toSQLdec(row("pris1")) & "', " _
                                     & rs1("int_company") & ")"
 
@@ -779,13 +779,13 @@ Module MelroroBriljantASP
 
                         If int_status <> 2 Then
 
-                            sqlString = "update imported_supplierinvoice set time_supplierinvoicedate = '" & Left(toSQLstr(supplierinvoicedate), 20) & "', " _
-                             & "str_suppliername = '" & Left(toSQLstr(suppliername), 50) & "', " _
-                             & "str_supplierinvoicetype = '" & Left(toSQLstr(supplierinvoicetype), 10) & "', " _
+                            sqlString = "update imported_supplierinvoice set time_supplierinvoicedate = '" & toSQLstr(Left(supplierinvoicedate, 20)) & "', " _
+                             & "str_suppliername = '" & toSQLstr(Left(suppliername, 50)) & "', " _
+                             & "str_supplierinvoicetype = '" & toSQLstr(Left(supplierinvoicetype, 10)) & "', " _
                              & "dec_sum = '" & toSQLdec(Math.Abs(sum)) & "', " _
-                             & "str_supplierinvoiceno = '" & Left(toSQLstr(supplierinvoicenoExt), 50) & "', " _
+                             & "str_supplierinvoiceno = '" & toSQLstr(Left(supplierinvoicenoExt, 50)) & "', " _
                              & "dec_invoice_total = '" & toSQLdec(Math.Abs(invoicetotal)) & "' " _
-                             & "where int_documentno = '" & Left(toSQLstr(supplierinvoiceno), 50) & "' " _
+                             & "where int_documentno = '" & toSQLstr(Left(supplierinvoiceno, 50)) & "' " _
                              & "and int_company = " & rs1("int_company") & " " _
                              & "and int_project0 = " & toSQLint(getProjectSegments(projectString, 0)) & " " _
                              & "and int_project1 = " & toSQLint(getProjectSegments(projectString, 1)) & " " _
@@ -801,14 +801,14 @@ Module MelroroBriljantASP
                             & "int_documentno, int_company, time_supplierinvoicedate, str_suppliername, str_supplierinvoicetype, dec_sum, " _
                             & "dec_invoice_total, str_supplierinvoiceno) values (" & toSQLint(getProjectSegments(projectString, 0)) & ", " & toSQLint(getProjectSegments(projectString, 1)) & ", " & toSQLint(getProjectSegments(projectString, 2)) & ", " _
                             & "'" & toSQLstr(projectString) & "', " _
-                            & "'" & Left(toSQLstr(supplierinvoiceno), 50) & "', " _
+                            & "'" & toSQLstr(Left(supplierinvoiceno, 50)) & "', " _
                             & "" & rs1("int_company") & ", " _
-                            & "'" & Left(toSQLstr(supplierinvoicedate), 20) & "', " _
-                            & "'" & Left(toSQLstr(suppliername), 50) & "', " _
-                            & "'" & Left(toSQLstr(supplierinvoicetype), 10) & "', " _
+                            & "'" & toSQLstr(Left(supplierinvoicedate, 20)) & "', " _
+                            & "'" & toSQLstr(Left(suppliername, 50)) & "', " _
+                            & "'" & toSQLstr(Left(supplierinvoicetype, 10)) & "', " _
                             & "'" & toSQLdec(Math.Abs(sum)) & "', " _
                             & "'" & toSQLdec(Math.Abs(invoicetotal)) & "', " _
-                            & "'" & Left(toSQLstr(supplierinvoicenoExt), 50) & "'" _
+                            & "'" & toSQLstr(Left(supplierinvoicenoExt, 50)) & "'" _
                             & ")"
 
                             updatedRows2 = New SqlCommand(sqlString, conn2).ExecuteNonQuery()
@@ -1000,8 +1000,8 @@ Module MelroroBriljantASP
                                 Dim verAndType = "="
                                 If invoiceno = "null" Then verAndType = "is"
 
-                                sqlString2 = "update imported_voucher set time_date = '" & Left(toSQLstr(date2), 50) & "', " _
-                                & "str_info = '" & Left(toSQLstr(text), 500) & "', " _
+                                sqlString2 = "update imported_voucher set time_date = '" & toSQLstr(Left(date2, 50)) & "', " _
+                                & "str_info = '" & toSQLstr(Left(text, 500)) & "', " _
                                 & "dec_sum = '" & toSQLdec(summ) & "', " _
                                 & "str_account_number = @str_account_number, " _
                                 & "int_project0 = '" & toSQLint(proj0) & "', " _
@@ -1011,7 +1011,7 @@ Module MelroroBriljantASP
                                 & "str_yearid = '" & "" & "', " _
                                 & "int_deleted = '" & "0" & "' " _
                                 & "where int_documentno " & verAndType & " " & If(invoiceno = "null", "null", "@int_documentno") & " " _
-                                & "and str_type = '" & Left(toSQLstr(invType), 60) & "' " _
+                                & "and str_type = '" & toSQLstr(Left(invType, 60)) & "' " _
                                 & "and int_company = " & company & " " _
                                 & "and int_row = @int_row " _
                                 & "and int_verification = '" & toSQLdec(ver) & "' "
@@ -1028,8 +1028,8 @@ Module MelroroBriljantASP
                             If updatedRows2 = 0 Then
 
                                 sqlString2 = "insert into imported_voucher (int_documentno, str_type, int_company, time_date, str_info, " _
-                                & "dec_sum, str_account_number, int_project0, int_project1, int_project2, str_project, str_yearid, int_deleted, int_verification, int_row) values (" & If(invoiceno = "null", "null", "@int_documentno") & ", '" & Left(toSQLstr(invType), 60) & "', " _
-                                & "" & company & ", '" & Left(toSQLstr(date2), 50) & "', '" & Left(toSQLstr(text), 500) & "', '" & toSQLdec(summ) & "', " _
+                                & "dec_sum, str_account_number, int_project0, int_project1, int_project2, str_project, str_yearid, int_deleted, int_verification, int_row) values (" & If(invoiceno = "null", "null", "@int_documentno") & ", '" & toSQLstr(Left(invType, 60)) & "', " _
+                                & "" & company & ", '" & toSQLstr(Left(date2, 50)) & "', '" & toSQLstr(Left(text, 500)) & "', '" & toSQLdec(summ) & "', " _
                                 & "@str_account_number, " _
                                 & "" & toSQLint(proj0) & ", " _
                                 & "" & toSQLint(proj1) & ", " _
@@ -1127,8 +1127,8 @@ Module MelroroBriljantASP
                                 Dim updatedRows As Integer = 0
                                 Dim return_id As Integer = 0
 
-                                Dim sqlString = "update article set str_name = '" & Left(toSQLstr(row("namn")), 50) & "', int_unit = " & toSQLint(unitno) & " " _
-                                                & "where str_no = '" & Left(toSQLstr(Microsoft.VisualBasic.Right(anr, 16)), 50) & "'"
+                                Dim sqlString = "update article set str_name = '" & toSQLstr(Left(row("namn") & "", 50)) & "', int_unit = " & toSQLint(unitno) & " " _
+                                                & "where str_no = '" & toSQLstr(Left(Microsoft.VisualBasic.Right(anr, 16), 50)) & "'"
 
                                 updatedRows = New SqlCommand(sqlString, conn2).ExecuteNonQuery
 
@@ -1136,7 +1136,7 @@ Module MelroroBriljantASP
                                 ' 2. If sql-update didn't hit the existing article then INSERT and fetch the inserted id
 
                                 If updatedRows > 0 Then
-                                    rs2 = New SqlCommand("select top 1 id from article with(nolock) where str_no = '" & Left(toSQLstr(Microsoft.VisualBasic.Right(anr, 16)), 50) & "'", conn2).ExecuteReader
+                                    rs2 = New SqlCommand("select top 1 id from article with(nolock) where str_no = '" & toSQLstr(Left(Microsoft.VisualBasic.Right(anr, 16), 50)) & "'", conn2).ExecuteReader
 
                                     If rs2.Read() Then
                                         return_id = rs2("id")
@@ -1262,16 +1262,16 @@ Module MelroroBriljantASP
 
                         If int_status <> 2 Then
 
-                            sqlString = "update imported_supplier set str_organisation_number = '" & Left(toSQLstr(supplierno), 14) & "', " _
-                             & "str_bgiro = '" & Left(toSQLstr(row1("bg")), 34) & "', " _
-                             & "str_pgiro = '" & Left(toSQLstr(row1("pg")), 13) & "', " _
-                             & "str_telephone = '" & Left(toSQLstr(row1("tel")), 20) & "', " _
-                             & "str_telephone2 = '" & Left(toSQLstr(row1("fax")), 20) & "', " _
-                             & "str_name = '" & Left(toSQLstr(row1("namn")), 50) & "', " _
+                            sqlString = "update imported_supplier set str_organisation_number = '" & toSQLstr(Left(supplierno, 14)) & "', " _
+                             & "str_bgiro = '" & toSQLstr(Left(row1("bg") & "", 34)) & "', " _
+                             & "str_pgiro = '" & toSQLstr(Left(row1("pg") & "", 13)) & "', " _
+                             & "str_telephone = '" & toSQLstr(Left(row1("tel") & "", 20)) & "', " _
+                             & "str_telephone2 = '" & toSQLstr(Left(row1("fax") & "", 20)) & "', " _
+                             & "str_name = '" & toSQLstr(Left(row1("namn") & "", 50)) & "', " _
                              & "str_code_of_terms_of_payment = @str_code_of_terms_of_payment, " _
-                             & "str_preacct = '" & Left(toSQLstr(row1("kto")), 6) & "', " _
-                             & "str_our_customer_number = '" & Left(toSQLstr(row1("ref")), 20) & "' " _
-                             & "where str_number = '" & Left(toSQLstr(row1("lnr")), 16) & "' " _
+                             & "str_preacct = '" & toSQLstr(Left(row1("kto") & "", 6)) & "', " _
+                             & "str_our_customer_number = '" & toSQLstr(Left(row1("ref") & "", 20)) & "' " _
+                             & "where str_number = '" & toSQLstr(Left(row1("lnr") & "", 16)) & "' " _
                              & "and int_company = " & rs1("int_company")
 
                             Dim cmdSupplierUpdate As New SqlCommand(sqlString, conn2)
@@ -1284,15 +1284,15 @@ Module MelroroBriljantASP
                         If updatedRows = 0 Then
 
                             sqlString = "insert into imported_supplier (str_number, str_organisation_number, str_bgiro, str_pgiro, " _
-                            & "str_telephone, str_telephone2, str_name, str_code_of_terms_of_payment, str_preacct, str_our_customer_number, int_company) values ('" & Left(toSQLstr(row1("lnr")), 16) & "', '" & Left(toSQLstr(supplierno), 14) & "', " _
-                            & "'" & Left(toSQLstr(row1("bg")), 34) & "', " _
-                            & "'" & Left(toSQLstr(row1("pg")), 13) & "', " _
-                            & "'" & Left(toSQLstr(row1("tel")), 20) & "', " _
-                            & "'" & Left(toSQLstr(row1("fax")), 20) & "', " _
-                            & "'" & Left(toSQLstr(row1("namn")), 50) & "', " _
+                            & "str_telephone, str_telephone2, str_name, str_code_of_terms_of_payment, str_preacct, str_our_customer_number, int_company) values ('" & toSQLstr(Left(row1("lnr") & "", 16)) & "', '" & toSQLstr(Left(supplierno, 14)) & "', " _
+                            & "'" & toSQLstr(Left(row1("bg") & "", 34)) & "', " _
+                            & "'" & toSQLstr(Left(row1("pg") & "", 13)) & "', " _
+                            & "'" & toSQLstr(Left(row1("tel") & "", 20)) & "', " _
+                            & "'" & toSQLstr(Left(row1("fax") & "", 20)) & "', " _
+                            & "'" & toSQLstr(Left(row1("namn") & "", 50)) & "', " _
                             & "@str_code_of_terms_of_payment, " _
-                            & "'" & Left(toSQLstr(row1("kto")), 6) & "', " _
-                            & "'" & Left(toSQLstr(row1("ref")), 20) & "', " _
+                            & "'" & toSQLstr(Left(row1("kto") & "", 6)) & "', " _
+                            & "'" & toSQLstr(Left(row1("ref") & "", 20)) & "', " _
                             & "" & rs1("int_company") & ")"
 
                             Dim cmdSupplierInsert As New SqlCommand(sqlString, conn2)
@@ -1351,8 +1351,8 @@ Module MelroroBriljantASP
 
                         If int_status <> 2 Then
 
-                            sqlString = "update imported_profitcentre set str_name = '" & Left(toSQLstr(namn), 255) & "' " _
-                           & "where str_code = '" & Left(toSQLstr(ccstring), 6) & "' " _
+                            sqlString = "update imported_profitcentre set str_name = '" & toSQLstr(Left(namn, 255)) & "' " _
+                           & "where str_code = '" & toSQLstr(Left(ccstring, 6)) & "' " _
                            & "and int_company = " & rs1("int_company")
 
                             updatedRows = New SqlCommand(sqlString, conn2).ExecuteNonQuery()
@@ -1362,8 +1362,8 @@ Module MelroroBriljantASP
 
                         If updatedRows = 0 Then
 
-                            updatedRows = New SqlCommand("insert into imported_profitcentre (str_code, str_name, int_company) values ('" & Left(toSQLstr(ccstring), 6) & "', " _
-                                & "'" & Left(toSQLstr(namn), 255) & "', " & rs1("int_company") & ")", conn2).ExecuteNonQuery()
+                            updatedRows = New SqlCommand("insert into imported_profitcentre (str_code, str_name, int_company) values ('" & toSQLstr(Left(ccstring, 6)) & "', " _
+                                & "'" & toSQLstr(Left(namn, 255)) & "', " & rs1("int_company") & ")", conn2).ExecuteNonQuery()
 
                         End If
 
@@ -1412,12 +1412,12 @@ Module MelroroBriljantASP
 
                         Dim sqlString = ""
 
-                        sqlString = "update imported_account set str_text = '" & Left(toSQLstr(accountname), 59) & "', int_projectallowed = 1, int_profitcentreallowed = 1 where str_number = '" & Left(toSQLstr(accountno), 6) & "' and int_company = " & rs1("int_company")
+                        sqlString = "update imported_account set str_text = '" & toSQLstr(Left(accountname, 59)) & "', int_projectallowed = 1, int_profitcentreallowed = 1 where str_number = '" & toSQLstr(Left(accountno, 6)) & "' and int_company = " & rs1("int_company")
                         updatedRows = New SqlCommand(sqlString, conn2).ExecuteNonQuery()
 
                         If updatedRows = 0 Then
-                            sqlString = "insert into imported_account (str_number, str_text, int_projectallowed, int_profitcentreallowed, int_company) values ('" & Left(toSQLstr(accountno), 6) & "', " _
-                                    & "'" & Left(toSQLstr(accountname), 59) & "', " _
+                            sqlString = "insert into imported_account (str_number, str_text, int_projectallowed, int_profitcentreallowed, int_company) values ('" & toSQLstr(Left(accountno, 6)) & "', " _
+                                    & "'" & toSQLstr(Left(accountname, 59)) & "', " _
                                     & "1, " _
                                     & "1, " _
                                     & "" & rs1("int_company") & ")"
@@ -1445,12 +1445,12 @@ Module MelroroBriljantASP
 
                         Dim sqlString = ""
 
-                        sqlString = "update imported_account set str_text = '" & Left(toSQLstr(accountname), 59) & "', int_projectallowed = 1, int_profitcentreallowed = 1 where str_number = '" & Left(toSQLstr(accountno), 6) & "' and int_company = " & rs1("int_company")
+                        sqlString = "update imported_account set str_text = '" & toSQLstr(Left(accountname, 59)) & "', int_projectallowed = 1, int_profitcentreallowed = 1 where str_number = '" & toSQLstr(Left(accountno, 6)) & "' and int_company = " & rs1("int_company")
                         updatedRows = New SqlCommand(sqlString, conn2).ExecuteNonQuery()
 
                         If updatedRows = 0 Then
-                            sqlString = "insert into imported_account (str_number, str_text, int_projectallowed, int_profitcentreallowed, int_company) values ('" & Left(toSQLstr(accountno), 6) & "', " _
-                                    & "'" & Left(toSQLstr(accountname), 59) & "', " _
+                            sqlString = "insert into imported_account (str_number, str_text, int_projectallowed, int_profitcentreallowed, int_company) values ('" & toSQLstr(Left(accountno, 6)) & "', " _
+                                    & "'" & toSQLstr(Left(accountname, 59)) & "', " _
                                     & "1, " _
                                     & "1, " _
                                     & "" & rs1("int_company") & ")"
@@ -1516,11 +1516,11 @@ Module MelroroBriljantASP
                         If int_status <> 2 Then
 
 
-                            sqlString = "update imported_project set str_name = '" & Left(toSQLstr(projectname), 50) & "', str_date_of_beginning = '', str_date_of_end = '', str_date_of_closure = '" & Left(toSQLstr(closureDate), 50) & "', str_responsible_of_project = '', str_customer_number = '', " _
+                            sqlString = "update imported_project set str_name = '" & toSQLstr(Left(projectname, 50)) & "', str_date_of_beginning = '', str_date_of_end = '', str_date_of_closure = '" & toSQLstr(Left(closureDate, 50)) & "', str_responsible_of_project = '', str_customer_number = '', " _
                             & "str_customer_name = '', str_our_order_number = '', str_customer_order_number = '', str_customer_reference_name = '', str_telephone = '', " _
                             & "str_fax = '', str_note_about_workplace = '', str_note_about_workplace2 = '', str_note1 = '', str_note2 = '', " _
                             & "str_note3 = '', str_note4 = '', str_chart_of_accounts_type = '', int_closed = " & toSQLint(closed) & " " _
-                            & "where str_code_of_project = '" & Left(toSQLstr(project), 10) & "' " _
+                            & "where str_code_of_project = '" & toSQLstr(Left(project, 10)) & "' " _
                             & "and int_company = " & rs1("int_company")
 
                             updatedRows = New SqlCommand(sqlString, conn2).ExecuteNonQuery()
@@ -1529,9 +1529,9 @@ Module MelroroBriljantASP
 
                         If updatedRows = 0 Then
 
-                            sqlString = "insert into imported_project (str_code_of_project, str_name, str_date_of_beginning, str_date_of_end, str_date_of_closure, str_responsible_of_project, str_customer_number, str_customer_name, str_our_order_number, str_customer_order_number, str_customer_reference_name, str_telephone, str_fax, str_note_about_workplace, str_note_about_workplace2, str_note1, str_note2, str_note3, str_note4, str_chart_of_accounts_type, int_closed, int_company) values ('" & Left(toSQLstr(project), 10) & "', " _
-                                & "'" & Left(toSQLstr(projectname), 50) & "', " _
-                                & "'', '', '" & Left(toSQLstr(closureDate), 50) & "', '', '', '', '', '', '', '', '', '', '', '', '', '', '', '', '" & toSQLint(closed) & "', " _
+                            sqlString = "insert into imported_project (str_code_of_project, str_name, str_date_of_beginning, str_date_of_end, str_date_of_closure, str_responsible_of_project, str_customer_number, str_customer_name, str_our_order_number, str_customer_order_number, str_customer_reference_name, str_telephone, str_fax, str_note_about_workplace, str_note_about_workplace2, str_note1, str_note2, str_note3, str_note4, str_chart_of_accounts_type, int_closed, int_company) values ('" & toSQLstr(Left(project, 10)) & "', " _
+                                & "'" & toSQLstr(Left(projectname, 50)) & "', " _
+                                & "'', '', '" & toSQLstr(Left(closureDate, 50)) & "', '', '', '', '', '', '', '', '', '', '', '', '', '', '', '', '" & toSQLint(closed) & "', " _
                                 & rs1("int_company") & ")"
 
                             updatedRows = New SqlCommand(sqlString, conn2).ExecuteNonQuery()

@@ -434,7 +434,7 @@ Module MelroroPyramid
                                 ' Run query
                                 Dim rs2 As SqlClient.SqlDataReader = New SqlClient.SqlCommand(
                                 "select id from imported_supplier where int_company = " & rs1("int_company") & " " &
-                                    "and str_number = '" & Left(toSQLstr(data(0)), 16) & "'",
+                                    "and str_number = '" & toSQLstr(Left(data(0), 16)) & "'",
                                     conn3
                                 ).ExecuteReader()
 
@@ -444,12 +444,12 @@ Module MelroroPyramid
                                     ' Run query
                                     query = New SqlClient.SqlCommand(
                                         "update imported_supplier " &
-                                        "set str_name = '" & Left(toSQLstr(data(1)), 50) & "', " &
-                                        "str_organisation_number = '" & Left(toSQLstr(data(0)), 14) & "', " &
-                                        "str_telephone = '" & Left(toSQLstr(data(3)), 20) & "', " &
-                                        "str_telephone2 = '" & Left(toSQLstr(data(5)), 20) & "', " &
-                                        "str_bgiro = '" & Left(toSQLstr(data(7)), 34) & "', " &
-                                        "str_pgiro = '" & Left(toSQLstr(data(6)), 13) & "', " &
+                                        "set str_name = '" & toSQLstr(Left(data(1), 50)) & "', " &
+                                        "str_organisation_number = '" & toSQLstr(Left(data(0), 14)) & "', " &
+                                        "str_telephone = '" & toSQLstr(Left(data(3), 20)) & "', " &
+                                        "str_telephone2 = '" & toSQLstr(Left(data(5), 20)) & "', " &
+                                        "str_bgiro = '" & toSQLstr(Left(data(7), 34)) & "', " &
+                                        "str_pgiro = '" & toSQLstr(Left(data(6), 13)) & "', " &
                                         "time_modified = getdate() " &
                                         "where int_company = " & rs1("int_company") & " " &
                                             "and id = " & rs2("id"),
@@ -474,13 +474,13 @@ Module MelroroPyramid
                                             "time_modified " &
                                         ") values (" &
                                             rs1("int_company") & ", " &
-                                            "'" & Left(toSQLstr(data(0)), 16) & "', " &
-                                            "'" & Left(toSQLstr(data(1)), 50) & "', " &
-                                            "'" & Left(toSQLstr(data(0)), 14) & "', " &
-                                            "'" & Left(toSQLstr(data(3)), 20) & "', " &
-                                            "'" & Left(toSQLstr(data(5)), 20) & "', " &
-                                            "'" & Left(toSQLstr(data(7)), 34) & "', " &
-                                            "'" & Left(toSQLstr(data(6)), 13) & "', " &
+                                            "'" & toSQLstr(Left(data(0), 16)) & "', " &
+                                            "'" & toSQLstr(Left(data(1), 50)) & "', " &
+                                            "'" & toSQLstr(Left(data(0), 14)) & "', " &
+                                            "'" & toSQLstr(Left(data(3), 20)) & "', " &
+                                            "'" & toSQLstr(Left(data(5), 20)) & "', " &
+                                            "'" & toSQLstr(Left(data(7), 34)) & "', " &
+                                            "'" & toSQLstr(Left(data(6), 13)) & "', " &
                                             "'', " &
                                             "getdate(), " &
                                             "getdate()" &
@@ -550,7 +550,7 @@ Module MelroroPyramid
                                 ' Run query
                                 Dim rs2 As SqlClient.SqlDataReader = New SqlClient.SqlCommand(
                                 "select id from imported_account where int_company = " & rs1("int_company") & " " &
-                                    "and str_number = '" & Left(toSQLstr(data(0)), 6) & "'",
+                                    "and str_number = '" & toSQLstr(Left(data(0), 6)) & "'",
                                     conn3
                                 ).ExecuteReader
 
@@ -562,7 +562,7 @@ Module MelroroPyramid
                                         ' Run query
                                         query = New SqlClient.SqlCommand(
                                         "update imported_account " &
-                                        "set str_text = '" & Left(toSQLstr(data(1)), 59) & "', " &
+                                        "set str_text = '" & toSQLstr(Left(data(1), 59)) & "', " &
                                         "int_projectallowed = 1, " &
                                         "int_profitcentreallowed = 1, " &
                                         "time_modified = getdate() " &
@@ -601,8 +601,8 @@ Module MelroroPyramid
                                                 "time_modified " &
                                             ") values (" &
                                                 rs1("int_company") & ", " &
-                                                "'" & Left(toSQLstr(data(0)), 6) & "', " &
-                                                "'" & Left(toSQLstr(data(1)), 59) & "', " &
+                                                "'" & toSQLstr(Left(data(0), 6)) & "', " &
+                                                "'" & toSQLstr(Left(data(1), 59)) & "', " &
                                                 "1, " &
                                                 "1, " &
                                                 "getdate(), " &
@@ -677,7 +677,7 @@ Module MelroroPyramid
                                     ' Run query
                                     Dim rs2 As SqlClient.SqlDataReader = New SqlClient.SqlCommand(
                                     "select id from imported_profitcentre where int_company = " & rs1("int_company") & " " &
-                                        "and str_code = '" & Left(toSQLstr(data(0)), 6) & "'",
+                                        "and str_code = '" & toSQLstr(Left(data(0), 6)) & "'",
                                         conn3
                                     ).ExecuteReader()
 
@@ -689,7 +689,7 @@ Module MelroroPyramid
                                             ' Run query
                                             query = New SqlClient.SqlCommand(
                                                 "update imported_profitcentre " &
-                                                "set str_name = '" & Left(toSQLstr(data(1)), 255) & "', " &
+                                                "set str_name = '" & toSQLstr(Left(data(1), 255)) & "', " &
                                                 "time_modified = getdate() " &
                                                 "where int_company = " & rs1("int_company") & " " &
                                                     "and id = " & rs2("id"),
@@ -724,8 +724,8 @@ Module MelroroPyramid
                                                     "time_modified " &
                                                 ") values (" &
                                                     rs1("int_company") & ", " &
-                                                    "'" & Left(toSQLstr(data(0)), 6) & "', " &
-                                                    "'" & Left(toSQLstr(data(1)), 255) & "', " &
+                                                    "'" & toSQLstr(Left(data(0), 6)) & "', " &
+                                                    "'" & toSQLstr(Left(data(1), 255)) & "', " &
                                                     "getdate(), " &
                                                     "getdate()" &
                                                 ")",
@@ -798,7 +798,7 @@ Module MelroroPyramid
                                 ' Run query
                                 Dim rs2 As SqlClient.SqlDataReader = New SqlClient.SqlCommand(
                                 "select id from imported_project where int_company = " & rs1("int_company") & " " &
-                                    "and str_code_of_project = '" & Left(toSQLstr(data(0)), 10) & "'",
+                                    "and str_code_of_project = '" & toSQLstr(Left(data(0), 10)) & "'",
                                     conn3
                                 ).ExecuteReader
 
@@ -810,7 +810,7 @@ Module MelroroPyramid
                                         ' Run query
                                         query = New SqlClient.SqlCommand(
                                             "update imported_project " &
-                                            "set str_name = '" & Left(toSQLstr(data(1)), 50) & "', " &
+                                            "set str_name = '" & toSQLstr(Left(data(1), 50)) & "', " &
                                             "time_modified = getdate() " &
                                             "where int_company = " & rs1("int_company") & " " &
                                                 "and id = " & rs2("id"),
@@ -846,8 +846,8 @@ Module MelroroPyramid
                                                 "time_modified " &
                                             ") values (" &
                                                 rs1("int_company") & ", " &
-                                                "'" & Left(toSQLstr(data(0)), 10) & "', " &
-                                                "'" & Left(toSQLstr(data(1)), 50) & "', " &
+                                                "'" & toSQLstr(Left(data(0), 10)) & "', " &
+                                                "'" & toSQLstr(Left(data(1), 50)) & "', " &
                                                 "getdate(), " &
                                                 "getdate()" &
                                             ")",
@@ -921,8 +921,8 @@ Module MelroroPyramid
                                     "set int_documentno = " & toSQLint(data(2)) & " " &
                                     "where int_company = " & rs1("int_company") & " " &
                                         "and isnull(int_documentno, 0) = 0 " &
-                                        "and str_supplier_number = '" & Left(toSQLstr(data(0)), 16) & "' " &
-                                        "and str_invoice_number = '" & Left(toSQLstr(data(1)), 16) & "'",
+                                        "and str_supplier_number = '" & toSQLstr(Left(data(0), 16)) & "' " &
+                                        "and str_invoice_number = '" & toSQLstr(Left(data(1), 16)) & "'",
                                     conn4
                                 )
                                 query.ExecuteNonQuery()

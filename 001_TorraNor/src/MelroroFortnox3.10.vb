@@ -141,9 +141,9 @@ Partial Module MelroroFortnox3
                             ' Existing articles get only their name and unit updated. When at
                             ' least one row changes, the id of the first match is read for the
                             ' link step.
-                            If New SqlCommand("update article set str_name = '" & Left(toSQLstr(articleName), 255) & "', int_unit = " & toSQLint(articleUnit) & " " & _
-                                      "where str_no = '" & Left(toSQLstr(fa.ArticleNumber), 255) & "'", conn2).ExecuteNonQuery > 0 Then
-                                rs2 = New SqlCommand("select top 1 id from article with(nolock) where str_no = '" & Left(toSQLstr(fa.ArticleNumber), 255) & "'", conn2).ExecuteReader
+                            If New SqlCommand("update article set str_name = '" & toSQLstr(Left(articleName, 255)) & "', int_unit = " & toSQLint(articleUnit) & " " & _
+                                      "where str_no = '" & toSQLstr(Left(fa.ArticleNumber, 255)) & "'", conn2).ExecuteNonQuery > 0 Then
+                                rs2 = New SqlCommand("select top 1 id from article with(nolock) where str_no = '" & toSQLstr(Left(fa.ArticleNumber, 255)) & "'", conn2).ExecuteReader
                                 If rs2.Read Then
                                     articleID = rs2("id")
                                 End If
@@ -184,8 +184,8 @@ Partial Module MelroroFortnox3
                                 ' New articles always get a sales price of 0, product type 2
                                 ' and no flags. Only the purchase price comes from Fortnox.
                                 rs2 = New SqlCommand("insert into article (str_no, str_name, int_unit, dec_pricebuy, dec_price, int_no, int_category, int_producttype, time_created, int_deleted, int_type, int_flags) values " & _
-                                            "('" & Left(toSQLstr(fa.ArticleNumber), 255) & "', " & _
-                                            "'" & Left(toSQLstr(articleName), 255) & "', " & _
+                                            "('" & toSQLstr(Left(fa.ArticleNumber, 255)) & "', " & _
+                                            "'" & toSQLstr(Left(articleName, 255)) & "', " & _
                                             toSQLint(articleUnit) & ", " & _
                                             toSQLdec(fa.PurchasePrice) & ", " & _
                                             "0, " & _
@@ -208,7 +208,7 @@ Partial Module MelroroFortnox3
                             If articleID > 0 Then
                                 ' A link is matched on company, imported article number and
                                 ' local article id together.
-                                rs2 = New SqlCommand("select top 1 id from article_imported_link with(nolock) where int_company = " & rs1("int_company") & " and str_imported_articleno = '" & Left(toSQLstr(fa.ArticleNumber), 255) & "' and int_article = " & toSQLint(articleID), conn2).ExecuteReader
+                                rs2 = New SqlCommand("select top 1 id from article_imported_link with(nolock) where int_company = " & rs1("int_company") & " and str_imported_articleno = '" & toSQLstr(Left(fa.ArticleNumber, 255)) & "' and int_article = " & toSQLint(articleID), conn2).ExecuteReader
                                 Dim importExists As Boolean = rs2.Read
                                 Dim importID As Integer = 0
                                 If importExists Then
@@ -224,7 +224,7 @@ Partial Module MelroroFortnox3
                                     End If
                                 ElseIf fa.Active = "true" Then
                                     Call New SqlCommand("insert into article_imported_link (int_company, str_imported_articleno, int_article) values (" & rs1("int_company") & ", " & _
-                                            "'" & Left(toSQLstr(fa.ArticleNumber), 255) & "', " & toSQLint(articleID) & ")", conn2).ExecuteNonQuery()
+                                            "'" & toSQLstr(Left(fa.ArticleNumber, 255)) & "', " & toSQLint(articleID) & ")", conn2).ExecuteNonQuery()
                                 End If
                             End If
 

@@ -13,12 +13,12 @@ Partial Module MelroroVismaeEkonomi
         Public ReadOnly Property ImportUpdateString As String
             Get
                 Dim setFieldsAndValues As New Dictionary(Of String, String) From {
-                    {"str_name", Left(MelroroCommon.toSQLstr(Name), 255)},
+                    {"str_name", MelroroCommon.toSQLstr(Left(Name, 255))},
                     {"int_unit", MelroroCommon.toSQLint(MelroroUnitId)}
                 }
 
                 Dim selectFieldsAndValues As New Dictionary(Of String, String) From {
-                    {"str_no", Left(MelroroCommon.toSQLstr(Number), 16)}
+                    {"str_no", MelroroCommon.toSQLstr(Left(Number, 16))}
                 }
 
                 Return MyBase.ImportUpdateString("article", setFieldsAndValues, selectFieldsAndValues)
@@ -39,7 +39,7 @@ Partial Module MelroroVismaeEkonomi
 
                 Dim setFieldsAndValuesForInsert As New Dictionary(Of String, String) From {
                     {"str_no", MelroroCommon.toSQLstr(Me.Number)},
-                    {"str_name", Left(MelroroCommon.toSQLstr(Name), 255)},
+                    {"str_name", MelroroCommon.toSQLstr(Left(Name, 255))},
                     {"int_unit", MelroroCommon.toSQLint(MelroroUnitId)},
                     {"dec_pricebuy", 0},
                     {"dec_price", 0},
@@ -66,7 +66,7 @@ Partial Module MelroroVismaeEkonomi
                 articleId = MelroroCommon.rs2(0)
             End If
             MelroroCommon.rs2.Close()
-            Dim sqlcommUpdate As New SqlClient.SqlCommand("insert into article_imported_link (int_company, str_imported_articleno, int_article) values (" & MelroroCommon.rs1("int_company") & ", " & "'" & Left(MelroroCommon.toSQLstr(Me.Number), 10) & "', " & MelroroCommon.toSQLint(articleId) & ")", MelroroCommon.conn2)
+            Dim sqlcommUpdate As New SqlClient.SqlCommand("insert into article_imported_link (int_company, str_imported_articleno, int_article) values (" & MelroroCommon.rs1("int_company") & ", " & "'" & MelroroCommon.toSQLstr(Left(Me.Number, 10)) & "', " & MelroroCommon.toSQLint(articleId) & ")", MelroroCommon.conn2)
             sqlcommUpdate.ExecuteNonQuery()
         End Sub
 
@@ -87,12 +87,12 @@ Partial Module MelroroVismaeEkonomi
         Public ReadOnly Property ImportUpdateString As String
             Get
                 Dim setFieldsAndValues As New Dictionary(Of String, String) From {
-                    {"str_text", Left(MelroroCommon.toSQLstr(Name), 50)}
+                    {"str_text", MelroroCommon.toSQLstr(Left(Name, 50))}
                 }
 
                 Dim selectFieldsAndValues As New Dictionary(Of String, String) From {
                     {"int_company", MelroroCommon.rs1("int_company")},
-                    {"str_number", Left(MelroroCommon.toSQLstr(Me.Number), 6)}
+                    {"str_number", MelroroCommon.toSQLstr(Left(Me.Number, 6))}
                 }
 
                 Return MyBase.ImportUpdateString("imported_account", setFieldsAndValues, selectFieldsAndValues)
@@ -103,8 +103,8 @@ Partial Module MelroroVismaeEkonomi
         Public ReadOnly Property ImportInsertString As String
             Get
                 Dim setFieldsAndValues As New Dictionary(Of String, String) From {
-                    {"str_number", Left(MelroroCommon.toSQLstr(Me.Number), 6)},
-                    {"str_text", Left(MelroroCommon.toSQLstr(Me.Name), 50)},
+                    {"str_number", MelroroCommon.toSQLstr(Left(Me.Number, 6))},
+                    {"str_text", MelroroCommon.toSQLstr(Left(Me.Name, 50))},
                     {"int_company", MelroroCommon.rs1("int_company")}
                 }
 

@@ -1025,7 +1025,7 @@ Partial Module MelroroBL
 
                         Dim unitno As Integer = 0
                         rs2 = New SqlCommand("select int_no from object_value where int_property = " & _
-                                             "(select id from object_property where str_name = 'article_unit') and str_name like '" & _
+                                             "(select id from object_property where str_name = 'article_unit') and str_name = '" & _
                                              toSQLstr(articleUnit) & "'", conn2).ExecuteReader
                         If rs2.Read Then
                             unitno = rs2.Item("int_no")
@@ -1047,7 +1047,7 @@ Partial Module MelroroBL
                                             ")", conn2).ExecuteNonQuery()
 
                             rs2 = New SqlCommand("select int_no from object_value where int_property = " & _
-                                                 "(select id from object_property where str_name = 'article_unit') and str_name like '" & _
+                                                 "(select id from object_property where str_name = 'article_unit') and str_name = '" & _
                                                  toSQLstr(articleUnit) & "'", conn2).ExecuteReader
                             If rs2.Read Then
                                 unitno = rs2.Item("int_no")

@@ -1094,7 +1094,7 @@ Module MelroroBriljantASP
 
                                 Dim unitno As Integer = 0
                                 Dim unitstr = row("enh")
-                                rs2 = New SqlCommand("select int_no from object_value where int_property = (select id from object_property where str_name = 'article_unit') and str_name like '" & toSQLstr(unitstr) & "'", conn2).ExecuteReader
+                                rs2 = New SqlCommand("select int_no from object_value where int_property = (select id from object_property where str_name = 'article_unit') and str_name = '" & toSQLstr(unitstr) & "'", conn2).ExecuteReader
                                 If rs2.Read() Then
                                     unitno = rs2("int_no")
                                     rs2.Close()
@@ -1114,7 +1114,7 @@ Module MelroroBriljantASP
                                     query.ExecuteNonQuery()
 
                                     'Get the id of the unit
-                                    query = New SqlCommand("select int_no from object_value where int_property = (select id from object_property where str_name = 'article_unit') and str_name like '" & toSQLstr(unitstr) & "'", conn2)
+                                    query = New SqlCommand("select int_no from object_value where int_property = (select id from object_property where str_name = 'article_unit') and str_name = '" & toSQLstr(unitstr) & "'", conn2)
                                     rs2 = query.ExecuteReader()
                                     If rs2.Read() Then
                                         unitno = rs2("int_no")

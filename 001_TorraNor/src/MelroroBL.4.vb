@@ -980,7 +980,7 @@ Partial Module MelroroBL
 
                     Try
 
-                        Dim sql As Object = "update external_sync set time_executed = getdate(), int_attempts = int_attempts + 1 where id = " & id
+                        Dim sql As Object = "update external_sync set time_executed = getdate(), int_attempts = isnull(int_attempts, 0) + 1 where id = " & id
 
                         query = New SqlCommand(sql, conn3)
                         query.ExecuteNonQuery()

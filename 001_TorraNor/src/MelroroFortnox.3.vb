@@ -925,7 +925,7 @@ Partial Module MelroroFortnox
                             syncStatus = False
                             Dim sw = Stopwatch.StartNew
 
-                            Dim updatestr = "update external_sync set time_executed = getdate(), int_attempts = int_attempts + 1 where id = " & id
+                            Dim updatestr = "update external_sync set time_executed = getdate(), int_attempts = isnull(int_attempts, 0) + 1 where id = " & id
                             query = New SqlCommand(updatestr, conn3)
                             query.ExecuteNonQuery()
 

@@ -72,7 +72,7 @@ Partial Module MelroroFortnox3
                             ' The attempt is counted and time_executed stamped before processing,
                             ' so an entry that throws still uses up an attempt and starts its
                             ' backoff timer.
-                            query = New SqlCommand("update external_sync set time_executed = getdate(), int_attempts = int_attempts + 1 where id = " & id, conn3)
+                            query = New SqlCommand("update external_sync set time_executed = getdate(), int_attempts = isnull(int_attempts, 0) + 1 where id = " & id, conn3)
                             query.ExecuteNonQuery()
 
                             processEntryFortnox()

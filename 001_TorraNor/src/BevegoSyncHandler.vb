@@ -35,11 +35,10 @@ Public Class BevegoSyncHandler
                 If ValidateEdiFile(filePath, CStr(identityParameter), "7300293819028", header, False) Then
                     header.ArticleSupplierNumber = IIf(ansvarigId < 0, Nothing, ansvarigId)
                     header.Suppliername = supplierName
+                    Dim rows As List(Of EdiRow) = ReadEdiLines(filePath, EdiSupplier.Bevego, False, "OrderRows")
                     ' The header is inserted first so that its Id exists before the rows reference
                     ' it.
                     header.Insert(cnn)
-
-                    Dim rows As List(Of EdiRow) = ReadEdiLines(filePath, EdiSupplier.Bevego, False, "OrderRows")
                     For Each row As EdiRow In rows
                         row.Head = header.Id
                         row.Insert(cnn)

@@ -82,7 +82,9 @@ Module MelroroBriljantASP
                             Case 2
 
                                 Dim sqlString2 As String = String.Format("select fnr as r from ffa where fih LIKE ""%(id:{0})%""", rdr("id"))
-                                Dim dt2 As DataTable = GetBriljantSoapClient(briljantsSyncEndpoint, briljantsSyncUsername, briljantsSyncPassword).GetData("df", briljantsSyncSeatId, sqlString2)
+                                Dim readbackClient As BriljantASP.BriljantASPSoap = GetBriljantSoapClient(briljantsSyncEndpoint, briljantsSyncUsername, briljantsSyncPassword)
+                                Dim dt2 As DataTable = readbackClient.GetData("df", briljantsSyncSeatId, sqlString2)
+                                TryCast(readbackClient, ICommunicationObject)?.Close()
 
                                 conn1a.Open()
 
@@ -104,7 +106,9 @@ Module MelroroBriljantASP
                             Case 3
 
                                 Dim sqlString2 As String = "select fnr as r from rlf where ref4 = '" & rdr("id") & "'"
-                                Dim dt2 As DataTable = GetBriljantSoapClient(briljantsSyncEndpoint, briljantsSyncUsername, briljantsSyncPassword).GetData("dr", briljantsSyncSeatId, sqlString2)
+                                Dim readbackClient As BriljantASP.BriljantASPSoap = GetBriljantSoapClient(briljantsSyncEndpoint, briljantsSyncUsername, briljantsSyncPassword)
+                                Dim dt2 As DataTable = readbackClient.GetData("dr", briljantsSyncSeatId, sqlString2)
+                                TryCast(readbackClient, ICommunicationObject)?.Close()
 
                                 conn1a.Open()
                                 conn1b.Open()

@@ -30,14 +30,17 @@ Partial Public Class DispatcherTests
         Dim company = CInt(Execute("insert into company (str_name) values ('Briljant test'); select scope_identity()"))
         Using server As New LocalServer("briljant/")
             Dim config = InsertConfigRow(company, group, 224, Nothing, "", server.Url, "user", "secret", "7")
-            Dim requests = Serve(server, GetDataResponse({"anr", "namn", "inpris"}, {"000123", "Skruv", "12,50"}, {"456", "Mutter", "3"}))
+            ' The third name has an apostrophe as its 50th character, the column's last.
+            Dim requests = Serve(server, GetDataResponse({"anr", "namn", "inpris"}, {"000123", "Skruv", "12,50"}, {"456", "Mutter", "3"},
+                                                         {"789", "Kopplingsdosa infälld 65 mm betong, 10-pack, Klas' sortiment", "40"}))
             RunDispatcherUntilCompleted(group, config, 60)
             Assert.True(requests.Wait(5000))
             Assert.Contains("<strDb>df</strDb><iID>7</iID><strSQL>select * from far</strSQL>", requests.Result(0).Body)
         End Using
-        Assert.Equal(2, CInt(Execute("select count(*) from imported_article where int_company = @p0", company)))
+        Assert.Equal(3, CInt(Execute("select count(*) from imported_article where int_company = @p0", company)))
         Assert.Equal("Skruv", Execute("select str_name from imported_article where int_company = @p0 and str_no = '123'", company))
         Assert.Equal(12.5D, CDec(Execute("select dec_pricebuy from imported_article where int_company = @p0 and str_no = '123'", company)))
+        Assert.Equal("Kopplingsdosa infälld 65 mm betong, 10-pack, Klas'", Execute("select str_name from imported_article where int_company = @p0 and str_no = '789'", company))
     End Sub
 
     <Fact>

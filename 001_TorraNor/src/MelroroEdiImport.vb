@@ -2063,7 +2063,7 @@ Public Module MelroroEdiImport
         Try
 
 
-            sql = "select top 1 int_no from object_value where int_property = @int_property and str_name like @str_name"
+            sql = "select top 1 int_no from object_value where int_property = @int_property and str_name = @str_name"
             ' Opens conn itself, so conn must be closed on entry.
             conn.Open()
 
@@ -2109,13 +2109,13 @@ Public Module MelroroEdiImport
 
     ''' <summary>
     ''' Needs conn open on entry and closes it before returning. Creates the supplier when no name
-    ''' matches; LIKE lets "%" and "_" in the name act as wildcards. Returns the int_no as an
+    ''' matches it exactly. Returns the int_no as an
     ''' Integer boxed in Object.
     ''' </summary>
     Public Function GetArticleSupplierValue(articleSupplierProperty As Object, articleSupplierName As String) As Object
         Dim sql As String
 
-        sql = "select int_no from object_value where str_name like @str_name and int_property = @int_property"
+        sql = "select int_no from object_value where str_name = @str_name and int_property = @int_property"
 
         Dim command As New SqlClient.SqlCommand(sql, conn)
         command.Parameters.AddWithValue("@str_name", articleSupplierName)

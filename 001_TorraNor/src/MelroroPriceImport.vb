@@ -1841,8 +1841,8 @@ Module MelroroPriceImport
 	Private Sub AddUnitToCash(unitcash As Dictionary(Of String, String), enhet As String, articleUnitPropperty As Object)
 		Try
 
-			' LIKE is used, so "%" or "_" in a unit name act as wildcards.
-			Dim unitstr = "select top 1 int_no from object_value where int_property = @int_property and str_name like @str_name"
+			' The unit is matched by its exact name.
+			Dim unitstr = "select top 1 int_no from object_value where int_property = @int_property and str_name = @str_name"
 
 			conn.Open()
 
@@ -1895,7 +1895,7 @@ Module MelroroPriceImport
 	''' int_no is returned, not the row id.
 	''' </summary>
 	Private Function GetArticleSupplierValue(articleSupplierProperty As Object, articleSupplierName As String) As Object
-		Dim articleSupplierQuery As String = "select int_no from object_value where str_name like @str_name and int_property = @int_property"
+		Dim articleSupplierQuery As String = "select int_no from object_value where str_name = @str_name and int_property = @int_property"
 
 		Dim cmd1 As New SqlCommand(articleSupplierQuery, conn)
 

@@ -175,7 +175,7 @@ Partial Module MelroroVismaeEkonomi
 
         Public Shared Function MelroroArticlesUnit(ByVal unitCode As String) As Integer
             Dim returnUnitid = 0
-            Dim command = "select int_no from object_value where int_property = (select id from object_property where str_name = 'article_unit') and str_name like @unitCode"
+            Dim command = "select int_no from object_value where int_property = (select id from object_property where str_name = 'article_unit') and str_name = @unitCode"
             Dim selectCommand As New SqlClient.SqlCommand(command, conn2)
             selectCommand.Parameters.AddWithValue("@unitCode", If(unitCode, String.Empty))
             rs2 = selectCommand.ExecuteReader
@@ -188,7 +188,7 @@ Partial Module MelroroVismaeEkonomi
                     query = New SqlClient.SqlCommand("insert into object_value (int_property, int_no, str_name, str_cssclass, int_sort, str_parameter, str_access, time_created, str_icon) values ((select id from object_property where str_name = 'article_unit'), (select isnull(max(int_no), 0) + 1 from object_value where int_property = (select id from object_property where str_name = 'article_unit')), @unitCode, '', 0, '0,1', '', getdate(), '')", conn2)
                     query.Parameters.AddWithValue("@unitCode", If(unitCode, String.Empty))
                     query.ExecuteNonQuery()
-                    query = New SqlClient.SqlCommand("select int_no from object_value where int_property = (select id from object_property where str_name = 'article_unit') and str_name like @unitCode", conn2)
+                    query = New SqlClient.SqlCommand("select int_no from object_value where int_property = (select id from object_property where str_name = 'article_unit') and str_name = @unitCode", conn2)
                     query.Parameters.AddWithValue("@unitCode", If(unitCode, String.Empty))
                     log(query.CommandText)
                     rs2 = query.ExecuteReader

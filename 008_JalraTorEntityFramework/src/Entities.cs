@@ -76,6 +76,18 @@ namespace JalraTor.EntityFramework
         {
         }
 
+        /// <summary>
+        /// Detaches every added, changed or deleted entity, so that a SaveChanges after a failed one
+        /// stores only what is set afterwards (such as the error on the sync config).
+        /// </summary>
+        public void DiscardPendingChanges()
+        {
+            foreach (var entry in ChangeTracker.Entries().Where(x => x.State != EntityState.Unchanged).ToList())
+            {
+                entry.State = EntityState.Detached;
+            }
+        }
+
 
         public virtual DbSet<access> access { get; set; }
         public virtual DbSet<access_link> access_link { get; set; }

@@ -132,10 +132,7 @@ namespace Melroro.Also.ImportInvoices
                 {
                     Log.Error(e, "rekylservice", true, true);
                     // Entities that failed to save are detached, so the next SaveChanges stores only the error.
-                    foreach (var entry in db.ChangeTracker.Entries().Where(x => x.State != System.Data.Entity.EntityState.Unchanged).ToList())
-                    {
-                        entry.State = System.Data.Entity.EntityState.Detached;
-                    }
+                    db.DiscardPendingChanges();
                     var syncConfig = db.external_sync_config.FirstOrDefault(x => x.id == _syncConfigId);
                     syncConfig.str_syncerror = e.Message;
                     db.Entry(syncConfig).State = System.Data.Entity.EntityState.Modified;

@@ -132,10 +132,7 @@ namespace Melroro.EmailSender.SyncProviders
                     MelroroLibrary.Logging.Log.Error(ex, "rekylservice", true, true);
                     // Reloads the config row through this context after detaching the pending
                     // entities, so the next SaveChanges stores only the error.
-                    foreach (var entry in db.ChangeTracker.Entries().Where(e => e.State != System.Data.Entity.EntityState.Unchanged).ToList())
-                    {
-                        entry.State = System.Data.Entity.EntityState.Detached;
-                    }
+                    db.DiscardPendingChanges();
                     var syncEntity = db.external_sync_config.FirstOrDefault(x => x.id == _syncConfig.id);
                     syncEntity.str_syncerror = ex.Message;
                     db.Entry(syncEntity).State = System.Data.Entity.EntityState.Modified;

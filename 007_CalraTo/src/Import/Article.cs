@@ -90,8 +90,7 @@ namespace CalraTo.Import
                 catch (Exception e)
                 {
                     // Only the message is kept; changes not yet saved are dropped.
-                    foreach (var entry in db.ChangeTracker.Entries().Where(x => x.State != System.Data.Entity.EntityState.Unchanged).ToList())
-                        entry.State = System.Data.Entity.EntityState.Detached;
+                    db.DiscardPendingChanges();
                     db.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id).str_syncerror = e.Message;
                     db.SaveChanges();
                 }

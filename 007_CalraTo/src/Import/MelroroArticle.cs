@@ -126,10 +126,7 @@ namespace CalraTo.Import
                 }
                 catch (Exception e)
                 {
-                    foreach (var entry in db.ChangeTracker.Entries().Where(x => x.State != System.Data.Entity.EntityState.Unchanged).ToList())
-                    {
-                        entry.State = System.Data.Entity.EntityState.Detached;
-                    }
+                    db.DiscardPendingChanges();
                     var sync = db.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id);
                     sync.str_syncerror = e.Message;
                     db.SaveChanges();

@@ -487,8 +487,7 @@ namespace CalraTo.Import
                 {
                     // On failure the message is stored on the config and time_sync is left
                     // unchanged. Records saved before the exception stay in the database.
-                    foreach (var entry in db.ChangeTracker.Entries().Where(x => x.State != System.Data.Entity.EntityState.Unchanged).ToList())
-                        entry.State = System.Data.Entity.EntityState.Detached;
+                    db.DiscardPendingChanges();
                     var configNotModified = db.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id);
                     configNotModified.str_syncerror = ex.Message;
 

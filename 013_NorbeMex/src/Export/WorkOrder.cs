@@ -112,8 +112,7 @@ namespace NorbeMex.Export
             catch (Exception ex)
             {
                 // Only the message is stored; the stack trace goes to the log.
-                foreach (var entry in db.ChangeTracker.Entries().Where(x => x.State != System.Data.Entity.EntityState.Unchanged).ToList())
-                    entry.State = System.Data.Entity.EntityState.Detached;
+                db.DiscardPendingChanges();
                 db.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id).str_syncerror = ex.Message;
                 db.SaveChanges();
                 Log.Write(ex.Message, "rekylservice", true, true);

@@ -126,8 +126,7 @@ namespace IxneTor.Import
                 // Any failure stops the whole run. Work orders already saved stay saved, and the
                 // error message is stored on the sync config. time_sync is not advanced, so the
                 // next run fetches the same window again.
-                foreach (var entry in db.ChangeTracker.Entries().Where(x => x.State != System.Data.Entity.EntityState.Unchanged).ToList())
-                    entry.State = System.Data.Entity.EntityState.Detached;
+                db.DiscardPendingChanges();
                 db.external_sync_config.FirstOrDefault(x => x.id == syncConfig.id).str_syncerror = ex.Message;
                 db.SaveChanges();
                 Log.Write(ex.Message, "rekylservice");

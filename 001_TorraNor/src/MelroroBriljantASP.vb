@@ -35,6 +35,13 @@ Module MelroroBriljantASP
         Return cl
     End Function
 
+    ' Runs one query through a client of its own and closes that client (an on-premises reader has nothing to close).
+    Function GetBriljantDataAndClose(ByVal endpoint As String, ByVal username As String, ByVal password As String, ByVal db As String, ByVal seatId As Integer, ByVal sql As String) As DataTable
+        Dim client As BriljantASP.BriljantASPSoap = GetBriljantSoapClient(endpoint, username, password)
+        GetBriljantDataAndClose = client.GetData(db, seatId, sql)
+        TryCast(client, ICommunicationObject)?.Close()
+    End Function
+
     Sub HandleBriljantError(ByVal errorMessage As String)
         Throw New Exception("ERROR - Briljant: " & errorMessage)
     End Sub
@@ -82,9 +89,7 @@ Module MelroroBriljantASP
                             Case 2
 
                                 Dim sqlString2 As String = String.Format("select fnr as r from ffa where fih LIKE ""%(id:{0})%""", rdr("id"))
-                                Dim readbackClient As BriljantASP.BriljantASPSoap = GetBriljantSoapClient(briljantsSyncEndpoint, briljantsSyncUsername, briljantsSyncPassword)
-                                Dim dt2 As DataTable = readbackClient.GetData("df", briljantsSyncSeatId, sqlString2)
-                                TryCast(readbackClient, ICommunicationObject)?.Close()
+                                Dim dt2 As DataTable = GetBriljantDataAndClose(briljantsSyncEndpoint, briljantsSyncUsername, briljantsSyncPassword, "df", briljantsSyncSeatId, sqlString2)
 
                                 conn1a.Open()
 
@@ -106,9 +111,7 @@ Module MelroroBriljantASP
                             Case 3
 
                                 Dim sqlString2 As String = "select fnr as r from rlf where ref4 = '" & rdr("id") & "'"
-                                Dim readbackClient As BriljantASP.BriljantASPSoap = GetBriljantSoapClient(briljantsSyncEndpoint, briljantsSyncUsername, briljantsSyncPassword)
-                                Dim dt2 As DataTable = readbackClient.GetData("dr", briljantsSyncSeatId, sqlString2)
-                                TryCast(readbackClient, ICommunicationObject)?.Close()
+                                Dim dt2 As DataTable = GetBriljantDataAndClose(briljantsSyncEndpoint, briljantsSyncUsername, briljantsSyncPassword, "dr", briljantsSyncSeatId, sqlString2)
 
                                 conn1a.Open()
                                 conn1b.Open()
@@ -379,9 +382,7 @@ Module MelroroBriljantASP
                         invdate = invdate.Substring(0, 4) & "-" & invdate.Substring(4, 2) & "-" & invdate.Substring(6, 2)
 
                         Dim invRowSqlString As String = "select * from rtr where vtyp = 32 and ver = " & invoiceno
-                        Dim invRowClient As BriljantASP.BriljantASPSoap = GetBriljantSoapClient(briljantsSyncEndpoint, briljantsSyncUsername, briljantsSyncPassword)
-                        Dim invRowDT As DataTable = invRowClient.GetData("dr", briljantsSyncSeatId, invRowSqlString)
-                        TryCast(invRowClient, ICommunicationObject)?.Close()
+                        Dim invRowDT As DataTable = GetBriljantDataAndClose(briljantsSyncEndpoint, briljantsSyncUsername, briljantsSyncPassword, "dr", briljantsSyncSeatId, invRowSqlString)
                         Dim invRows As New Dictionary(Of String, Dictionary(Of String, Double))
 
                         For Each rowInvRow As Datarow In invRowDT.Rows
@@ -405,9 +406,7 @@ Module MelroroBriljantASP
                         Next
 
                         Dim getProjSqlString As String = "select knamn from pfa where fnr = " & invoiceno
-                        Dim getProjClient As BriljantASP.BriljantASPSoap = GetBriljantSoapClient(briljantsSyncEndpoint, briljantsSyncUsername, briljantsSyncPassword)
-                        Dim getProjDt As DataTable = getProjClient.GetData("dp", briljantsSyncSeatId, getProjSqlString)
-                        TryCast(getProjClient, ICommunicationObject)?.Close()
+                        Dim getProjDt As DataTable = GetBriljantDataAndClose(briljantsSyncEndpoint, briljantsSyncUsername, briljantsSyncPassword, "dp", briljantsSyncSeatId, getProjSqlString)
                         For Each row_getProj As Datarow In getProjDt.Rows
                             If row_getProj("knamn").ToLower.Contains("makulerad") Then
                                 canceled = 1
@@ -767,9 +766,7 @@ Module MelroroBriljantASP
                         End If
 
                         Dim suppInvRowSqlString As String = "select * from rtr where vtyp = 33 and ver = " & supplierinvoiceno
-                        Dim suppInvRowClient As BriljantASP.BriljantASPSoap = GetBriljantSoapClient(briljantsSyncEndpoint, briljantsSyncUsername, briljantsSyncPassword)
-                        Dim suppInvRowDt As DataTable = suppInvRowClient.GetData("dr", briljantsSyncSeatId, suppInvRowSqlString)
-                        TryCast(suppInvRowClient, ICommunicationObject)?.Close()
+                        Dim suppInvRowDt As DataTable = GetBriljantDataAndClose(briljantsSyncEndpoint, briljantsSyncUsername, briljantsSyncPassword, "dr", briljantsSyncSeatId, suppInvRowSqlString)
                         For Each rowSuppInvRow In suppInvRowDt.Rows
                             If rowSuppInvRow("proj") <> "" And rowSuppInvRow("proj") <> "0" Then
                                 projectString = rowSuppInvRow("proj")

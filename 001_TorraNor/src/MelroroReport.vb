@@ -224,51 +224,7 @@ Module MelroroReport
 
                 log("Worker completed report id " & myReportId)
 
-                ' Reports without a schedule history hold DBNull and never trigger dispatch.
-                If Not IsDBNull(myReportScheduleHistoryId) Then
-                    ' Failed reports also set time_completed (status 3), so they do not hold back
-                    ' the batch's dispatch.
-                    Dim commScheduleComplete As New SqlClient.SqlCommand("select count(id) as numincomplete from report where int_schedule_history = @schedulehistory " & _
-                                                                         "and int_deleted = 0 " & _
-                                                                         "and time_requested is not null " & _
-                                                                         "and time_completed is null", connWorker)
-                    commScheduleComplete.Parameters.AddWithValue("@schedulehistory", myReportScheduleHistoryId)
-                    Dim rsScheduleComplete As SqlClient.SqlDataReader = commScheduleComplete.ExecuteReader
-
-                    If rsScheduleComplete.Read Then
-
-                        ' Only the first worker that finds zero remaining and claims the batch sends the mail request.
-                        If rsScheduleComplete("numincomplete") = 0 AndAlso claimDispatch(myReportScheduleHistoryId) Then
-
-                            log("Dispatching int_schedule_history " & myReportScheduleHistoryId)
-                            Dim strReply As String = ""
-
-                            Try
-                                Dim req As Net.HttpWebRequest = Net.WebRequest.Create(system_base_full_url & "report_mail.asp?hash=" & system_hash & "&int_schedule_history=" & myReportScheduleHistoryId)
-                                ' 300000 ms is 5 minutes for the mail page to answer.
-                                req.Timeout = 300000
-                                Dim resp As Net.WebResponse = req.GetResponse()
-                                Dim sr As New System.IO.StreamReader(resp.GetResponseStream())
-                                strReply = sr.ReadToEnd()
-                                sr.Close()
-                                resp.Close()
-                                log("Reply: " & strReply)
-                            Catch ex As Net.WebException
-
-                                log(ex.ToString)
-
-                            End Try
-
-                        Else
-
-                            log(rsScheduleComplete("numincomplete") & " report(s) remaining before dispatch of int_schedule_history " & myReportScheduleHistoryId)
-
-                        End If
-
-                    End If
-                    rsScheduleComplete.Close()
-
-                End If
+                dispatchIfComplete(connWorker, myReportScheduleHistoryId)
 
             Catch ex As Exception
 
@@ -321,14 +277,24 @@ Module MelroroReport
         End SyncLock
     End Function
 
+    ' Requests the schedule run's mail once no report of the run is left to complete. Reports
+    ' without a schedule history hold DBNull and never trigger it.
     Private Sub dispatchIfComplete(ByVal conn As SqlClient.SqlConnection, ByVal scheduleHistoryId As Object)
         If IsDBNull(scheduleHistoryId) Then Return
-        Dim comm As New SqlClient.SqlCommand("select count(id) from report where int_schedule_history = @schedulehistory and int_deleted = 0 and time_requested is not null and time_completed is null", conn)
+        ' Failed reports also set time_completed (status 3), so they do not hold back the batch's
+        ' dispatch.
+        Dim comm As New SqlClient.SqlCommand("select count(id) as numincomplete from report where int_schedule_history = @schedulehistory and int_deleted = 0 and time_requested is not null and time_completed is null", conn)
         comm.Parameters.AddWithValue("@schedulehistory", scheduleHistoryId)
-        If CInt(comm.ExecuteScalar()) <> 0 OrElse Not claimDispatch(scheduleHistoryId) Then Return
+        Dim remaining = CInt(comm.ExecuteScalar())
+        ' Only the first worker that finds zero remaining and claims the batch sends the mail request.
+        If remaining <> 0 OrElse Not claimDispatch(scheduleHistoryId) Then
+            log(remaining & " report(s) remaining before dispatch of int_schedule_history " & scheduleHistoryId)
+            Return
+        End If
         log("Dispatching int_schedule_history " & scheduleHistoryId)
         Try
             Dim req As Net.HttpWebRequest = Net.WebRequest.Create(system_base_full_url & "report_mail.asp?hash=" & system_hash & "&int_schedule_history=" & scheduleHistoryId)
+            ' 300000 ms is 5 minutes for the mail page to answer.
             req.Timeout = 300000
             Dim resp As Net.WebResponse = req.GetResponse()
             Dim sr As New System.IO.StreamReader(resp.GetResponseStream())

@@ -491,7 +491,7 @@ Partial Module MelroroBL
 
                             Try
                                 If correctDiscount = "" Then
-                                    If itemIsDiscountPrice AndAlso price.DiscountPrice.ToString > "0" AndAlso price.DiscountPrice.ToString <> "0,0000" Then
+                                    If price.DiscountPrice.ToString > "0" AndAlso price.DiscountPrice.ToString <> "0,0000" Then
                                         'there is discountPrice so we don't care about discount or discountTg
                                         correctDiscount = price.DiscountPrice.ToString
                                     End If

@@ -613,7 +613,8 @@ Partial Module MelroroFortnox3
                                 ' under the current culture. An empty total or an invalid value
                                 ' fails header setup through the catch below.
                                 Dim decTotal As Double = CDec(nodeContent(rs2("str_data"), "dec_total", ""))
-                                Dim decVAT As Double = If(nodeContent(rs2("str_data"), "dec_vat_amount", "") = "", 0D, CDec(nodeContent(rs2("str_data"), "dec_vat_amount", "")))
+                                Dim vatAmount As String = nodeContent(rs2("str_data"), "dec_vat_amount", "")
+                                Dim decVAT As Double = If(vatAmount = "", 0D, CDec(vatAmount))
 
                                 ' Credit invoices are sent with negated amounts together with
                                 ' Credit = True. Example: dec_total 1250 and VAT 250 become -1250

@@ -8,43 +8,36 @@ Partial Module MelroroVismaeEkonomi
 
         Private Function PostItem(Of T)(requestItem As String, params As Specialized.NameValueCollection)
             Dim items As List(Of T)
-            Try
-                Dim byteArray() As Byte = System.Text.Encoding.UTF8.GetBytes(params(0))
-                Dim request As WebRequest = WebRequest.Create(New Uri(_apiBaseUri & requestItem))
-                request.ContentType = "application/json"
-                request.Method = "POST"
-                request.ContentLength = byteArray.Length
-                request.Headers.Add(HttpRequestHeader.Authorization, String.Format("Bearer {0}", Me.accessToken))
+            Dim byteArray() As Byte = System.Text.Encoding.UTF8.GetBytes(params(0))
+            Dim request As WebRequest = WebRequest.Create(New Uri(_apiBaseUri & requestItem))
+            request.ContentType = "application/json"
+            request.Method = "POST"
+            request.ContentLength = byteArray.Length
+            request.Headers.Add(HttpRequestHeader.Authorization, String.Format("Bearer {0}", Me.accessToken))
 
-                Using datastream As IO.Stream = request.GetRequestStream()
-                    datastream.Write(byteArray, 0, byteArray.Length)
-                    datastream.Close()
-                End Using
+            Using datastream As IO.Stream = request.GetRequestStream()
+                datastream.Write(byteArray, 0, byteArray.Length)
+                datastream.Close()
+            End Using
 
-                Dim responseFromServer As String
-                Using response As WebResponse = request.GetResponse()
-                    Using objStream As IO.Stream = response.GetResponseStream()
-                        Using objReader As New IO.StreamReader(objStream)
-                            responseFromServer = objReader.ReadToEnd()
-                            objReader.Close()
-                            objStream.Close()
-                        End Using
+            Dim responseFromServer As String
+            Using response As WebResponse = request.GetResponse()
+                Using objStream As IO.Stream = response.GetResponseStream()
+                    Using objReader As New IO.StreamReader(objStream)
+                        responseFromServer = objReader.ReadToEnd()
+                        objReader.Close()
+                        objStream.Close()
                     End Using
                 End Using
+            End Using
 
-                Dim settings As New JsonSerializerSettings()
-                settings.NullValueHandling = NullValueHandling.Ignore
-                If responseFromServer.StartsWith("[") Then
-                    items = JsonConvert.DeserializeObject(Of List(Of T))(responseFromServer, settings)
-                Else
-                    items = New List(Of T)({JsonConvert.DeserializeObject(Of T)(responseFromServer, settings)})
-                End If
-
-            Catch ex As System.Net.WebException
-                Throw
-            Catch ex As System.Exception
-                Throw
-            End Try
+            Dim settings As New JsonSerializerSettings()
+            settings.NullValueHandling = NullValueHandling.Ignore
+            If responseFromServer.StartsWith("[") Then
+                items = JsonConvert.DeserializeObject(Of List(Of T))(responseFromServer, settings)
+            Else
+                items = New List(Of T)({JsonConvert.DeserializeObject(Of T)(responseFromServer, settings)})
+            End If
             Return items.First
         End Function
         Private Function PutItem(Of T)(item As T)

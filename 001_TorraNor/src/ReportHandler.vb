@@ -140,7 +140,6 @@ Public Class ReportHandler
             Finally
                 If conn.State = ConnectionState.Open Then conn.Close()
             End Try
-            If conn.State = ConnectionState.Open Then conn.Close()
         Catch ex As Exception
             Serilog.Log.Error(ex, "reportWorker error outside: " & ex.ToString())
         End Try

@@ -9,18 +9,11 @@ Public Class Utils
     Public Shared Function CreateSyncData(Of T)(ByVal syncDataXml As XDocument) As T
         Dim syncData As T
 
-        Try
-
-            Dim serializer As New System.Xml.Serialization.XmlSerializer(GetType(T))
-            Dim reader As XmlReader = syncDataXml.CreateReader()
-            syncData = serializer.Deserialize(reader)
-
-        Catch ex As Exception
-            Throw
-
-        End Try
-
         ' If deserialization throws, the exception propagates to the caller.
+        Dim serializer As New System.Xml.Serialization.XmlSerializer(GetType(T))
+        Dim reader As XmlReader = syncDataXml.CreateReader()
+        syncData = serializer.Deserialize(reader)
+
         Return syncData
 
     End Function

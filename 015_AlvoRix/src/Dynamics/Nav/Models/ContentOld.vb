@@ -19,8 +19,7 @@ Namespace Dynamics.Nav.Models
 
         Public Property Item(ByVal key As String) As String
             Get
-                ' A missing key returns Nothing; a
-                ' key held twice throws InvalidOperationException.
+                ' A missing key returns Nothing; a key held twice throws InvalidOperationException.
                 Dim prop = Me.Properties.SingleOrDefault(Function(p) p.Key = key)
                 If prop Is Nothing Then Return Nothing
                 Return prop.Value

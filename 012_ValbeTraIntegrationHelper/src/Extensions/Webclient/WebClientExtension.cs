@@ -73,7 +73,7 @@ namespace ValbeTra.IntegrationHelper.Extensions.Webclient
             }
         }
 
-        private static void SetRestrictedHeader(HttpWebRequest request, string name, string value)
+        public static void SetRestrictedHeader(HttpWebRequest request, string name, string value)
         {
             if (string.Equals(name, "User-Agent", StringComparison.OrdinalIgnoreCase))
                 request.UserAgent = value;

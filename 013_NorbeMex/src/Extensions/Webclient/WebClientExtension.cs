@@ -30,7 +30,7 @@ namespace NorbeMex.Extensions.Webclient
             foreach (var headerKey in webclient.Headers.AllKeys)
             {
                 if (request is HttpWebRequest && WebHeaderCollection.IsRestricted(headerKey))
-                    SetRestrictedHeader((HttpWebRequest)request, headerKey, webclient.Headers[headerKey]);
+                    ValbeTra.IntegrationHelper.Extensions.Webclient.WebClientExtension.SetRestrictedHeader((HttpWebRequest)request, headerKey, webclient.Headers[headerKey]);
                 else
                     request.Headers.Add(headerKey, webclient.Headers[headerKey]);
             }
@@ -73,18 +73,6 @@ namespace NorbeMex.Extensions.Webclient
                 responseStream.CopyTo(stream);
                 return stream.ToArray();
             }
-        }
-
-        private static void SetRestrictedHeader(HttpWebRequest request, string name, string value)
-        {
-            if (string.Equals(name, "User-Agent", StringComparison.OrdinalIgnoreCase))
-                request.UserAgent = value;
-            else if (string.Equals(name, "Content-Type", StringComparison.OrdinalIgnoreCase))
-                request.ContentType = value;
-            else if (string.Equals(name, "Accept", StringComparison.OrdinalIgnoreCase))
-                request.Accept = value;
-            else if (string.Equals(name, "Referer", StringComparison.OrdinalIgnoreCase))
-                request.Referer = value;
         }
     }
 }

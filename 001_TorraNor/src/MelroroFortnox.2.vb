@@ -485,7 +485,7 @@ Partial Module MelroroFortnox
                         ' Only the document link is sent for the PDF image. data is always empty.
                         Dim filename = New Dictionary(Of String, String) From {
                             {"filename", "supplierinvoice.pdf"},
-                            {"link", nodeContent(rs2("str_data"), "document", vbNullChar)},
+                            {"link", nodeContent(rs2("str_data"), "document", "")},
                             {"type", "pdf"},
                             {"data", ""}
                         }
@@ -528,11 +528,9 @@ Partial Module MelroroFortnox
                             End If
 
                             ' If an account matches both parameters, the second Add throws on the
-                            ' duplicate "code" key. InStr with an empty search string returns 1
-                            ' when the parameter is non-empty, so a row with no account also
-                            ' matches.
-                            If InStr(accBankFee, nodeContent(rs2("str_data"), "row[" & i & "]/str_account_number", ""), CompareMethod.Text) > 0 Then row.Add("code", "TOT")
-                            If InStr(accVAT, nodeContent(rs2("str_data"), "row[" & i & "]/str_account_number", ""), CompareMethod.Text) > 0 Then row.Add("code", "VAT")
+                            ' duplicate "code" key. A row with no account gets no code.
+                            If row.ContainsKey("account") AndAlso InStr(accBankFee, row("account"), CompareMethod.Text) > 0 Then row.Add("code", "TOT")
+                            If row.ContainsKey("account") AndAlso InStr(accVAT, row("account"), CompareMethod.Text) > 0 Then row.Add("code", "VAT")
 
                             rowList.Add(row)
 

@@ -50,6 +50,7 @@ Partial Module MelroroFortnox
         Catch ex As Exception
             log("ERROR: FNRequestSet URL: " & theQue & ", Data: " & postData.ToString)
             log("Exception: " & ex.Message)
+            Throw
         End Try
 
         postStream.Write(byteData, 0, byteData.Length)
@@ -96,6 +97,7 @@ Partial Module MelroroFortnox
             theResp.Close()
         Catch exp As Exception
             log("Error: FNRequestGet - url: " & theQue & " Exception: " & exp.Message)
+            Throw
         End Try
 
         Dim xmlDoc As XDocument = XDocument.Parse(retStr)

@@ -64,4 +64,21 @@ Partial Public Class DispatcherTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub FortnoxSupplierExportThatCannotReachTheServiceStoresTheConnectionError()
+        Dim group = New Random().Next(100000, 900000)
+        Dim company = CInt(Execute("insert into company (str_name) values ('Fortnox suppliers'); select scope_identity()"))
+        Dim port = New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        port.Start()
+        Dim closedUrl = $"http://127.0.0.1:{CType(port.LocalEndpoint, Net.IPEndPoint).Port}/fortnox/"
+        port.Stop()
+        Dim configId = InsertConfigRow(company, group, MelroroCommon.externalSyncExportFortnox, Nothing, closedUrl, "db1", "tok")
+        Dim entry = CInt(Execute("insert into external_sync (int_company, int_objecttype, int_task, str_data, int_attempts) values (@p0, 4, 0, '<str_number>L3</str_number><str_name>Bygg AB</str_name>', 0); select scope_identity()", company))
+        Threading.Thread.Sleep(2100) ' the queue's company list is cached for two seconds
+        RunDispatcherUntilCompleted(group, configId, 30)
+        Dim stored = CStr(Execute("select str_error from external_sync where id = @p0", entry))
+        ' The failed connection itself, not the null request stream written to after it.
+        Assert.False(String.IsNullOrEmpty(stored))
+        Assert.DoesNotContain("Object reference", stored)
+    End Sub
 End Class

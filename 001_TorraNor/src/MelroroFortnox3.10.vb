@@ -22,6 +22,7 @@ Partial Module MelroroFortnox3
         Dim syncStatus = rs1("int_status")
         Dim reInit As Boolean = (syncStatus = 2)
         Dim syncDate = initSync(reInit, "article")
+        Dim fetchFailed As Boolean = False
 
         Dim sqlcmd As SqlCommand
         Dim connectorArticle As New ArticleConnector
@@ -70,6 +71,8 @@ Partial Module MelroroFortnox3
                 Dim fa As FortnoxAPILibrary.Article = connectorArticle.Get(subset.ArticleNumber)
                 If connectorArticle.HasError Then
                     log(String.Format("Fortnox Error on melroro article import: {0}", connectorArticle.Error.Message))
+                    fetchFailed = True
+                    MelroroSyncHandler.ClearSyncTime(syncConfig)
                     Continue For
                 End If
 
@@ -237,7 +240,7 @@ Partial Module MelroroFortnox3
 
                     ' The sync time is advanced after each fetched article that passes the
                     ' filter, including those skipped by the sync key check.
-                    MelroroSyncHandler.UpdateSyncTime(syncConfig)
+                    If Not fetchFailed Then MelroroSyncHandler.UpdateSyncTime(syncConfig)
                 End If
             Next
             pageIterator = pageIterator + 1

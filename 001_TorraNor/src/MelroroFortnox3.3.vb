@@ -153,6 +153,7 @@ Partial Module MelroroFortnox3
         ' int_status = 2 selects a full import; any other value fetches only articles changed
         ' since lastModified.
         Dim lastModified = initSync(syncConfig, shouldUpdateFull, "imported_article")
+        Dim fetchFailed As Boolean = False
 
         ' Initialize connector.
         articleConnector = New ArticleConnector With {
@@ -212,6 +213,8 @@ Partial Module MelroroFortnox3
                             log($"{articleConnector.Error.Message}")
                             ' An article whose detail fetch reports an error is skipped without
                             ' being counted.
+                            fetchFailed = True
+                            MelroroSyncHandler.ClearSyncTime(syncConfig)
                             Continue For
                         End If
                         shouldRetry = True
@@ -220,7 +223,11 @@ Partial Module MelroroFortnox3
                         shouldRetry = False
                         ' An article that keeps failing is skipped after five tries.
                         tries += 1
-                        If tries >= 5 Then Continue For
+                        If tries >= 5 Then
+                            fetchFailed = True
+                            MelroroSyncHandler.ClearSyncTime(syncConfig)
+                            Continue For
+                        End If
                     End Try
                 Loop While shouldRetry = False
 
@@ -275,7 +282,7 @@ Partial Module MelroroFortnox3
                     resultCount += 1
                     ' The sync time is refreshed after every article, so an interrupted run keeps
                     ' the progress reached.
-                    UpdateSyncTime(syncConfig)
+                    If Not fetchFailed Then UpdateSyncTime(syncConfig)
                 End If
             Next
             ' Paging stops once pageNo passes TotalPages as reported by the latest page.

@@ -9,6 +9,7 @@ Partial Module MelroroFortnox3
         SetConnectionCredentials(syncConfig)
         Dim full As Boolean = MelroroCommon.rs1("int_status") = 2
         Dim since As Date = initSync(full, "imported_customer")
+        Dim fetchFailed As Boolean = False
 
         Dim connector As New CustomerConnector
         If Not full Then connector.LastModified = since
@@ -47,6 +48,8 @@ Partial Module MelroroFortnox3
                         If connector.HasError Then
                             MelroroCommon.log(String.Format("{0}", connector.Error.Message))
                             intGetTries = 0
+                            fetchFailed = True
+                            MelroroSyncHandler.ClearSyncTime(syncConfig)
                             Continue For
                         End If
                         booCustomerImportSuccess = True
@@ -121,7 +124,7 @@ Partial Module MelroroFortnox3
                 End If
 
                 intCustNo += 1
-                MelroroSyncHandler.UpdateSyncTime(syncConfig)
+                If Not fetchFailed Then MelroroSyncHandler.UpdateSyncTime(syncConfig)
             Next
             intPage += 1
         Loop While intPage <= MelroroCommon.toSQLint(foundCustomers.TotalPages)

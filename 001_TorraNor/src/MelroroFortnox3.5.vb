@@ -21,6 +21,7 @@ Partial Module MelroroFortnox3
         Dim reset As Boolean = rs1("int_status") = 2
 
         lastModified = initSync(reset, "imported_invoice")
+        Dim fetchFailed As Boolean = False
 
         Dim iF3 As New FortnoxAPILibrary.Connectors.InvoiceConnector
 
@@ -64,6 +65,8 @@ Partial Module MelroroFortnox3
                     Dim iF3inv As FortnoxAPILibrary.Invoice = iF3.Get(invoiceSubSet.DocumentNumber)
                     If iF3.HasError Then
                         log(String.Format("Fortnox Error on import of invoice with DocumentNumber {0}: {1}", invoiceSubSet.DocumentNumber, iF3.Error.Message))
+                        fetchFailed = True
+                        MelroroSyncHandler.ClearSyncTime(syncConfig)
                         Continue For
                     End If
                     ' Numbers arrive with a point as decimal separator. Replacing it with a comma
@@ -244,8 +247,9 @@ Partial Module MelroroFortnox3
                 End Try
                 i = i + 1
 
-                ' The sync time moves after every invoice, including skipped ones.
-                MelroroSyncHandler.UpdateSyncTime(syncConfig)
+                ' The sync time moves after every invoice, including those skipped by an error in
+                ' the block above, until a fetch fails.
+                If Not fetchFailed Then MelroroSyncHandler.UpdateSyncTime(syncConfig)
             Next
         Loop While page < toSQLint(invoices.TotalPages)
 
@@ -269,6 +273,7 @@ Partial Module MelroroFortnox3
         Dim reset As Boolean = rs1("int_status") = 2
 
         lastModified = initSync(reset, "imported_supplierinvoice_payment")
+        Dim fetchFailed As Boolean = False
 
         Dim iF3 As New FortnoxAPILibrary.Connectors.SupplierInvoicePaymentConnector
 
@@ -302,6 +307,8 @@ Partial Module MelroroFortnox3
                 Dim supInvPay As FortnoxAPILibrary.SupplierInvoicePayment = iF3.Get(supInvPaySubSet.Number)
                 If iF3.HasError Then
                     log(String.Format("Fortnox Error on import of supplier invoice payment with Number {0}: {1}", supInvPaySubSet.Number, iF3.Error.Message))
+                    fetchFailed = True
+                    MelroroSyncHandler.ClearSyncTime(syncConfig)
                     Continue For
                 End If
                 ' An empty amount gives Nothing, which a Double holds as 0, so it is stored as 0.
@@ -351,7 +358,7 @@ Partial Module MelroroFortnox3
 
                 ' The sync time moves after each payment, so an exception later leaves earlier
                 ' payments counted.
-                MelroroSyncHandler.UpdateSyncTime(syncConfig)
+                If Not fetchFailed Then MelroroSyncHandler.UpdateSyncTime(syncConfig)
 
             Next
         Loop While page < toSQLint(supplierInvoicePayments.TotalPages)
@@ -376,6 +383,7 @@ Partial Module MelroroFortnox3
         Dim reset As Boolean = rs1("int_status") = 2
 
         lastModified = initSync(reset, "imported_invoice_payment")
+        Dim fetchFailed As Boolean = False
 
         Dim iF3 As New FortnoxAPILibrary.Connectors.InvoicePaymentConnector
 
@@ -407,6 +415,8 @@ Partial Module MelroroFortnox3
                 Dim invPay As FortnoxAPILibrary.InvoicePayment = iF3.Get(invPayment.Number)
                 If iF3.HasError Then
                     log(String.Format("Fortnox Error on import of invoice payment with Number {0}: {1}", invPayment.Number, iF3.Error.Message))
+                    fetchFailed = True
+                    MelroroSyncHandler.ClearSyncTime(syncConfig)
                     Continue For
                 End If
                 ' An empty amount is stored as 0; otherwise the point is replaced by a comma
@@ -457,7 +467,7 @@ Partial Module MelroroFortnox3
                 i = i + 1
 
                 ' The sync time moves after each payment.
-                MelroroSyncHandler.UpdateSyncTime(syncConfig)
+                If Not fetchFailed Then MelroroSyncHandler.UpdateSyncTime(syncConfig)
 
             Next invPayment
         Loop While page < toSQLint(invoicePayments.TotalPages)

@@ -9,6 +9,7 @@ Partial Module MelroroFortnox3
         ' goes straight to the insert.
         Dim fullSync As Boolean = rs1("int_status") = 2
         syncTime = initSync(fullSync, "imported_project")
+        Dim fetchFailed As Boolean = False
         Dim connector As New FortnoxAPILibrary.Connectors.ProjectConnector
         ' Only an incremental run filters by LastModified, so Find returns only items changed
         ' since the stored sync time.
@@ -39,6 +40,8 @@ Partial Module MelroroFortnox3
                 Dim project As FortnoxAPILibrary.Project = connector.Get(item.ProjectNumber)
                 If connector.HasError Then
                     log(String.Format("Fortnox Error on project import: {0} project item: {1}", connector.Error.Message, item.ProjectNumber.ToString))
+                    fetchFailed = True
+                    MelroroSyncHandler.ClearSyncTime(syncConfig)
                     Continue For
                 End If
                 Dim isClosed As Integer = 0
@@ -88,7 +91,7 @@ Partial Module MelroroFortnox3
                 counter += 1
                 ' The sync time is recorded after every item, not once per run. An import that
                 ' stops on a later page still keeps the progress made so far.
-                MelroroSyncHandler.UpdateSyncTime(syncConfig)
+                If Not fetchFailed Then MelroroSyncHandler.UpdateSyncTime(syncConfig)
             Next
         Loop While count < toSQLint(results.TotalPages)
     End Sub

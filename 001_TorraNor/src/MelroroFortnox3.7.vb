@@ -11,6 +11,7 @@ Partial Module MelroroFortnox3
         Dim int_status = rs1("int_status")
         Dim fullSync As Boolean = int_status = 2
         Dim LastModified As DateTime = initSync(fullSync, "imported_supplier")
+        Dim fetchFailed As Boolean = False
 
         Dim SCon As SupplierConnector = New SupplierConnector()
 
@@ -52,6 +53,8 @@ Partial Module MelroroFortnox3
                 ' Check for API Errors
                 If SCon.HasError Then
                     log(String.Format("Fortnox Error on supplier import: {0} supplieritem: {1}", SCon.Error.Message, SubSupplier.SupplierNumber.ToString()))
+                    fetchFailed = True
+                    MelroroSyncHandler.ClearSyncTime(syncConfig)
                     Continue For
                 End If
 
@@ -109,7 +112,7 @@ Partial Module MelroroFortnox3
                 countQty += 1
 
                 ' update sync time for every row
-                MelroroSyncHandler.UpdateSyncTime(syncConfig)
+                If Not fetchFailed Then MelroroSyncHandler.UpdateSyncTime(syncConfig)
 
 
             Next

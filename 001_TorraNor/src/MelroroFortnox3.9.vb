@@ -26,6 +26,7 @@ Partial Module MelroroFortnox3
         ' fetched record goes straight to INSERT.
         Dim UpdateOnly As Boolean = rs1("int_status") = 2
         Dim lastModified As DateTime = initSync(UpdateOnly, "imported_supplierinvoice")
+        Dim fetchFailed As Boolean = False
 
         Dim c As New SupplierInvoiceConnector
 
@@ -59,12 +60,14 @@ Partial Module MelroroFortnox3
             For Each supplierInvoiceSubset In resultSet.SupplierInvoiceSubset
 
                 ' The page lists only subsets, so each invoice is fetched in full to get its rows.
-                ' If that fetch fails, only this invoice is skipped, and the sync time is not
-                ' saved for it.
+                ' If that fetch fails, only this invoice is skipped, and the sync time is emptied
+                ' and no longer saved, so the next run fetches it again.
                 Dim supplierInvoice As FortnoxAPILibrary.SupplierInvoice = c.Get(supplierInvoiceSubset.GivenNumber)
 
                 If c.HasError Then
                     log(String.Format("Fortnox Error on supplierinvoice import: {0}", c.Error.Message))
+                    fetchFailed = True
+                    MelroroSyncHandler.ClearSyncTime(syncConfig)
                     Continue For
                 Else
 
@@ -182,7 +185,7 @@ Partial Module MelroroFortnox3
                     importCount += 1
 
                     ' The sync time is saved after every processed record, not once per page.
-                    MelroroSyncHandler.UpdateSyncTime(syncConfig)
+                    If Not fetchFailed Then MelroroSyncHandler.UpdateSyncTime(syncConfig)
 
                 End If
 
@@ -199,6 +202,7 @@ Partial Module MelroroFortnox3
 
         Dim UpdateOnly As Boolean = rs1("int_status") = 2
         Dim lastModified As DateTime = initSync(UpdateOnly, "imported_pricelist")
+        Dim fetchFailed As Boolean = False
 
         Dim c As New PriceListConnector
 
@@ -236,6 +240,8 @@ Partial Module MelroroFortnox3
 
                 If c.HasError Then
                     log(String.Format("Fortnox Error on price list import: {0}", c.Error.Message))
+                    fetchFailed = True
+                    MelroroSyncHandler.ClearSyncTime(syncConfig)
                     Continue For
                 Else
 
@@ -271,7 +277,7 @@ Partial Module MelroroFortnox3
 
                     importCount += 1
 
-                    MelroroSyncHandler.UpdateSyncTime(syncConfig)
+                    If Not fetchFailed Then MelroroSyncHandler.UpdateSyncTime(syncConfig)
 
                 End If
 

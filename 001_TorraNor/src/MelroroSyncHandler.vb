@@ -384,6 +384,18 @@ Partial Module MelroroSyncHandler
         End Using
     End Function
 
+    ''' <summary>
+    ''' Empties time_sync after a record could not be fetched: the next run then fetches every record
+    ''' again, as a first run does, instead of only those changed since this run began.
+    ''' </summary>
+    Public Sub ClearSyncTime(ByVal syncConfig As JalraTor.external_sync_config)
+        Using dbMelroro As New JalraTor.Models.MelroroContext(dsn)
+            dbMelroro.external_sync_config.Attach(syncConfig)
+            syncConfig.time_sync = Nothing
+            dbMelroro.SaveChanges()
+        End Using
+    End Sub
+
     Public Function UpdateSyncTime(ByVal externalSyncConfigId As Integer) As Boolean
         Dim success As Boolean = True
         Try

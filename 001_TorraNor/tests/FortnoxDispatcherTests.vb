@@ -87,6 +87,26 @@ Partial Public Class DispatcherTests
     End Sub
 
     <Fact>
+    Public Sub Fortnox3SupplierInvoiceImportFetchesAgainFromTheStartAfterAnInvoiceFailed()
+        Dim company = CInt(Execute("insert into company (str_name) values ('Fortnox 3 test'); select scope_identity()"))
+        Dim group = New Random().Next(100000, 900000)
+        Using server As New LocalServer("3/", 18017)
+            Dim configId = InsertConfigRow(company, group, MelroroCommon.externalSyncImportFortnox3Supplierinvoice, Now.AddHours(-2), "secret", "token")
+            Execute("update external_sync_config set time_sync = time_lastrun where id = @p0", configId)
+            Dim served = Task.Run(Async Function()
+                                      Await server.ServeOnce(200, "<SupplierInvoices TotalResources=""2"" TotalPages=""1""><SupplierInvoiceSubset><GivenNumber>1</GivenNumber></SupplierInvoiceSubset>" &
+                                                                  "<SupplierInvoiceSubset><GivenNumber>2</GivenNumber></SupplierInvoiceSubset></SupplierInvoices>")
+                                      Await server.ServeOnce(503, "<ErrorInformation><Message>Busy</Message></ErrorInformation>")
+                                      Await server.ServeOnce(200, "<SupplierInvoice><GivenNumber>2</GivenNumber><Total>100.00</Total><VAT>25.00</VAT><Cancelled>false</Cancelled></SupplierInvoice>")
+                                  End Function)
+            RunDispatcherUntilCompleted(group, configId, 30)
+            Assert.True(served.Wait(5000), "the service got fewer requests than it has answers")
+            ' Invoice 1 could not be fetched: the next run starts from the beginning, as a first run does, instead of after this run.
+            Assert.True(IsDBNull(Execute("select time_sync from external_sync_config where id = @p0", configId)))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Fortnox3CustomerImportStoresTheCustomers()
         Dim company = CInt(Execute("insert into company (str_name) values ('Fortnox 3 test'); select scope_identity()"))
         Dim served = RunFortnox3(company, MelroroCommon.externalSyncImportFortnox3Customer, "<Customers TotalResources=""1"" TotalPages=""1""><CustomerSubset><CustomerNumber>501</CustomerNumber></CustomerSubset></Customers>",

@@ -98,7 +98,7 @@ namespace CalraTo.Tests
                 db.SaveChanges();
                 categoryValue = value.id;
             }
-            answers["/api/products/"] = new[] { new { id = company, name = "Skruv", listPrice = 12.5, category = new { id = company } } };
+            answers["/api/products/"] = new[] { new { id = company, name = "Skruv", listPrice = 12.5, category = new { id = company }, currencies = new[] { new { currency = "EUR", price = 1.15 } } } };
 
             Run(211);
 
@@ -120,7 +120,7 @@ namespace CalraTo.Tests
             };
             answers["/api/orders/"] = new object[]
             {
-                new { id = company, description = "Värmepump", date = "2024-05-01", notes = "Ring först",
+                new { id = company, description = "Värmepump", date = "2024-05-01", notes = "Ring först", currency = "EUR", currencyRate = 11.42,
                       client = new { id = company, name = "Kund AB" }, user = new { name = "Säljare", email = "s@example.com" },
                       custom = custom.Select(c => new { fieldId = c.Key, value = c.Value }),
                       orderRow = new[] { new { productId = 77, quantity = 2.0, price = 100.0, discount = 10.0, product = new { name = "Pump" } } } },

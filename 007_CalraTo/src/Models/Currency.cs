@@ -8,6 +8,6 @@ namespace CalraTo.Models
     public class Currency
     {
         public string currency { get; set; }
-        public Int32 price { get; set; }
+        public double price { get; set; }
     }
 }

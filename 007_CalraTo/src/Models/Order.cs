@@ -34,7 +34,7 @@ namespace CalraTo.Models
         /// object fields accept any JSON shape without failing deserialization.
         /// </summary>
         public object clientConnection { get; set; }
-        public Int32 currencyRate { get; set; }
+        public double currencyRate { get; set; }
         public string currency { get; set; }
         public Int32 locked { get; set; }
         public List<Custom> custom { get; set; }

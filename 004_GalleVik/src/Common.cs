@@ -185,11 +185,11 @@ namespace GalleVik
                     {
                         if (buffer[i] == k)
                         {
-                            // An '&' not already followed by "amp;" is escaped as "&amp;"; a valid
-                            // "&amp;" is passed through unchanged.
+                            // An '&' not followed by "amp;" within this chunk is escaped as "&amp;", so an
+                            // "&amp;" cut by the chunk's end is escaped again; a whole one passes unchanged.
                             for (int j = 1; j < buffcharrep[k].Length; j++)
                             {
-                                if (buffer[i + j] != buffcharrep[k][j])
+                                if (i + j >= len || buffer[i + j] != buffcharrep[k][j])
                                 {
                                     builder.Append(buffcharrep[k]);
 
@@ -208,7 +208,7 @@ namespace GalleVik
                         {
                             builder.Append(buffer[i]);
                         }
-                        else if (i + 1 < buffer.Length && XmlConvert.IsXmlSurrogatePair(buffer[i + 1], buffer[i]))
+                        else if (i + 1 < len && XmlConvert.IsXmlSurrogatePair(buffer[i + 1], buffer[i]))
                         {
                             builder.Append(buffer[i]);
                             builder.Append(buffer[i + 1]);

@@ -23,5 +23,28 @@ namespace GalleVik.Tests
 
             Assert.Equal("Faktura 12", doc.Root.Element("AgressoQE").Element("title").Value);
         }
+
+        [Fact]
+        public void SanitizeXmlString_escapes_an_ampersand_at_the_end_of_a_64K_chunk()
+        {
+            const string start = "<Agresso><AgressoQE><title>";
+            // The '&' is the last character of the first 64K chunk.
+            string text = new string('x', 65535 - start.Length) + "& B";
+
+            var doc = Common.SanitizeXmlString(start + text + "</title></AgressoQE></Agresso>");
+
+            Assert.Equal(text, doc.Root.Element("AgressoQE").Element("title").Value);
+        }
+
+        [Fact]
+        public void SanitizeXmlString_escapes_an_ampersand_at_the_end_of_a_shorter_last_chunk()
+        {
+            // The second chunk is the lone '&'; the first chunk's "&amp;" is still in the buffer after it.
+            var output = new System.IO.MemoryStream();
+            using (var writer = new System.IO.StreamWriter(output))
+                Common.SanitizeXmlString(writer, new System.IO.StringReader("&amp;" + new string('x', 65531) + "&"));
+
+            Assert.EndsWith("x&amp;", System.Text.Encoding.UTF8.GetString(output.ToArray()));
+        }
     }
 }

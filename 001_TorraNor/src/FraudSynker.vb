@@ -17,14 +17,17 @@ Public Class FraudSynker
     End Sub
 
     ''' <summary>
-    ''' The page is fetched before the table is truncated, so a failed request leaves the existing
-    ''' rows in place.
+    ''' The page and the CSV list are fetched before the table is truncated, so a failed request
+    ''' leaves the existing rows in place.
     ''' </summary>
     Public Sub Synk()
         Dim csvUrl As String = _url
         Dim webstream2 As IO.Stream = CType(HttpWebRequest.Create(_url2).GetResponse(), HttpWebResponse).GetResponseStream
         Dim Accessreader2 As New IO.StreamReader(webstream2)
         Dim htlmStr2 As String = Accessreader2.ReadToEnd
+        Dim client As WebClient = New WebClient
+        client.DownloadFile(csvUrl, TEMP_FOLDER & "svenskhandelVarningslistan.csv")
+        Dim csv As String = My.Computer.FileSystem.ReadAllText(TEMP_FOLDER & "svenskhandelVarningslistan.csv")
         Dim conn As SqlConnection = New SqlConnection(dsn)
         conn.Open()
 
@@ -34,9 +37,6 @@ Public Class FraudSynker
         Dim cmd As New SqlCommand(tDelSql, conn)
         cmd.ExecuteNonQuery()
 
-        Dim client As WebClient = New WebClient
-        client.DownloadFile(csvUrl, TEMP_FOLDER & "svenskhandelVarningslistan.csv")
-        Dim csv As String = My.Computer.FileSystem.ReadAllText(TEMP_FOLDER & "svenskhandelVarningslistan.csv")
         ' Rows are split on CRLF only. A file with bare LF endings becomes a single row, which is
         ' treated as the header, so nothing gets inserted.
         Dim csvRows() As String = Split(csv, vbCrLf)

@@ -57,6 +57,17 @@ namespace JalraTor.EntityFramework.Tests
         }
 
         [Fact]
+        public void FindValue_skips_a_rule_whose_sibling_is_missing_and_matches_names_in_any_case()
+        {
+            var map = Map(
+                (10, "<mapping><upsales property=\"Order.client.name\" value=\"Acme\" /><upsales property=\"Order.client.city\" value=\"Lund\" /></mapping>"),
+                (20, "<mapping><upsales property=\"Order.Client.Name\" value=\"acme\" /></mapping>"));
+
+            // The client has no city, so its serialized element has no city sibling.
+            Assert.Equal(20, map.FindValue("upsales", "category", new Order { stage = "Won", client = new Client { name = "Acme" } }));
+        }
+
+        [Fact]
         public void GetMappedData_fills_keys_from_codes_quoted_values_and_typed_sources()
         {
             var wor = new workorder { str_project = "old", int_custom5 = 7 };

@@ -186,9 +186,9 @@ namespace JalraTor.EntityFramework.Mapping
 
                 foreach (var item in sameParentPaths)
                 {
-                    // Parent.Element uses an exact, case-sensitive name, unlike the other checks
-                    // here, and a missing sibling element throws.
-                    descendants = descendants.Where(x => x.Parent.Element(item.Property).Value.RemoveSpecialWhitespaces().Trim().Equals(item.Value, System.StringComparison.OrdinalIgnoreCase));
+                    // The sibling is found by name without case, like the other checks here; a
+                    // missing sibling (or parent) is no match.
+                    descendants = descendants.Where(x => x.Parent?.Elements().FirstOrDefault(sibling => sibling.Name.ToString().Equals(item.Property, System.StringComparison.OrdinalIgnoreCase))?.Value.RemoveSpecialWhitespaces().Trim().Equals(item.Value, System.StringComparison.OrdinalIgnoreCase) == true);
                 }
 
                 if (!descendants.Any())

@@ -225,7 +225,7 @@ Partial Module MelroroVismaeEkonomi
             End Select
 
             ' Only object types 2 and 3 write the returned Id back to their source row, using the
-            ' guidId set in the matching Case above.
+            ' guidId set in the matching Case above; a supplier invoice only when it was sent.
             If Not IsDBNull(MelroroCommon.rs2("int_writebackid")) Then
                 Select Case MelroroCommon.rs2("int_objecttype")
                     Case 2
@@ -238,11 +238,13 @@ Partial Module MelroroVismaeEkonomi
 
                     Case 3
                         ' On success the supplier invoice is set to status 3, which is the value
-                        ' the failure path below maps to 6.
-                        MelroroCommon.query = New SqlCommand("update supplierinvoice set int_status = 3, guid_id = @guid_id, str_exporterror = '' where id = @id", MelroroCommon.conn3)
-                        MelroroCommon.query.Parameters.AddWithValue("@guid_id", guidId)
-                        MelroroCommon.query.Parameters.AddWithValue("@id", MelroroCommon.rs2("int_writebackid"))
-                        MelroroCommon.query.ExecuteNonQuery()
+                        ' the failure path below maps to 6. One that was not sent keeps its row.
+                        If MelroroCommon.nodeContent(MelroroCommon.rs2("str_data"), "int_status", vbNullChar) = "3" Then
+                            MelroroCommon.query = New SqlCommand("update supplierinvoice set int_status = 3, guid_id = @guid_id, str_exporterror = '' where id = @id", MelroroCommon.conn3)
+                            MelroroCommon.query.Parameters.AddWithValue("@guid_id", guidId)
+                            MelroroCommon.query.Parameters.AddWithValue("@id", MelroroCommon.rs2("int_writebackid"))
+                            MelroroCommon.query.ExecuteNonQuery()
+                        End If
 
                 End Select
             End If

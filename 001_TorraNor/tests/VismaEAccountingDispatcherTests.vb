@@ -66,6 +66,20 @@ Partial Public Class DispatcherTests
         Assert.Equal(CStr(Execute("select max(id) from external_sync where int_company = @p0", company)), Execute("select str_synckey from external_sync_config where id = @p0", config))
     End Sub
 
+    <Fact>
+    Public Sub VismaEAccountingExportKeepsTheStatusOfASupplierInvoiceItDoesNotSend()
+        Dim group = New Random().Next(100000, 900000)
+        Dim company = CInt(Execute("insert into company (str_name) values ('Visma unsent supplier invoice'); select scope_identity()"))
+        Dim supplierinvoice = CInt(Execute("insert into supplierinvoice (int_company, int_status) values (@p0, 2); select scope_identity()", company))
+        Execute("insert into external_sync (int_company, int_objecttype, int_attempts, int_writebackid, str_data) values (@p0, 3, 0, @p1, '<int_status>2</int_status><dec_total>100</dec_total>')", company, supplierinvoice)
+        Dim config = InsertConfigRow(company, group, 128, Nothing, "refresh-5")
+        Threading.Thread.Sleep(2100) ' the queue's company list is cached for two seconds
+        RunDispatcherUntilCompleted(group, config, 60)
+        Assert.Equal(0, CInt(Execute("select count(*) from external_sync where int_company = @p0 and time_completed is null", company)))
+        Assert.Equal(2, CInt(Execute("select int_status from supplierinvoice where id = @p0", supplierinvoice)))
+        Assert.True(IsDBNull(Execute("select guid_id from supplierinvoice where id = @p0", supplierinvoice)))
+    End Sub
+
     ''' <summary>Runs a Visma eAccounting import of the company through the dispatcher, the listener answering
     ''' each REST call (and the token request before it) in turn; returns the REST calls' paths.</summary>
     Private Shared Function RunVismaeEkonomi(company As Integer, resourceType As Integer, ParamArray replies As String()) As List(Of String)

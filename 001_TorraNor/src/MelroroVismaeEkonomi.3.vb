@@ -84,7 +84,7 @@ Partial Module MelroroVismaeEkonomi
                     query.ExecuteNonQuery()
 
                     counter += 1
-                    If counter > count Or fiscalYears.Count <= i Then
+                    If counter > count Or i <= 1 Then
                         Exit For
                     End If
                 Next

@@ -128,6 +128,14 @@ Partial Public Class DispatcherTests
     End Sub
 
     <Fact>
+    Public Sub VismaEAccountingVoucherImportReadsTheLastTwoFiscalYears()
+        Dim company = CInt(Execute("insert into company (str_name) values ('Visma two years'); select scope_identity()"))
+        Dim first = Guid.NewGuid(), second = Guid.NewGuid(), third = Guid.NewGuid()
+        Dim paths = RunVismaeEkonomi(company, 127, $"[{{""Id"":""{first}""}},{{""Id"":""{second}""}},{{""Id"":""{third}""}}]", "[]", "[]")
+        Assert.Equal({"/visma/v1/fiscalyears", "/visma/v1/vouchers/" & third.ToString(), "/visma/v1/vouchers/" & second.ToString()}, paths)
+    End Sub
+
+    <Fact>
     Public Sub VismaEAccountingMelroroArticleImportLinksEachNewArticleToItself()
         Dim company = CInt(Execute("insert into company (str_name) values ('Visma article test'); select scope_identity()"))
         Dim unit = Guid.NewGuid(), number = New Random().Next(100000, 900000)

@@ -174,7 +174,7 @@ Partial Module MelroroVismaeEkonomi
                 Next
             Case 132
                 Dim asdfs = New VismaeEconomyAdapter(dsn, rs1)
-                Dim dateForValue = initSync(rs1("int_status") = 2, "imported_supplier")
+                Dim dateForValue = initSync(rs1("int_status") = 2, "imported_profitcentre")
                 ' Profit centres are flattened into their items, and each item is imported as its
                 ' own row.
                 For Each item In asdfs.GetProfitCentres.SelectMany(Function(centre) centre.Items, Function(centre, cc) cc).ToList

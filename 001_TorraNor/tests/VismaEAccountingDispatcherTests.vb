@@ -173,4 +173,22 @@ Partial Public Class DispatcherTests
         Assert.Equal("Värme och Kyla Öst AB|order@varme.se", Execute("select str_name + '|' + str_email from imported_supplier where int_company = @p0 and guid_id = @p1", company, second))
     End Sub
 
+    <Fact>
+    Public Sub VismaEAccountingProfitCentreResyncReplacesTheProfitCentresAndKeepsTheSuppliers()
+        Dim group = New Random().Next(100000, 900000)
+        Dim company = CInt(Execute("insert into company (str_name) values ('Visma profit centres'); select scope_identity()"))
+        Execute("insert into imported_supplier (int_company, str_number, str_name) values (@p0, 'L1', 'Värme AB')", company)
+        Execute("insert into imported_profitcentre (int_company, str_code, str_name) values (@p0, 'OLD', 'Gammalt')", company)
+        Dim config = InsertConfigRow(company, group, 132, Nothing, "refresh-6")
+        Execute("update external_sync_config set int_status = 2 where id = @p0", config) ' a resync
+        Using server = ServerOf("VismaeEkonomiApiBaseUrl")
+            Dim requests = Serve(server, VismaToken, $"[{{""Name"":""Kostnadsställen"",""Items"":[{{""Id"":""{Guid.NewGuid()}"",""Name"":""Norr"",""ShortName"":""N1""}}]}}]")
+            RunDispatcherUntilCompleted(group, config, 60)
+            Assert.True(requests.Wait(5000))
+        End Using
+        Assert.Equal(1, CInt(Execute("select count(*) from imported_supplier where int_company = @p0", company)))
+        Assert.Equal("N1", Execute("select str_code from imported_profitcentre where int_company = @p0", company))
+        Assert.Equal(1, CInt(Execute("select count(*) from imported_profitcentre where int_company = @p0", company)))
+    End Sub
+
 End Class

@@ -94,7 +94,7 @@ Partial Module MelroroVismaeEkonomi
     Public Class SupplierInvoiceRow : Inherits VismaeEkonomiObject
         Public Property Id As Guid
         Public Property AccountNumber As Integer
-        Public Property VadCodeId As Guid
+        Public Property VatCodeId As Guid
         Public Property CostCenterItemId1 As Guid
         Public Property CostCenterItemId2 As Guid
         Public Property CostCenterItemId3 As Guid

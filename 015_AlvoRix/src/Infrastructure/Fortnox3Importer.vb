@@ -17,6 +17,7 @@ Namespace Infrastructure
 			' Requests and responses are both exchanged as XML.
 			c.RequestXml = True
 			c.ResponseXml = True
+			Return New FortnoxArticleImporter(c)
 		End Function
 	End Class
 End Namespace

@@ -25,4 +25,18 @@ Public Class FraudScoreTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub FraudCheck_throws_when_the_reader_lacks_a_column()
+        Dim id = CInt(Execute("insert into supplier_fraud_list (str_supplier_name, str_organisation_number) values (@p0, @p1); select scope_identity()", "Bluff AB", "556677-8899"))
+        Try
+            Using conn As New Data.SqlClient.SqlConnection(Dsn)
+                conn.Open()
+                Dim reader = New Data.SqlClient.SqlCommand("select str_organisation_number, str_bgiro from supplier_fraud_list", conn).ExecuteReader()
+                Assert.ThrowsAny(Of Exception)(Function() New Actions.Analysis().FraudCheck(reader, New Regex("\D"), " 5566778899 "))
+            End Using
+        Finally
+            Execute("delete from supplier_fraud_list where id = @p0", id)
+        End Try
+    End Sub
+
 End Class

@@ -6,8 +6,8 @@ Namespace SupplierInvoice.Actions
 Public Class Analysis
 
     ''' <summary>
-    ''' Defaults IsFraud False and Score 0 are also returned when any step throws, because the score
-    ''' is copied in only after the loop.
+    ''' FraudCheck fills this in after reading every row. When any step throws, FraudCheck throws
+    ''' and returns no result.
     ''' </summary>
     Public Class FraudAnalysisResult
         Property IsFraud As Boolean
@@ -113,7 +113,7 @@ Public Class Analysis
             analysisResult.Score = fraudScore
 
         Catch ex As Exception
-
+            Throw
         End Try
         Return analysisResult
     End Function

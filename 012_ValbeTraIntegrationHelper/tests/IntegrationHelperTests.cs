@@ -76,7 +76,8 @@ namespace ValbeTra.IntegrationHelper.Tests
                 var helper = Helper.Instance(server.Url, "user", "wrong");
 
                 Assert.Equal(HttpStatusCode.Unauthorized, helper.Authenticate());
-                Assert.ThrowsAny<Exception>(() => helper.GetJson<bool>("FileManager/FileExists", new FileExists { Path = "x" }));
+                var error = Assert.Throws<WebException>(() => helper.GetJson<bool>("FileManager/FileExists", new FileExists { Path = "x" }));
+                Assert.Contains("401", error.Message);
                 Assert.All(server.Requests, r => Assert.EndsWith("Authentication/token", r.Path));
             }
         }

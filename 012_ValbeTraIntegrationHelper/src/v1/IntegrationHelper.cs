@@ -32,10 +32,14 @@ namespace ValbeTra.IntegrationHelper.v1
                 if (token_expire < DateTime.Now)
                     m_token = null;
 
-                // If Authenticate fails it returns a status code instead of throwing, so m_token
-                // stays null and callers reading token_type get a NullReferenceException.
+                // Authenticate returns a failed sign-in's status code instead of throwing, so it is
+                // thrown here rather than handing callers a null token.
                 if (m_token == null)
-                    Authenticate();
+                {
+                    HttpStatusCode status = Authenticate();
+                    if (status != HttpStatusCode.OK)
+                        throw new WebException("Sign-in to " + BASE_URL + " failed: " + (int)status + " " + status);
+                }
 
                 return m_token;
             }

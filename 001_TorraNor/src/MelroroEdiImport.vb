@@ -149,17 +149,24 @@ Public Module MelroroEdiImport
                     ' The header must go in first: Insert sets header.Id, which each line stores
                     ' as Head.
                     header.Insert(conn)
-                    For Each ediLine In ediLines
-                        ediLine.Head = header.Id
-                        ediLine.Insert(conn)
-                    Next
+                    Try
+                        For Each ediLine In ediLines
+                            ediLine.Head = header.Id
+                            ediLine.Insert(conn)
+                        Next
+                    Catch
+                        ' A line that fails to go in takes the edinote and its earlier lines
+                        ' with it, so the file, which stays in the folder, is imported once later.
+                        header.Delete(conn)
+                        Throw
+                    End Try
                     ' Runs after all lines are in edinote_line so the price update sees them.
                     ' UpdatePrices only logs its failures, so the file is archived even when the
                     ' update fails.
                     UpdatePrices(header.Id)
-                    ' Moved last, so any exception above leaves the file in the folder. A header
-                    ' and lines already inserted stay in the database. The next run then imports
-                    ' the file again as a new edinote.
+                    ' Moved last, so any exception above leaves the file in the folder. Only when
+                    ' the move itself fails do the header and lines stay in the database, and the
+                    ' next run then imports the file again as a new edinote.
                     MoveFileToHistoryFolder(filename)
                 End If
             Catch ex As Exception
@@ -194,10 +201,15 @@ Public Module MelroroEdiImport
                     header.Suppliername = name
                     Dim ediLines = ReadEdiLines(filename, EdiSupplier.Elektroskandia, True)
                     header.Insert(conn)
-                    For Each ediLine In ediLines
-                        ediLine.Head = header.Id
-                        ediLine.Insert(conn)
-                    Next
+                    Try
+                        For Each ediLine In ediLines
+                            ediLine.Head = header.Id
+                            ediLine.Insert(conn)
+                        Next
+                    Catch
+                        header.Delete(conn)
+                        Throw
+                    End Try
                     UpdatePrices(header.Id)
                     MoveFileToHistoryFolder(filename)
                 End If
@@ -230,10 +242,15 @@ Public Module MelroroEdiImport
                     ' Selga rows are the tbl_OrderLine elements.
                     Dim ediLines = ReadEdiLines(filename, EdiSupplier.Selga, True, "tbl_OrderLine")
                     header.Insert(conn)
-                    For Each ediLine In ediLines
-                        ediLine.Head = header.Id
-                        ediLine.Insert(conn)
-                    Next
+                    Try
+                        For Each ediLine In ediLines
+                            ediLine.Head = header.Id
+                            ediLine.Insert(conn)
+                        Next
+                    Catch
+                        header.Delete(conn)
+                        Throw
+                    End Try
                     UpdatePrices(header.Id)
                     MoveFileToHistoryFolder(filename)
                 End If
@@ -277,10 +294,15 @@ Public Module MelroroEdiImport
 
                     Dim ediLines = ReadEdiLines(filename, EdiSupplier.Solar)
                     header.Insert(conn)
-                    For Each ediLine In ediLines
-                        ediLine.Head = header.Id
-                        ediLine.Insert(conn)
-                    Next
+                    Try
+                        For Each ediLine In ediLines
+                            ediLine.Head = header.Id
+                            ediLine.Insert(conn)
+                        Next
+                    Catch
+                        header.Delete(conn)
+                        Throw
+                    End Try
                     UpdatePrices(header.Id)
                     MoveFileToHistoryFolder(filename)
                 End If
@@ -313,10 +335,15 @@ Public Module MelroroEdiImport
 
                     Dim ediLines = ReadEdiLines(filename, EdiSupplier.Onninen)
                     header.Insert(conn)
-                    For Each ediLine In ediLines
-                        ediLine.Head = header.Id
-                        ediLine.Insert(conn)
-                    Next
+                    Try
+                        For Each ediLine In ediLines
+                            ediLine.Head = header.Id
+                            ediLine.Insert(conn)
+                        Next
+                    Catch
+                        header.Delete(conn)
+                        Throw
+                    End Try
                     UpdatePrices(header.Id)
                     MoveFileToHistoryFolder(filename)
                 End If
@@ -349,10 +376,15 @@ Public Module MelroroEdiImport
 
                     Dim ediLines = ReadEdiLines(filename, EdiSupplier.Copiax, False)
                     header.Insert(conn)
-                    For Each ediLine In ediLines
-                        ediLine.Head = header.Id
-                        ediLine.Insert(conn)
-                    Next
+                    Try
+                        For Each ediLine In ediLines
+                            ediLine.Head = header.Id
+                            ediLine.Insert(conn)
+                        Next
+                    Catch
+                        header.Delete(conn)
+                        Throw
+                    End Try
                     UpdatePrices(header.Id)
                     MoveFileToHistoryFolder(filename)
                 End If
@@ -385,10 +417,15 @@ Public Module MelroroEdiImport
                     ' Lundagrossiten rows are the OrderRader elements.
                     Dim ediLines = ReadEdiLines(filename, EdiSupplier.Lundagrossiten, True, "OrderRader")
                     header.Insert(conn)
-                    For Each ediLine In ediLines
-                        ediLine.Head = header.Id
-                        ediLine.Insert(conn)
-                    Next
+                    Try
+                        For Each ediLine In ediLines
+                            ediLine.Head = header.Id
+                            ediLine.Insert(conn)
+                        Next
+                    Catch
+                        header.Delete(conn)
+                        Throw
+                    End Try
                     UpdatePrices(header.Id)
                     MoveFileToHistoryFolder(filename)
                 End If
@@ -422,10 +459,15 @@ Public Module MelroroEdiImport
                     ' Beijer rows are the OrdrspLine elements.
                     Dim ediLines = ReadEdiLines(filename, EdiSupplier.BeijerByggmaterial, True, "OrdrspLine")
                     header.Insert(conn)
-                    For Each ediLine In ediLines
-                        ediLine.Head = header.Id
-                        ediLine.Insert(conn)
-                    Next
+                    Try
+                        For Each ediLine In ediLines
+                            ediLine.Head = header.Id
+                            ediLine.Insert(conn)
+                        Next
+                    Catch
+                        header.Delete(conn)
+                        Throw
+                    End Try
                     UpdatePrices(header.Id)
                     MoveFileToHistoryFolder(filename)
                 End If
@@ -579,10 +621,15 @@ Public Module MelroroEdiImport
 
                     Dim ediLines = ReadEdiLines(filename, EdiSupplier.Dhal)
                     header.Insert(conn)
-                    For Each ediLine In ediLines
-                        ediLine.Head = header.Id
-                        ediLine.Insert(conn)
-                    Next
+                    Try
+                        For Each ediLine In ediLines
+                            ediLine.Head = header.Id
+                            ediLine.Insert(conn)
+                        Next
+                    Catch
+                        header.Delete(conn)
+                        Throw
+                    End Try
                     UpdatePrices(header.Id)
                     MoveFileToHistoryFolder(filename)
                 End If
@@ -617,10 +664,15 @@ Public Module MelroroEdiImport
                     header.ArticleSupplierNumber = IIf(paramSupplierNumber < 0, Nothing, paramSupplierNumber)
                     Dim ediLines = ReadEdiLines(filename, EdiSupplier.Ahlsell)
                     header.Insert(conn)
-                    For Each ediLine In ediLines
-                        ediLine.Head = header.Id
-                        ediLine.Insert(conn)
-                    Next
+                    Try
+                        For Each ediLine In ediLines
+                            ediLine.Head = header.Id
+                            ediLine.Insert(conn)
+                        Next
+                    Catch
+                        header.Delete(conn)
+                        Throw
+                    End Try
                     UpdatePrices(header.Id)
                     MoveFileToHistoryFolder(filename)
                 End If
@@ -1740,6 +1792,16 @@ Public Module MelroroEdiImport
             ' SCOPE_IDENTITY returns the new edinote id as a numeric value. It is converted to
             ' Integer, and the handlers copy it into Head of every line inserted next.
             Id = command.ExecuteScalar()
+        End Sub
+
+        ''' <summary>
+        ''' Removes the inserted edinote and its lines, for a file whose lines could not all be
+        ''' inserted.
+        ''' </summary>
+        Public Sub Delete(ByRef sqlConnection As SqlClient.SqlConnection)
+            Dim command As New SqlClient.SqlCommand("delete from edinote_line where int_edinote = @id; delete from edinote where id = @id", sqlConnection)
+            command.Parameters.AddWithValue("@id", Id)
+            command.ExecuteNonQuery()
         End Sub
     End Class
 

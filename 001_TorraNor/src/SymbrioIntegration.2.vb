@@ -465,11 +465,16 @@ Partial Public Module SymbrioIntegration
                                 ' takes head1.Id. Prices are updated only after all rows exist.
                                 head1.Insert(conn)
 
-                                Dim RowsList = Lines.Select(Function(line) New SymbrioInvoiceEdiRow(line)).ToList
-                                For Each i In RowsList
-                                    i.Head = head1.Id
-                                    i.Insert(conn)
-                                Next
+                                Try
+                                    Dim RowsList = Lines.Select(Function(line) New SymbrioInvoiceEdiRow(line)).ToList
+                                    For Each i In RowsList
+                                        i.Head = head1.Id
+                                        i.Insert(conn)
+                                    Next
+                                Catch
+                                    head1.Delete(conn)
+                                    Throw
+                                End Try
 
                                 MelroroEdiImport.UpdatePrices(head1.Id)
                             End If
@@ -647,11 +652,16 @@ Partial Public Module SymbrioIntegration
                             head1.ArticleSupplierNumber = ArticleSupplierNumber
                             head1.Insert(conn)
 
-                            Dim RowsList = Lines.Select(Function(line) New SymbrioOrderEdiRow(line)).ToList
-                            For Each i In RowsList
-                                i.Head = head1.Id
-                                i.Insert(conn)
-                            Next
+                            Try
+                                Dim RowsList = Lines.Select(Function(line) New SymbrioOrderEdiRow(line)).ToList
+                                For Each i In RowsList
+                                    i.Head = head1.Id
+                                    i.Insert(conn)
+                                Next
+                            Catch
+                                head1.Delete(conn)
+                                Throw
+                            End Try
 
                             MelroroEdiImport.UpdatePrices(head1.Id)
                         End If

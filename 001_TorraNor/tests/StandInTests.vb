@@ -261,6 +261,25 @@ Public Class StandInTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub AhlsellEdiFileWhoseLineFailsToGoInLeavesNoEdinote()
+        Dim folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())).FullName
+        Try
+            ' The second line's quantity is too large for edinote_line.dec_quantity.
+            IO.File.WriteAllText(Path.Combine(folder, "order.edi"),
+                "UNH+1+INVOIC:D:96A:UN'BGM+380+F125'DTM+137:20260301:102'NAD+BY+55501::9'NAD+SU+7300009++AHLSELL SVERIGE AB'" &
+                "LIN+1++5012345:SA'IMD+F++:::Kabel EKK'QTY+21:10:MTR'PRI+AAA:12.50'" &
+                "LIN+2++5099999:SA'IMD+F++:::Dosa'QTY+21:1000000000000000000000:ST'PRI+AAA:3.00'UNT+12+1'", Windows1252)
+            UseConfigRow(149, "55501", folder, "12")
+            MelroroEdiImport.syncHandlerEdiImport()
+
+            Assert.Equal(0, CInt(Execute($"select count(*) from edinote where int_company = {company}")))
+            Assert.Single(Directory.GetFiles(folder))
+        Finally
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         MelroroCommon.rs1?.Close()
         rowConnection.Dispose()

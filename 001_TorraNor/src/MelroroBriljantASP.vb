@@ -25,7 +25,8 @@ Module MelroroBriljantASP
     Function GetBriljantSoapClient(ByVal endpoint As String, ByVal username As String, ByVal password As String) As BriljantASP.BriljantASPSoap
         If briljantOnPremises Then Return New MelroroBriljant.BriljantOleDbData(endpoint)
         Dim cl As BriljantASP.BriljantASPSoapClient
-        Dim binding As System.ServiceModel.BasicHttpBinding = New System.ServiceModel.BasicHttpBinding(System.ServiceModel.BasicHttpSecurityMode.TransportCredentialOnly)
+        ' The Basic credentials go encrypted to an https address; an http address sends them as they are.
+        Dim binding As System.ServiceModel.BasicHttpBinding = New System.ServiceModel.BasicHttpBinding(If(endpoint.StartsWith("https:", StringComparison.OrdinalIgnoreCase), System.ServiceModel.BasicHttpSecurityMode.Transport, System.ServiceModel.BasicHttpSecurityMode.TransportCredentialOnly))
         binding.Security.Transport.ClientCredentialType = System.ServiceModel.HttpClientCredentialType.Basic
         binding.MaxReceivedMessageSize = 2147483647
         binding.SendTimeout = New TimeSpan(0, 10, 0)

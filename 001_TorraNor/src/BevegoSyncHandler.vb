@@ -39,15 +39,7 @@ Public Class BevegoSyncHandler
                     ' The header is inserted first so that its Id exists before the rows reference
                     ' it.
                     header.Insert(cnn)
-                    Try
-                        For Each row As EdiRow In rows
-                            row.Head = header.Id
-                            row.Insert(cnn)
-                        Next
-                    Catch
-                        header.Delete(cnn)
-                        Throw
-                    End Try
+                    header.InsertLines(cnn, rows)
 
                     UpdatePrices(header.Id)
                     ' The file moves to history only after rows and prices are saved. Failed or

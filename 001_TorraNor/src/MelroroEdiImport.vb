@@ -149,17 +149,7 @@ Public Module MelroroEdiImport
                     ' The header must go in first: Insert sets header.Id, which each line stores
                     ' as Head.
                     header.Insert(conn)
-                    Try
-                        For Each ediLine In ediLines
-                            ediLine.Head = header.Id
-                            ediLine.Insert(conn)
-                        Next
-                    Catch
-                        ' A line that fails to go in takes the edinote and its earlier lines
-                        ' with it, so the file, which stays in the folder, is imported once later.
-                        header.Delete(conn)
-                        Throw
-                    End Try
+                    header.InsertLines(conn, ediLines)
                     ' Runs after all lines are in edinote_line so the price update sees them.
                     ' UpdatePrices only logs its failures, so the file is archived even when the
                     ' update fails.
@@ -201,15 +191,7 @@ Public Module MelroroEdiImport
                     header.Suppliername = name
                     Dim ediLines = ReadEdiLines(filename, EdiSupplier.Elektroskandia, True)
                     header.Insert(conn)
-                    Try
-                        For Each ediLine In ediLines
-                            ediLine.Head = header.Id
-                            ediLine.Insert(conn)
-                        Next
-                    Catch
-                        header.Delete(conn)
-                        Throw
-                    End Try
+                    header.InsertLines(conn, ediLines)
                     UpdatePrices(header.Id)
                     MoveFileToHistoryFolder(filename)
                 End If
@@ -242,15 +224,7 @@ Public Module MelroroEdiImport
                     ' Selga rows are the tbl_OrderLine elements.
                     Dim ediLines = ReadEdiLines(filename, EdiSupplier.Selga, True, "tbl_OrderLine")
                     header.Insert(conn)
-                    Try
-                        For Each ediLine In ediLines
-                            ediLine.Head = header.Id
-                            ediLine.Insert(conn)
-                        Next
-                    Catch
-                        header.Delete(conn)
-                        Throw
-                    End Try
+                    header.InsertLines(conn, ediLines)
                     UpdatePrices(header.Id)
                     MoveFileToHistoryFolder(filename)
                 End If
@@ -294,15 +268,7 @@ Public Module MelroroEdiImport
 
                     Dim ediLines = ReadEdiLines(filename, EdiSupplier.Solar)
                     header.Insert(conn)
-                    Try
-                        For Each ediLine In ediLines
-                            ediLine.Head = header.Id
-                            ediLine.Insert(conn)
-                        Next
-                    Catch
-                        header.Delete(conn)
-                        Throw
-                    End Try
+                    header.InsertLines(conn, ediLines)
                     UpdatePrices(header.Id)
                     MoveFileToHistoryFolder(filename)
                 End If
@@ -335,15 +301,7 @@ Public Module MelroroEdiImport
 
                     Dim ediLines = ReadEdiLines(filename, EdiSupplier.Onninen)
                     header.Insert(conn)
-                    Try
-                        For Each ediLine In ediLines
-                            ediLine.Head = header.Id
-                            ediLine.Insert(conn)
-                        Next
-                    Catch
-                        header.Delete(conn)
-                        Throw
-                    End Try
+                    header.InsertLines(conn, ediLines)
                     UpdatePrices(header.Id)
                     MoveFileToHistoryFolder(filename)
                 End If
@@ -376,15 +334,7 @@ Public Module MelroroEdiImport
 
                     Dim ediLines = ReadEdiLines(filename, EdiSupplier.Copiax, False)
                     header.Insert(conn)
-                    Try
-                        For Each ediLine In ediLines
-                            ediLine.Head = header.Id
-                            ediLine.Insert(conn)
-                        Next
-                    Catch
-                        header.Delete(conn)
-                        Throw
-                    End Try
+                    header.InsertLines(conn, ediLines)
                     UpdatePrices(header.Id)
                     MoveFileToHistoryFolder(filename)
                 End If
@@ -417,15 +367,7 @@ Public Module MelroroEdiImport
                     ' Lundagrossiten rows are the OrderRader elements.
                     Dim ediLines = ReadEdiLines(filename, EdiSupplier.Lundagrossiten, True, "OrderRader")
                     header.Insert(conn)
-                    Try
-                        For Each ediLine In ediLines
-                            ediLine.Head = header.Id
-                            ediLine.Insert(conn)
-                        Next
-                    Catch
-                        header.Delete(conn)
-                        Throw
-                    End Try
+                    header.InsertLines(conn, ediLines)
                     UpdatePrices(header.Id)
                     MoveFileToHistoryFolder(filename)
                 End If
@@ -459,15 +401,7 @@ Public Module MelroroEdiImport
                     ' Beijer rows are the OrdrspLine elements.
                     Dim ediLines = ReadEdiLines(filename, EdiSupplier.BeijerByggmaterial, True, "OrdrspLine")
                     header.Insert(conn)
-                    Try
-                        For Each ediLine In ediLines
-                            ediLine.Head = header.Id
-                            ediLine.Insert(conn)
-                        Next
-                    Catch
-                        header.Delete(conn)
-                        Throw
-                    End Try
+                    header.InsertLines(conn, ediLines)
                     UpdatePrices(header.Id)
                     MoveFileToHistoryFolder(filename)
                 End If
@@ -621,15 +555,7 @@ Public Module MelroroEdiImport
 
                     Dim ediLines = ReadEdiLines(filename, EdiSupplier.Dhal)
                     header.Insert(conn)
-                    Try
-                        For Each ediLine In ediLines
-                            ediLine.Head = header.Id
-                            ediLine.Insert(conn)
-                        Next
-                    Catch
-                        header.Delete(conn)
-                        Throw
-                    End Try
+                    header.InsertLines(conn, ediLines)
                     UpdatePrices(header.Id)
                     MoveFileToHistoryFolder(filename)
                 End If
@@ -664,15 +590,7 @@ Public Module MelroroEdiImport
                     header.ArticleSupplierNumber = IIf(paramSupplierNumber < 0, Nothing, paramSupplierNumber)
                     Dim ediLines = ReadEdiLines(filename, EdiSupplier.Ahlsell)
                     header.Insert(conn)
-                    Try
-                        For Each ediLine In ediLines
-                            ediLine.Head = header.Id
-                            ediLine.Insert(conn)
-                        Next
-                    Catch
-                        header.Delete(conn)
-                        Throw
-                    End Try
+                    header.InsertLines(conn, ediLines)
                     UpdatePrices(header.Id)
                     MoveFileToHistoryFolder(filename)
                 End If
@@ -1795,13 +1713,21 @@ Public Module MelroroEdiImport
         End Sub
 
         ''' <summary>
-        ''' Removes the inserted edinote and its lines, for a file whose lines could not all be
-        ''' inserted.
+        ''' Inserts the lines under this inserted edinote. A line that fails to go in takes the edinote
+        ''' and its earlier lines with it, so the file, which stays in its folder, is imported once later.
         ''' </summary>
-        Public Sub Delete(ByRef sqlConnection As SqlClient.SqlConnection)
-            Dim command As New SqlClient.SqlCommand("delete from edinote_line where int_edinote = @id; delete from edinote where id = @id", sqlConnection)
-            command.Parameters.AddWithValue("@id", Id)
-            command.ExecuteNonQuery()
+        Public Sub InsertLines(ByRef sqlConnection As SqlClient.SqlConnection, lines As IEnumerable(Of EdiRow))
+            Try
+                For Each line In lines
+                    line.Head = Id
+                    line.Insert(sqlConnection)
+                Next
+            Catch
+                Dim command As New SqlClient.SqlCommand("delete from edinote_line where int_edinote = @id; delete from edinote where id = @id", sqlConnection)
+                command.Parameters.AddWithValue("@id", Id)
+                command.ExecuteNonQuery()
+                Throw
+            End Try
         End Sub
     End Class
 

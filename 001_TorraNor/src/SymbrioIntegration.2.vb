@@ -465,16 +465,7 @@ Partial Public Module SymbrioIntegration
                                 ' takes head1.Id. Prices are updated only after all rows exist.
                                 head1.Insert(conn)
 
-                                Try
-                                    Dim RowsList = Lines.Select(Function(line) New SymbrioInvoiceEdiRow(line)).ToList
-                                    For Each i In RowsList
-                                        i.Head = head1.Id
-                                        i.Insert(conn)
-                                    Next
-                                Catch
-                                    head1.Delete(conn)
-                                    Throw
-                                End Try
+                                head1.InsertLines(conn, Lines.Select(Function(line) New SymbrioInvoiceEdiRow(line)))
 
                                 MelroroEdiImport.UpdatePrices(head1.Id)
                             End If
@@ -652,16 +643,7 @@ Partial Public Module SymbrioIntegration
                             head1.ArticleSupplierNumber = ArticleSupplierNumber
                             head1.Insert(conn)
 
-                            Try
-                                Dim RowsList = Lines.Select(Function(line) New SymbrioOrderEdiRow(line)).ToList
-                                For Each i In RowsList
-                                    i.Head = head1.Id
-                                    i.Insert(conn)
-                                Next
-                            Catch
-                                head1.Delete(conn)
-                                Throw
-                            End Try
+                            head1.InsertLines(conn, Lines.Select(Function(line) New SymbrioOrderEdiRow(line)))
 
                             MelroroEdiImport.UpdatePrices(head1.Id)
                         End If

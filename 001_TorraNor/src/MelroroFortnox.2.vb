@@ -296,10 +296,9 @@ Partial Module MelroroFortnox
                     ' element.
                     Dim rows = occurrences(rs2("str_data"), "<row>")
 
-                    ' The initializer types alternativeProject as Integer. str_project must
-                    ' therefore convert to a whole number: an empty or non-numeric value throws
-                    ' when it is assigned, and the entry ends in the Catch.
-                    Dim alternativeProject = 0
+                    ' str_project is sent as it is, so an empty or non-numeric project code is
+                    ' sent too. With zero rows it stays "0".
+                    Dim alternativeProject = "0"
                     Dim alternativeCC = ""
                     For rowNo = 0 To rows - 1
                         Dim row = New Dictionary(Of String, String)
@@ -535,9 +534,8 @@ Partial Module MelroroFortnox
                             rowList.Add(row)
 
 
-                            ' Every row needs a dec_amount. CDec of an empty string throws and
-                            ' aborts the entry.
-                            sum += CDec(nodeContent(rs2("str_data"), "row[" & i & "]/dec_amount", ""))
+                            ' A row without a dec_amount adds nothing, as it adds no deb or cre.
+                            If Not nodeContent(rs2("str_data"), "row[" & i & "]/dec_amount", "") = "" Then sum += CDec(nodeContent(rs2("str_data"), "row[" & i & "]/dec_amount", ""))
 
                         Next
 

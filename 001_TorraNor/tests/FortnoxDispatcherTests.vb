@@ -53,6 +53,25 @@ Partial Public Class DispatcherTests
     End Sub
 
     <Fact>
+    Public Sub FortnoxInvoiceExportSendsAnInvoiceWithoutAProjectAndWritesItBack()
+        Dim group = New Random().Next(100000, 900000)
+        Dim company = CInt(Execute("insert into company (str_name) values ('Fortnox test'); select scope_identity()"))
+        Dim preinvoice = CInt(Execute("insert into preinvoice (str_assigner) values (@p0); select scope_identity()", "Kund AB"))
+        Using server As New LocalServer("fortnox/")
+            Dim configId = InsertConfigRow(company, group, MelroroCommon.externalSyncExportFortnox, Nothing, server.Url, "db1", "tok")
+            Execute("insert into external_sync (int_company, int_objecttype, int_task, str_data, int_attempts, int_writebackid, time_created) values (@p0, 2, 0, @p1, 0, @p2, getdate())", company,
+                    "<str_no>501</str_no><row><str_name>Arbete</str_name><dec_quantity>2</dec_quantity></row>", preinvoice)
+            Threading.Thread.Sleep(2100) ' the queue's company list is cached for two seconds
+            Dim served = Serve(server, "<invoice><id>77</id></invoice>")
+            RunDispatcherUntilCompleted(group, configId, 30)
+            Assert.True(served.Wait(5000), "the service got fewer requests than it has answers")
+            Dim sent = XElement.Parse(Web.HttpUtility.UrlDecode(served.Result.Single().Body.Substring("xml=".Length)))
+            Assert.Equal("", sent.Element("projectfollowupid").Value)
+        End Using
+        Assert.Equal(77, CInt(Execute("select int_documentno from preinvoice where id = @p0", preinvoice)))
+    End Sub
+
+    <Fact>
     Public Sub Fortnox3ExportSendsACustomerAndAnInvoiceWrittenBack()
         Dim company = CInt(Execute("insert into company (str_name) values ('Fortnox 3 test'); select scope_identity()"))
         Dim preinvoice = CInt(Execute("insert into preinvoice (str_assigner) values (@p0); select scope_identity()", "Kund AB"))

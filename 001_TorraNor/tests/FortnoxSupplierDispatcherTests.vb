@@ -51,15 +51,15 @@ Partial Public Class DispatcherTests
             Dim entry = CInt(Execute("insert into external_sync (int_company, int_objecttype, int_task, str_data, int_attempts) values (@p0, 3, 0, @p1, 0); select scope_identity()", company,
                 "<str_type_of_invoice>F</str_type_of_invoice><dec_total>1250</dec_total><dec_vat_amount>250</dec_vat_amount><str_supplier_number>L1</str_supplier_number>" &
                 "<row><str_account_number>4010</str_account_number><dec_amount>1000</dec_amount></row><row><str_account_number>2640</str_account_number><dec_amount>250</dec_amount></row>" &
-                "<row><str_project>P1</str_project><dec_amount>0</dec_amount></row>"))
+                "<row><str_project>P1</str_project><dec_amount>0</dec_amount></row><row><str_account_number>4010</str_account_number></row>"))
             Threading.Thread.Sleep(2100) ' the queue's company list is cached for two seconds
             Dim served = Serve(server, "<sinvoice><id>5</id></sinvoice>")
             RunDispatcherUntilCompleted(group, configId, 30)
             Assert.True(served.Wait(5000), "the service got fewer requests than it has answers")
             Dim sent = XElement.Parse(Web.HttpUtility.UrlDecode(served.Result.Single().Body.Substring("xml=".Length)))
             Assert.Equal("", sent.Element("images").Element("image").Element("link").Value)
-            ' The row without an account is in neither parameter.
-            Assert.Equal({"", "VAT", ""}, sent.Element("sinvoicerows").Elements().Select(Function(r) r.Element("code").Value))
+            ' The row without an account is in neither parameter; the row without an amount is sent too.
+            Assert.Equal({"", "VAT", "", ""}, sent.Element("sinvoicerows").Elements().Select(Function(r) r.Element("code").Value))
             Assert.Equal(1, CInt(Execute("select count(*) from external_sync where id = @p0 and time_completed is not null and str_error is null", entry)))
         End Using
     End Sub

@@ -32,8 +32,8 @@ namespace GalleVik
                     Directory.CreateDirectory(LOG_FOLDER);
                 }
                 // The file name uses the short date, so one file per day; the date format follows
-                // the machine culture.
-                StreamWriter sw = System.IO.File.AppendText(LOG_FOLDER + filename + DateTime.Now.ToShortDateString() + ".txt");
+                // the machine culture, with any slashes as dashes so that they stay in the name.
+                StreamWriter sw = System.IO.File.AppendText(LOG_FOLDER + filename + DateTime.Now.ToShortDateString().Replace('/', '-') + ".txt");
                 sw.Write(logtext);
                 sw.Close();
             }
@@ -46,7 +46,7 @@ namespace GalleVik
                 Directory.CreateDirectory(LOG_FOLDER);
             }
 
-            doc.Save(LOG_FOLDER + viewname + "-" + DateTime.Now.ToShortDateString() + ".xml");
+            doc.Save(LOG_FOLDER + viewname + "-" + DateTime.Now.ToShortDateString().Replace('/', '-') + ".xml");
         }
 
         /// <summary>

@@ -46,5 +46,24 @@ namespace GalleVik.Tests
 
             Assert.EndsWith("x&amp;", System.Text.Encoding.UTF8.GetString(output.ToArray()));
         }
+
+        [Fact]
+        public void SaveAsFile_and_Log_write_their_daily_files_under_a_culture_whose_date_has_slashes()
+        {
+            var culture = System.Threading.Thread.CurrentThread.CurrentCulture;
+            System.Threading.Thread.CurrentThread.CurrentCulture = new System.Globalization.CultureInfo("en-US");
+            try
+            {
+                Common.SaveAsFile("line", "slashtest");
+                Common.Log(new System.Xml.Linq.XDocument(new System.Xml.Linq.XElement("view")), "slashtest");
+                string day = System.DateTime.Now.ToString("M-d-yyyy");
+                Assert.True(System.IO.File.Exists(System.AppDomain.CurrentDomain.BaseDirectory + "logs/slashtest" + day + ".txt"));
+                Assert.True(System.IO.File.Exists(System.AppDomain.CurrentDomain.BaseDirectory + "logs/slashtest-" + day + ".xml"));
+            }
+            finally
+            {
+                System.Threading.Thread.CurrentThread.CurrentCulture = culture;
+            }
+        }
     }
 }

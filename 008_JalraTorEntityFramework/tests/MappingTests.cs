@@ -54,6 +54,12 @@ namespace JalraTor.EntityFramework.Tests
                 (30, "<mapping><upsales default=\"1\" property=\"Order.stage\" value=\"Other\" /></mapping>"));
 
             Assert.Equal(30, map.FindValue("upsales", "category", new Order { stage = "Won", client = new Client() }));
+
+            // A default-only marker entry before a rule's conditions does not end them.
+            var marked = Map(
+                (10, "<mapping><upsales default=\"1\" /><upsales property=\"Order.stage\" value=\"Lost\" /></mapping>"),
+                (20, "<mapping><upsales property=\"Order.stage\" value=\"Won\" /></mapping>"));
+            Assert.Equal(20, marked.FindValue("upsales", "category", new Order { stage = "Won", client = new Client() }));
         }
 
         [Fact]

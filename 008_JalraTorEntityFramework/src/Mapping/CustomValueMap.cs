@@ -122,16 +122,16 @@ namespace JalraTor.EntityFramework.Mapping
                             string property = nested.Attribute("property")?.Value ?? string.Empty;
                             string value = nested.Attribute("value")?.Value ?? string.Empty;
 
-                            // An entry missing property or value stops collecting the rest of this
-                            // mapping's entries, so later conditions are silently dropped.
+                            // An entry missing property or value, such as a default-only marker,
+                            // adds no condition; the mapping's other entries are still collected.
                             if (string.IsNullOrEmpty(property))
                             {
-                                break;
+                                continue;
                             }
 
                             if (string.IsNullOrEmpty(value))
                             {
-                                break;
+                                continue;
                             }
 
                             // A repeated property keeps its first value.
@@ -141,8 +141,8 @@ namespace JalraTor.EntityFramework.Mapping
                             }
                         }
 
-                        // An empty dict matches every model, so a mapping whose first entry is
-                        // incomplete returns its value immediately.
+                        // An empty dict matches every model, so a mapping without a complete
+                        // entry returns its value immediately.
                         if (IsMappingAMatch(dict, modelDoc))
                         {
                             return mapping.Value;
@@ -236,8 +236,7 @@ namespace JalraTor.EntityFramework.Mapping
                                 continue;
                             }
 
-                            // Conditions are collected the same way as in FindValue: an incomplete
-                            // one stops the collection.
+                            // An incomplete condition stops the collection.
                             foreach (var condition in nested.Descendants("condition"))
                             {
                                 string key = condition.Attribute("property")?.Value ?? string.Empty;

@@ -242,7 +242,7 @@ Partial Module MelroroSyncHandler
                                                                         For Each xmlRad As String In Split(rader, "<rad")
                                                                             Dim ledtext = nodeContent(xmlRad, "ledtext", "")
                                                                             Dim data = nodeContent(xmlRad, "data", "")
-                                                                            If ledtext <> "" Then noteringar.Add(ledtext, data)
+                                                                            If ledtext <> "" Then noteringar(ledtext) = data
                                                                         Next
 
                                                                         If conn3.State <> ConnectionState.Open Then conn3.Open()

@@ -14,7 +14,8 @@ Partial Public Class DispatcherTests
         "<rad nr=""4""><ledtext>Adress</ledtext><data>Storgatan 1</data></rad>" &
         "<rad nr=""5""><ledtext>Telefonnummer</ledtext><data>070-1234567</data></rad>" &
         "<rad nr=""6""><ledtext>Lägenhetsnummer</ledtext><data>1101</data></rad>" &
-        "<rad nr=""7""><ledtext>Noteringar</ledtext><data>Ring före besök</data></rad></rader></telepasscase>" & vbCrLf &
+        "<rad nr=""7""><ledtext>Noteringar</ledtext><data>Ring före besök</data></rad>" &
+        "<rad nr=""8""><ledtext>Adress</ledtext><data>Storgatan 1</data></rad></rader></telepasscase>" & vbCrLf &
         "</telepasscases>"
 
     Private Shared Function Mail(receiver As String, withAttachment As Boolean) As String

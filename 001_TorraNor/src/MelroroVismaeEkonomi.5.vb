@@ -220,8 +220,8 @@ Partial Module MelroroVismaeEkonomi
         Public Property RotReducedInvoicingOrgNumber As String
         Public Property RotReducedInvoicingAmount As Integer
         Public Property RotReducedInvoicingAutomaticDistribution As Boolean
-        Public Property Rows As CustomerInvoiceDraftRow
-        Public Property Persons As SalesDocumentRotRutReductionPerson
+        Public Property Rows As List(Of CustomerInvoiceDraftRow)
+        Public Property Persons As List(Of SalesDocumentRotRutReductionPerson)
         Public Property YourReference As String
         Public Property OurReference As String
         Public Property InvoiceCustomerName As String

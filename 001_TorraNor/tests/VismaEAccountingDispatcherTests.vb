@@ -48,7 +48,7 @@ Partial Public Class DispatcherTests
         Using server = ServerOf("VismaeEkonomiApiBaseUrl")
             Dim requests = Serve(server, VismaToken, $"[{{""Id"":""{Guid.NewGuid()}"",""NumberOfDays"":10}},{{""Id"":""{terms30}"",""NumberOfDays"":30}}]",
                                  VismaToken, "{""Id"":""" & Guid.NewGuid().ToString() & """,""CustomerNumber"":""2001""}",
-                                 VismaToken, "{""Id"":""" & Guid.NewGuid().ToString() & """}", VismaToken, "{""Id"":""" & Guid.NewGuid().ToString() & """}",
+                                 VismaToken, "{""Id"":""" & Guid.NewGuid().ToString() & """,""Rows"":[{""LineNumber"":1,""Text"":""Arbete""}],""Persons"":[]}", VismaToken, "{""Id"":""" & Guid.NewGuid().ToString() & """}",
                                  VismaToken, "{""Id"":""" & Guid.NewGuid().ToString() & """,""SupplierNumber"":""3001""}")
             RunDispatcherUntilCompleted(group, config, 60)
             Assert.True(requests.Wait(5000))

@@ -693,8 +693,8 @@ Partial Public Module SymbrioIntegration
                 Dim not_activated As Boolean = rs1("int_status") = 2
                 Dim reset_sync As Boolean = Not IsDBNull(rs1("time_sync")) And Not not_activated
                 If reset_sync Then
-                    ' there is a reset time for the config
-                    lastProjectExportTime = DateTime.Parse(rs1("time_sync"))
+                    ' there is a reset time for the config, read as a date to keep its milliseconds
+                    lastProjectExportTime = rs1("time_sync")
                 End If
                 ' - note that sort order must be as it is - important!
                 Using ctx As New MelroroContext(dsn)
@@ -865,11 +865,11 @@ Partial Public Module SymbrioIntegration
                             log($"Error message: {ex.Message} with inner exception {ex.InnerException?.Message}, {ex.StackTrace}")
                         End Try
 
-                        ' The next run starts just after this project's modification time. For
-                        ' example, a time_modified of 10:15:30.400 gives a boundary of
-                        ' 10:15:31.400. The boundary advances for every project in the batch,
-                        ' whether its upload above succeeded or only logged an error.
-                        nextProjectExportBoundary = project.time_modified?.AddSeconds(1)
+                        ' The next run starts just after this project's modification time, so a
+                        ' project modified later in the same second is taken then. The boundary
+                        ' advances for every project in the batch, whether its upload above
+                        ' succeeded or only logged an error.
+                        nextProjectExportBoundary = project.time_modified
 
                         ' update the symbrio config table with time_sync
                         MelroroSyncHandler.UpdateSyncTime(rs1("id"))
@@ -910,8 +910,8 @@ Partial Public Module SymbrioIntegration
                 Dim not_activated As Boolean = rs1("int_status") = 2
                 Dim reset_sync As Boolean = Not IsDBNull(rs1("time_sync")) And Not not_activated
                 If reset_sync Then
-                    ' there is a reset time for the config
-                    lastWorkorderExportTime = DateTime.Parse(rs1("time_sync"))
+                    ' there is a reset time for the config, read as a date to keep its milliseconds
+                    lastWorkorderExportTime = rs1("time_sync")
                 End If
                 ' note that sort order must be as it is - important!
                 Using ctx As New MelroroContext(dsn)
@@ -941,7 +941,7 @@ Partial Public Module SymbrioIntegration
 
                         ' The boundary advances before the project check, so workorders without a
                         ' matching project are skipped for good.
-                        nextWOExportBoundary = wo.time_modified?.AddSeconds(1)
+                        nextWOExportBoundary = wo.time_modified
                         ' create the main export
                         'Export file name HuvudProjekt_<id>-<Guid>.xml
                         'Export file name Projekt_<int_project0>-<Guid>.xml

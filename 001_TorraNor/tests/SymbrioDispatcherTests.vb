@@ -39,17 +39,27 @@ Partial Public Class DispatcherTests
     End Sub
 
     ''' <summary>Runs the Symbrio export of the resource type for a new company with a closed project and a
-    ''' work order under it; returns the kinds (name up to "_") of the files uploaded to Symbrio's Incoming folder.</summary>
-    Private Shared Function SymbrioUploads(resourceType As Integer) As String()
+    ''' work order under it; returns the kinds (name up to "_") of the files uploaded to Symbrio's Incoming folder.
+    ''' With earlier > 0 that many such pairs, modified a second apart, come before it, the last half a second before
+    ''' it, and a first run with Symbrio unreachable has taken the batch of 30 before the run that uploads.</summary>
+    Private Shared Function SymbrioUploads(resourceType As Integer, Optional earlier As Integer = 0) As String()
         Dim root = NewFolder("Incoming")
         Dim ftp = StartFtpServer(root)
         Try
             Dim group = New Random().Next(100000, 900000)
             Dim company = CInt(Execute("insert into company (str_name) values ('Symbrio test'); select scope_identity()"))
-            Const columns = "(int_company, int_project0, int_project1, int_project2, int_status, int_manager, time_created, time_modified, time_end) values (@p0, @p1, 1, 0, 2, 7, getdate(), getdate(), '')"
-            Execute("insert into project " & columns, company, group)
-            Execute("insert into workorder " & columns, company, group)
-            RunDispatcherUntilCompleted(group, InsertConfigRow(company, group, resourceType, Nothing, ftp.Url, "ftp", "secret", "CC", "DEST"), 60)
+            Const columns = "(int_company, int_project0, int_project1, int_project2, int_status, int_manager, time_created, time_modified, time_end) values (@p0, @p1, 1, 0, 2, 7, getdate(), @p2, '')"
+            For n = 0 To earlier
+                Dim modified = New Date(2024, 1, 1, 0, 0, 0, 250).AddSeconds(If(n > 0 AndAlso n = earlier, n - 0.5, n))
+                Execute("insert into project " & columns, company, group * 100 + n, modified)
+                Execute("insert into workorder " & columns, company, group * 100 + n, modified)
+            Next
+            Dim config = InsertConfigRow(company, group, resourceType, Nothing, If(earlier > 0, "ftp://127.0.0.1:1", ftp.Url), "ftp", "secret", "CC", "DEST")
+            RunDispatcherUntilCompleted(group, config, 60)
+            If earlier > 0 Then
+                Execute("update external_sync_config set str_parameter1 = @p0, time_lastrun = null, time_lastruncompleted = null where id = @p1", ftp.Url, config)
+                RunDispatcherUntilCompleted(group, config, 60)
+            End If
             Return Directory.GetFiles(Path.Combine(root, "Incoming")).Select(Function(f) Path.GetFileName(f).Split("_"c)(0)).OrderBy(Function(f) f).ToArray()
         Finally
             ftp.Server.Kill()
@@ -65,6 +75,13 @@ Partial Public Class DispatcherTests
     <Fact>
     Public Sub SymbrioWorkorderExportUploadsTheMainProjectAndWorkorderFiles()
         Assert.Equal({"AO", "HuvudProjekt"}, SymbrioUploads(166))
+    End Sub
+
+    ''' <summary>The one modified within the second after the last of a batch of 30 goes in the next run.</summary>
+    <Fact>
+    Public Sub SymbrioExportsTakeWhatFollowsTheBatchInTheNextRun()
+        Assert.Equal({"AO", "HuvudProjekt", "Projekt"}, SymbrioUploads(165, 30))
+        Assert.Equal({"AO", "HuvudProjekt"}, SymbrioUploads(166, 30))
     End Sub
 
 End Class

@@ -332,8 +332,8 @@ Partial Public Module SymbrioIntegration
 
                 ' when resolving the xml - also resolve the pdf filename and move it... very awkward.
                 For Each f As String In InvoiceXMLFiles
-                    ' These stay Nothing until the PDF match succeeds. The catch block moves only
-                    ' files that have been identified by then.
+                    ' These stay Nothing until the PDF match succeeds and again once the file is
+                    ' moved below. The catch block moves only the files identified and not moved.
                     Dim pdfFilePath = Nothing
                     Dim xmlFilePath = Nothing
                     Try
@@ -472,6 +472,7 @@ Partial Public Module SymbrioIntegration
                         End If
 
                         MelroroEdiImport.MoveFileToHistoryFolder(f)
+                        xmlFilePath = Nothing
                         If myThirdParam = "" Then
                             MelroroEdiImport.MoveFileToHistoryFolder(pdfFile)
                         Else
@@ -488,9 +489,10 @@ Partial Public Module SymbrioIntegration
                             End If
                             File.Move(sourcePdfFile, targetPdfFile)
                         End If
+                        pdfFilePath = Nothing
                         ' Server copies are removed only after both local moves succeeded. Any
                         ' exception above keeps them on the server and parks the local copies
-                        ' instead.
+                        ' not yet moved instead.
                         RemoveSymbrioFiles("Invoices_XML", Path.GetFileName(f), ImportSymbrioParam1, ImportSymbrioParam2, ImportSymbrioParam3)
                         RemoveSymbrioFiles("Invoices_PDF", Path.GetFileName(pdfFile), ImportSymbrioParam1, ImportSymbrioParam2, ImportSymbrioParam3)
 
@@ -651,6 +653,7 @@ Partial Public Module SymbrioIntegration
                         ' The order XML goes to history before server removal. A failure before
                         ' this point leaves the server copy in place.
                         MelroroEdiImport.MoveFileToHistoryFolder(f)
+                        xmlFilePath = Nothing
                         RemoveSymbrioFiles("PurchaserOrder", Path.GetFileName(f), ImportSymbrioParam1, ImportSymbrioParam2, ImportSymbrioParam3)
 
                         MelroroSyncHandler.UpdateSyncTime(rs1("id"))

@@ -84,4 +84,31 @@ Partial Public Class DispatcherTests
         Assert.Equal({"AO", "HuvudProjekt"}, SymbrioUploads(166, 30))
     End Sub
 
+    ''' <summary>A file that fails after its XML went to the history folder is parked and the next file is still
+    ''' imported: the invoice import (168, in debug) finds a folder under the first PDF's name in the PDF folder, the
+    ''' order import (220) fetches from a folder of its own and cannot remove its files from Outgoing/PurchaserOrder.</summary>
+    <Fact>
+    Public Sub SymbrioImportsGoOnAfterAFileFailsPastItsMoveToHistory()
+        Dim group = New Random().Next(100000, 900000)
+        If CInt(Execute("select count(*) from object_property where str_name = 'article_supplier'")) = 0 Then Execute("insert into object_property (str_name) values ('article_supplier')")
+        Execute("insert into object_value (int_property, int_no, str_parameter) select id, @p0, @p1 from object_property where str_name = 'article_supplier'", group, $"symbrioSupplierIdentification=SUP{group}")
+        Dim remote = NewFolder("Outgoing/Invoices_XML", "Outgoing/Invoices_PDF", "Orders")
+        Dim pdfFolder = NewFolder($"A{group}.pdf")
+        For Each name In {$"A{group}", $"B{group}"}
+            File.WriteAllText(Path.Combine(remote, $"Outgoing/Invoices_XML/{name}.xml"), "<x/>")
+            File.WriteAllText(Path.Combine(remote, $"Outgoing/Invoices_PDF/{name}.pdf"), "%PDF")
+            File.WriteAllText(Path.Combine(remote, $"Orders/{name}.xml"), "<SymbrioExtInvoice xmlns=""http://www.symbrio.com/schemas/symbrioextinvoiceOut_ver20151""><InvoiceHead>" &
+                $"<ArrivalDate>2024-03-01</ArrivalDate><PurchaserCompanyCode>K</PurchaserCompanyCode><SupplierIdentification>SUP{group}</SupplierIdentification><AccountRef></AccountRef></InvoiceHead></SymbrioExtInvoice>")
+        Next
+        Dim ftp = StartFtpServer(remote)
+        Try
+            RunDispatcherUntilCompleted(group, InsertConfigRow(0, group, 168, Nothing, ftp.Url, "ftp", "secret", "", pdfFolder, "1"), 60)
+            Assert.Equal("%PDF", File.ReadAllText(Path.Combine(pdfFolder, $"B{group}.pdf")))
+            RunDispatcherUntilCompleted(group + 1, InsertConfigRow(0, group + 1, 220, Nothing, ftp.Url, "ftp", "secret", "NOMATCH", "/Orders"), 60)
+            Assert.False(File.Exists(MelroroCommon.TEMP_FOLDER & $"B{group}.xml"))
+        Finally
+            ftp.Server.Kill()
+        End Try
+    End Sub
+
 End Class

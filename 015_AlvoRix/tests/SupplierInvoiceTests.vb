@@ -116,4 +116,16 @@ Public Class SupplierInvoiceTests
         Assert.Equal({today.ToString("yyyyMMdd"), soon.ToString("yyyyMMdd")}, found.Cast(Of String).ToArray())
     End Sub
 
+    <Fact>
+    Public Sub Ner_model_counts_each_gram_row_once_over_repeated_updates()
+        Execute("delete from supplierinvoice_gram where str_supplier_number = 'NER38'")
+        Execute("insert into supplierinvoice_gram (int_supplierinvoice, str_supplier_number, str_field, str_ngram, int_n, int_step) values (3801, 'NER38', 'dec_total', 'ATT}BETALA}dec_total', 3, 1)")
+        Dim model As New NER.Model(New Dictionary(Of Integer, String) From {{3801, ""}}.Keys, True, False, False, Dsn, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+
+        model.Update("NER38")
+        model.Update("NER38")
+
+        Assert.Equal(1, model.indexBySupplier("NER38")("dec_total-3-1").Single(Function(p) p.Key = "BETALA").Value)
+    End Sub
+
 End Class

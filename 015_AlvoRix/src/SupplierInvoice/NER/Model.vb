@@ -97,7 +97,7 @@ Public Class Model
             While rdr.Read
                 Dim field = rdr("str_field")
                 Dim sql2 As String = "SELECT int_supplierinvoice, str_supplier_number, str_ngram, int_n, int_step FROM supplierinvoice_gram WITH (NOLOCK)" _
-                                        & " WHERE str_field=@field AND str_supplier_number = @supplierNumber and int_supplierinvoice in (" & If(trainingIds.Count = 0, "NULL", String.Join(",", trainingIds)) & ")"
+                                        & " WHERE str_field=@field AND str_supplier_number = @supplierNumber AND (int_processed IS NULL OR int_processed = 0) and int_supplierinvoice in (" & If(trainingIds.Count = 0, "NULL", String.Join(",", trainingIds)) & ")"
                 ' A second connection is needed because rdr still holds c open. Without MARS a
                 ' SqlConnection allows only one open reader, so the per-field query cannot run on
                 ' c.
@@ -136,9 +136,9 @@ Public Class Model
                     Next
                 End While
                 rdr2.Close()
-                ' The update has no filter on trainingIds. Every row for this field and supplier
-                ' is marked processed, including rows that were not read above.
-                Dim q3 As String = "update supplierinvoice_gram set int_processed = 1 where str_field=@field and str_supplier_number = @supplierNumber"
+                ' Only the rows read above are marked processed, so a later update on this model
+                ' counts just the rows added since and merges them into the index.
+                Dim q3 As String = "update supplierinvoice_gram set int_processed = 1 where str_field=@field and str_supplier_number = @supplierNumber and int_supplierinvoice in (" & If(trainingIds.Count = 0, "NULL", String.Join(",", trainingIds)) & ")"
                 Dim cmd3 As New SqlCommand(q3, c2)
                 cmd3.Parameters.AddWithValue("@field", field.ToString())
                 cmd3.Parameters.AddWithValue("@supplierNumber", If(str_supplier_number, String.Empty))

@@ -128,4 +128,21 @@ Public Class SupplierInvoiceTests
         Assert.Equal(1, model.indexBySupplier("NER38")("dec_total-3-1").Single(Function(p) p.Key = "BETALA").Value)
     End Sub
 
+    <Fact>
+    Public Sub Ner_tagging_failure_is_logged()
+        Execute("delete from supplierinvoice_gram where str_supplier_number = 'NER40'")
+        Dim logged As New List(Of String)
+        Dim data As New NER.Data(False, Dsn, Nothing, Nothing, Sub(line) logged.Add(line))
+        Dim target = {"str_supplier_number", "str_supplier_name", "str_customer_number", "str_invoice_number", "str_organisation_number", "str_profit_centre",
+            "int_constructionvat", "dec_total", "dec_vat_amount", "str_invoice_date", "str_due_date"}.ToDictionary(Function(k) k, Function(k) "")
+        target("str_supplier_number") = "NER40"
+        target("str_type_of_invoice") = Nothing
+        data.texts.Add(4001, "Faktura 1234")
+        data.targets.Add(4001, target)
+
+        data.ProcessOCRData("NER40")
+
+        Assert.Contains(logged, Function(line) line.StartsWith("Error TagOCR"))
+    End Sub
+
 End Class

@@ -329,8 +329,8 @@ Public Class Data
                 Dim targetDiversified = Diversify(targetData)
 
                 ' The text was upper-cased by PreProcess before tagging and tokenizing. TagOCR
-                ' swallows its own exceptions and returns an empty string, which is then stored as
-                ' the tagged text.
+                ' logs its own exceptions and returns an empty string, which is then stored as the
+                ' tagged text.
                 Dim taggedText As String = TagOCR(loopInvoiceText, targetDiversified)
 
                 taggedTexts.Add(invoiceId, taggedText)
@@ -783,10 +783,10 @@ Public Class Data
             Return ret
 
         Catch ex As Exception
-
+            log("Error TagOCR: " + ex.Message)
         End Try
 
-        ' Any exception inside returns an empty string, with nothing logged.
+        ' Any exception inside is logged and returns an empty string.
         Return String.Empty
     End Function
 

@@ -518,8 +518,8 @@ Public Class Data_Old
 
     ''' <summary>
     ''' Wraps each found field value in tags named after the field key, and every other word in
-    ''' neutral tags. Expects upper-cased text from PreProcess. Any exception yields an empty
-    ''' string, and that empty string is what ProcessOCRData stores as str_tagged_ocrdata.
+    ''' neutral tags. Expects upper-cased text from PreProcess. Any exception is logged and yields
+    ''' an empty string, and that empty string is what ProcessOCRData stores as str_tagged_ocrdata.
     ''' </summary>
     Private Function TagOCR(ByVal text As String, ByVal target_div As Dictionary(Of String, String())) As String
 
@@ -645,7 +645,7 @@ Public Class Data_Old
             res = String.Join(" ", words_in_target.ToArray())
         Catch ex As Exception
             res = ""
-
+            log("Error TagOCR: " + ex.Message)
         End Try
 
         Return res

@@ -95,7 +95,7 @@ Public Class Model_Old
                 ' trainingIds is inlined as a comma list; an empty collection gives "in (NULL)",
                 ' which matches no row. The four-argument constructor is the only shown code that
                 ' sets it.
-                querytrainer = "SELECT int_supplierinvoice, str_supplier_number, str_ngram, int_n, int_step FROM supplierinvoice_gram WITH (NOLOCK) WHERE str_field=@fieldParam AND str_supplier_number = @supplierNumberParam and int_supplierinvoice in (" & If(trainingIds.Count = 0, "NULL", String.Join(",", trainingIds)) & ")"
+                querytrainer = "SELECT int_supplierinvoice, str_supplier_number, str_ngram, int_n, int_step FROM supplierinvoice_gram WITH (NOLOCK) WHERE str_field=@fieldParam AND str_supplier_number = @supplierNumberParam AND (int_processed IS NULL OR int_processed = 0) and int_supplierinvoice in (" & If(trainingIds.Count = 0, "NULL", String.Join(",", trainingIds)) & ")"
                 ' conn still holds the open field reader while the per-field queries and updates
                 ' run, so those go over conn2. Without MARS a connection allows only one open
                 ' reader.
@@ -143,9 +143,8 @@ Public Class Model_Old
                 End While
                 ' The trainer reader must be closed before the update runs on the same conn2.
                 readerTrainer.Close()
-                ' Marks every row for this field and supplier, not only the rows whose invoice is
-                ' in trainingIds.
-                Dim queryUpdate = "update supplierinvoice_gram set int_processed = 1 where str_field=@fieldParam and str_supplier_number = @supplierNumberParam"
+                ' Marks the rows read above, so a later update counts only rows added since.
+                Dim queryUpdate = "update supplierinvoice_gram set int_processed = 1 where str_field=@fieldParam and str_supplier_number = @supplierNumberParam and int_supplierinvoice in (" & If(trainingIds.Count = 0, "NULL", String.Join(",", trainingIds)) & ")"
                 Dim cmdUpdate = New SqlCommand(queryUpdate, conn2)
                 cmdUpdate.Parameters.AddWithValue("@fieldParam", strField)
                 cmdUpdate.Parameters.AddWithValue("@supplierNumberParam", If(str_supplier_number, String.Empty))
@@ -190,9 +189,8 @@ Public Class Model_Old
                 'SYNC PART
                 If indexBySupplier(strSupplier)(tmpModelField.Key).Count > 0 Then
                     ' Merges the counts already in indexBySupplier into the fresh model counts,
-                    ' e.g. stored "Total" 4 plus new "Total" 2 gives 6. The trainer query does not
-                    ' filter on int_processed, so running Update twice over the same ids counts
-                    ' those rows twice.
+                    ' e.g. stored "Total" 4 plus new "Total" 2 gives 6. The trainer query reads only
+                    ' rows not yet processed, so no row is counted twice.
                     For Each e In indexBySupplier(strSupplier)(tmpModelField.Key)
                         If entry2.ContainsKey(e.Key) Then
                             entry2(e.Key) += e.Value

@@ -109,7 +109,7 @@ namespace IxneTor.Tests
             {
                 id = 1, int_company = 3, int_resourcetype = 217, str_parameter1 = valleraUrl, str_parameter2 = "u", str_parameter3 = "p",
                 str_parameter4 = "2", str_parameter5 = "C1", str_parameter6 = "1053", str_parameter7 = "rg1, RG2", str_parameter13 = "",
-                str_parameter10 = files.Url, str_parameter11 = "fu", str_parameter12 = "fp",
+                str_parameter10 = files.Url + "nowhere/", str_parameter11 = "fu", str_parameter12 = "fp",
             };
             db.external_sync_config.Add(config);
             db.project.Add(new project { int_project0 = 24, int_project1 = 5, int_project2 = 1, str_project = "P-100" });
@@ -122,6 +122,12 @@ namespace IxneTor.Tests
             var admin = db.salesman.Add(new salesman { str_parameters = "valleraAdministratorCode=A1" });
             db.SaveChanges();
 
+            // The first run stops at the unreachable file API after saving the work order; the next
+            // run still fetches and uploads its document.
+            Job<IxneTor.Import.Workorder>(config, db).Run();
+            Assert.NotNull(config.str_syncerror);
+            (config.str_parameter10, config.str_syncerror) = (files.Url, null);
+            vallera.DocumentRequests.Clear();
             Job<IxneTor.Import.Workorder>(config, db).Run();
 
             Assert.Null(config.str_syncerror);

@@ -217,7 +217,9 @@ namespace IxneTor.Import
                 new List<PropertyMap>() { new PropertyMap() { DbObjectProperty = "str_external_reference", ExternalObjectPropery = "Code", IsIdentity = true } }
                 );
 
-            var addedValleraWorkorders = comparer.Added;
+            // Assignments whose work order was saved after the last stamped time_sync, by a run
+            // that stopped before its uploads, get their documents fetched again as well.
+            var addedValleraWorkorders = comparer.Added.Concat(allAssignmentIds_v07491.Where(a => WorkorderList.Any(x => x.str_external_system == "Vallera" && x.str_external_reference == a.Code && x.time_status6 >= (syncConfig.time_sync ?? DateTime.MinValue)))).ToList();
             
             foreach (var w in addedValleraWorkorders)
             {
@@ -228,13 +230,14 @@ namespace IxneTor.Import
                     && !Config.RESOURCE.Contains(w.ResourceCode?.Trim() ?? Guid.NewGuid().ToString(), StringComparer.OrdinalIgnoreCase))
                     continue;
 
-                ValleraWorkorderList.Add(w);
+                if (comparer.Added.Contains(w))
+                    ValleraWorkorderList.Add(w);
 
                 Uri[] documentUris = null;
                 Document[] attachments = null;
                 // Documents are fetched per accepted assignment before any work order is created,
                 // and are grouped under the assignment Code. ImportAttachments later uses that
-                // Code to find the new work order.
+                // Code to find the work order.
                 this.ValleraAPI.Client.GetDocumentsConnectedToObject(Config.COMPANY_CODE, w.Id, DocumentConnectionType.Assignment, null, null, Config.MESSAGE_CULTURE, true, false, out documentUris, out sout, out attachments, out bout);
                 // This assumes the service always returns an attachments array. A null value would
                 // throw and abort the run.

@@ -524,6 +524,9 @@ Partial Module MelroroFortnox
                                 ' cre as absolute values. For example, -200 becomes cre 200.
                                 Dim tempString As String = CDec(nodeContent(rs2("str_data"), "row[" & i & "]/dec_amount", ""))
                                 row.Add(If(tempString > 0, "deb", "cre"), Math.Abs(CDec(tempString)))
+                                ' A row without a dec_amount adds nothing to the sum, as it adds no
+                                ' deb or cre.
+                                sum += CDec(tempString)
                             End If
 
                             ' If an account matches both parameters, the second Add throws on the
@@ -532,10 +535,6 @@ Partial Module MelroroFortnox
                             If row.ContainsKey("account") AndAlso InStr(accVAT, row("account"), CompareMethod.Text) > 0 Then row.Add("code", "VAT")
 
                             rowList.Add(row)
-
-
-                            ' A row without a dec_amount adds nothing, as it adds no deb or cre.
-                            If Not nodeContent(rs2("str_data"), "row[" & i & "]/dec_amount", "") = "" Then sum += CDec(nodeContent(rs2("str_data"), "row[" & i & "]/dec_amount", ""))
 
                         Next
 
